@@ -1,0 +1,4 @@
+Partial Class ctrSearchTerm_CW
+    Inherits System.Windows.Forms.UserControl
+
+End Class

@@ -1,0 +1,4 @@
+Partial Class dlgCheckClaim_CW
+    Inherits System.Windows.Forms.Form
+
+End Class
