@@ -1,7 +1,7 @@
 Imports System.Text
 Imports System.Text.RegularExpressions
-Imports AddInDB_BL_CW
-Imports clsNexData2_CWn
+Imports AddInDBMng_CW.AddInDB_BL_CW
+Imports AddInDBMng_CW.clsNexData2_CWn
 
 Public Class AddInDBMng_BL_CW
     Private Shared Property test_suu As Integer
@@ -210,6 +210,13 @@ Public Class AddInDBMng_BL_CW
             For Each drPara In dtPara.Rows.Cast(Of DataRow).Where(Function(r) r("PARA_ITEM") = "SEARCH_PATENT_NAME")
                 sbSql.Append(" AND " & clsUtil_CW.GetLikeSQL_MDB(TABLE_SPEC_HEADER_ALIAS & ".PATENT_NAME", drPara("PARA_TEXT"), clsUtil_CW.AMBIGUOUS_RETRIEVAL.Both, drPara("AND_OR_TYPE")))
             Next
+            '出願人・発明者
+            For Each drPara In dtPara.Rows.Cast(Of DataRow).Where(Function(r) r("PARA_ITEM") = "SEARCH_APPLICANT")
+                sbSql.Append(GetWhereInParaSQL(drPara("PARA_TEXT"), "T_APPLICANT", "M_APPLICANT", "APPLICANT_ID", "APPLICANT_NAME", drPara("AND_OR_TYPE")))
+            Next
+            For Each drPara In dtPara.Rows.Cast(Of DataRow).Where(Function(r) r("PARA_ITEM") = "SEARCH_INVENTOR")
+                sbSql.Append(GetWhereInParaSQL(drPara("PARA_TEXT"), "T_INVENTOR", "M_INVENTOR", "INVENTOR_ID", "INVENTOR_NAME", drPara("AND_OR_TYPE")))
+            Next
             sbSql.Append(" ORDER BY")
             sbSql.Append(" " & TABLE_SPEC_HEADER_ALIAS & ".HEADER_ID")
             sbSql.Append("," & TABLE_SPECIFICATION_ALIAS & ".ITEM_ID")
@@ -391,6 +398,7 @@ Public Class AddInDBMng_BL_CW
 
             Dim blnResult As Boolean = False
             Dim strMessage As String = ""
+#If DOC_IMPORT Then
             Using dlg As New dlgImportSpecDataFile_CW(wndOwner, lstFile, blnReqImage)
                 Dim dr = dlg.ShowDialog(wndOwner)
                 blnResult = dr = Windows.Forms.DialogResult.OK
@@ -398,6 +406,7 @@ Public Class AddInDBMng_BL_CW
                 ' reported.
                 strMessage = dlg.Message
             End Using
+#End If
 
             Dim objReuslt As New AddInDB_BL_CW.DBResult
             objReuslt.DBPath = objDBInfo.DBPath

@@ -48,12 +48,6 @@ Partial Public Class clsPatStory_DocCommon_CW
             m_blnDisposed = True
         End Sub
 
-        ' このコードは、破棄可能なパターンを正しく実装できるように Visual Basic によって追加されました。
-        Public Sub Dispose() Implements IDisposable.Dispose
-            ' このコードを変更しないでください。クリーンアップ コードを上の Dispose(disposing As Boolean) に記述します。
-            Dispose(True)
-            GC.SuppressFinalize(Me)
-        End Sub
 
         Public Property ImageType() As clsPatStory_Common_CW_BL.IMAGE_TYPE
             Get

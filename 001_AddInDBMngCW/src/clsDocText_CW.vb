@@ -6,11 +6,11 @@ Imports System.Text.RegularExpressions
 Imports AddInDBMng_CW.PatStoryCommon
 Imports Microsoft.Win32
 Imports System.IO.Compression
-Imports clsPatStory_Common_CW_BL
-Imports clsPatStory_DocCommon_CW
-Imports clsUtil_CW
-Imports clsLog_CW
-Imports clsPatStory_Exception_CW
+Imports AddInDBMng_CW.clsPatStory_Common_CW_BL
+Imports AddInDBMng_CW.clsPatStory_DocCommon_CW
+Imports AddInDBMng_CW.clsUtil_CW
+Imports AddInDBMng_CW.clsLog_CW
+Imports AddInDBMng_CW.clsPatStory_Exception_CW
 
 Public Class clsDocText_CW
     Inherits System.Windows.Forms.Form

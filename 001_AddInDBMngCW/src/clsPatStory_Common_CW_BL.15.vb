@@ -355,13 +355,6 @@ Partial Public Class clsPatStory_Common_CW_BL
     End Enum
 #End Region
 
-#Region "ヘルプボタンを持つフォームのインターフェース"
-    Public Interface IHelpButtonControlForm
-        ReadOnly Property HelpKey() As String
-        ReadOnly Property Hash() As String
-    End Interface
-#End Region
-
 #Region "イメージ角度"
     Public Enum IMAGE_ANGLE
         Angle0

@@ -10,11 +10,6 @@ Partial Public Class clsPatStory_DocCommon_CW
     Partial Public Class ApplicationData
 
         ''' <summary>
-        ''' 文書番号（改行区切り）
-        ''' </summary>
-        Private m_strLetterNos As String
-
-        ''' <summary>
         ''' 新規レコードを取得（デフォルト値設定済み）
         ''' </summary>
         ''' <param name="dt">取得する情報のタイプ</param>

@@ -10,16 +10,6 @@ Partial Public Class clsPatStory_DocCommon_CW
 #Region "テーブル定数定義"
 #End Region
 
-        'プロパティ定義
-        '出願用本文(FULL_TEXT)
-        Public Property ApplicationBody() As String
-        '明細書本文(SPECIFICATION)
-        Public Property SpecificationBody() As String
-        '請求の範囲本文(FULL_TEXT)
-        Public Property ClaimBody() As String
-        '要約書本文(SUMMARY)
-        Public Property SummaryBody() As String
-        Public Property IsModified As Boolean
 
 
         Public Sub SaveData(strFile As String)

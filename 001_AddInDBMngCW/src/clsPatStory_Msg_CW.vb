@@ -640,6 +640,10 @@ Public Class clsPatStory_Msg_CW
         ''' </summary>
         [ERR]
         WQUERY
+        ' 呼出し側の別名（お知らせ・停止・情報）
+        NOTICE = INF
+        stp = [ERR]
+        Information = INF
     End Enum
 #End Region
 

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Windows.Forms
-Imports clsPatStory_Common_CW_BL
-Imports clsPatStory_DBCommon_CW
+Imports AddInDBMng_CW.clsPatStory_Common_CW_BL
+Imports AddInDBMng_CW.clsPatStory_DBCommon_CW
 
 Public Class dlgTermDBInfo_CW
     Implements IHelpButtonControlForm

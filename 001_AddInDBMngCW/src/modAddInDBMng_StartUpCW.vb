@@ -82,9 +82,11 @@ Module modAddInDBMng_StartUpCW
                                                                     dicPara("NEX_ACCEPTLIST")))
 
 
-            ' Nothing runs for this type, so isSucess stays False and the exit code is 1. Types
-            ' not listed also end with 1.
+            ' Types not listed end with 1.
             Case AddInDB_BL_CW.REQ_TYPE.MakeDBClone
+
+                ' 検索用のデータベース複製
+                isSucess = CBool(AddInDBMng_BL_CW.CopyDB())
 
             Case AddInDB_BL_CW.REQ_TYPE.ThesaurusAction
 

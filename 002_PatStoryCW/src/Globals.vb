@@ -2,6 +2,8 @@
  System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Tools.Office.ProgrammingModel.dll", "12.0.0.0")> _
 Partial Friend NotInheritable Class Globals
     Private Shared _ThisRibbonCollection As ThisRibbonCollection
+    Private Shared _ThisAddIn_CW As ThisAddIn_CW
+    Private Shared _factory As Microsoft.Office.Tools.Word.ApplicationFactory
 
     Private Sub New()
     End Sub

@@ -203,6 +203,8 @@ Public NotInheritable Class ThisAddIn_CW
             m_dtSpecialNote = dsInnerTable.Tables("SPECIAL_NOTE")
 
             m_htParaUser = clsUtil_CW.GetAppUserPara("")
+            'キー入力の監視（リボンの SetInit がショートカットキーを設定する）
+            SetHook()
             '初始完成
             m_blnReady = True
             RaiseEvent Started(Me, New EventArgs)

@@ -61,7 +61,7 @@ Partial Public Class WBEditor_CW
                 If blnEditedOnly AndAlso key = strInnerText Then
                 Else
                     ' Keys are kept unique, and the first span found for a key supplies the text.
-                    If Not lstRtn.Exists(New Predicate(Of NameAttPair)(Function(obj As NameAttPair) obj.Attr = key)) Then
+                    If Not lstRtn.Exists(New Predicate(Of NameAttPair)(Function(obj As NameAttPair) obj.OriginalName = key)) Then
 
                         lstRtn.Add(New NameAttPair(key, strInnerText))
                     End If

@@ -333,7 +333,7 @@ Partial Public Class WBEditor_CW
     Public Sub CheckEditedAttributedItem()
         ' Nothing is raised unless m_blnEdition_R and Ready are both set, and only when
         ' GetAttributedItems returns items.
-        If Not m_blnEdition_R OrElse Not Ready Then
+        If Not m_blnEdition_R OrElse Not m_blnReady Then
             Return
         End If
         Dim anap() As NameAttPair = GetAttributedItems(True)

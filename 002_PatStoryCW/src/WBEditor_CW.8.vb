@@ -6,8 +6,6 @@ Imports PatStoryCW.clsPatStory_DocCommon_CW
 Partial Public Class WBEditor_CW
     Inherits System.Windows.Forms.UserControl
 
-    Public Const ATTR_PTN As String = "class=[""']?Attr"
-
     ''' <summary>
     ''' Grows the selection to whole paragraphs. With blnExceptItemName, heading-only lines are
     ''' skipped forward to the following line. Returns Nothing if the next line is also

@@ -171,7 +171,7 @@ Public Class clsAILink
     '//---------------------------------------------------------------------
     '//     例）　Call Service_start(oWin, False);
     '//---------------------------------------------------------------------
-    Public Shared Sub Service_start(oWin As Microsoft.Office.Interop.Word.Window, blnTestStart As Boolean)
+    Public Shared Sub Service_start(oWin As System.Windows.Forms.IWin32Window, blnTestStart As Boolean)
         ' Starts the engine from m_AI_InsFile only when no process of that name is running. Error
         ' codes: 1 when the process is not seen while the wait form is shown, 2 when it is not
         ' seen otherwise, 3 when the exe is missing. If the engine already runs, nothing is
@@ -278,7 +278,7 @@ Public Class clsAILink
         ' Kills every process named after EXE_NAME, not only one this add-in started, and only
         ' while the installed exe is still on disk. Resets m_AI_Err to 0 even when nothing was
         ' killed, so the count in the message can be 0.
-        If m_AI_InsFile Is "" Then Exit Sub
+        If m_AI_InsFile = "" Then Exit Sub
 
         If System.IO.File.Exists(m_AI_InsFile) Then
             Dim processes As Process() = Process.GetProcessesByName(IO.Path.GetFileNameWithoutExtension(clsAILink.EXE_NAME))
@@ -398,7 +398,7 @@ Public Class clsAILink
         Dim blnRtn As Boolean = True
         Dim processes As Process()
 
-        If m_AI_InsFile Is "" Then
+        If m_AI_InsFile = "" Then
             If m_AI_Err = 0 Then
                 clsPatStory_Msg_CW.ShowMsg(clsPatStory_Msg_CW.MSG_TYPE.ERR, "中断",
                                         "AI engine does not exist." & vbCrLf &

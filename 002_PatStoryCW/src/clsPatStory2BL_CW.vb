@@ -1498,6 +1498,36 @@ Public Class clsPatStory2BL_CW
             End Get
         End Property
         '========================================================================================
+        ' プロパティ名    : Injustice
+        ' 機能            : 請求項1以外の独立請求項（請求項1の内容を貼り付ける対象）
+        ' Getの戻り値(型) : Boolean
+        '========================================================================================
+        Public ReadOnly Property Injustice As Boolean
+            Get
+                Return m_intClaimNo > 1 AndAlso m_lstParent.Count = 0
+            End Get
+        End Property
+        '========================================================================================
+        ' プロパティ名    : DependClaimNo
+        ' 機能            : 直接引用する請求項の番号（最初のもの、独立請求項は0）
+        ' Getの戻り値(型) : Integer
+        '========================================================================================
+        Public ReadOnly Property DependClaimNo As Integer
+            Get
+                Return (From c In m_lstParent Where c.IsDirectOwner Select c.ClaimNo).FirstOrDefault
+            End Get
+        End Property
+        '========================================================================================
+        ' プロパティ名    : SearchWords
+        ' 機能            : 引用先の請求項で探す語句（引用する記載のカテゴリ）
+        ' Getの戻り値(型) : String
+        '========================================================================================
+        Public ReadOnly Property SearchWords As String
+            Get
+                Return m_strCategory
+            End Get
+        End Property
+        '========================================================================================
         ' プロパティ名    : CategoryForMM
         ' 機能            : 
         ' Getの戻り値(型) : String

@@ -29,8 +29,8 @@ Partial Public Class clsPatStoryCW_BL
 
         ' Entries are keyed on sign and name together; a repeat pair is merged into the existing
         ' entry instead of being added again.
-        siTarget = lstSignNameInfo.Find(Function(x) x.SignText = strKeySign And _
-                                                    x.SignName = strKeyName)
+        siTarget = lstSignNameInfo.Find(Function(x) x.Sign = strKeySign And _
+                                                    x.Name = strKeyName)
 
         '署名者情報がまだ登録されていない場合
         If siTarget Is Nothing Then
@@ -170,7 +170,7 @@ Partial Public Class clsPatStoryCW_BL
             signWordList = clsPatStory_DocCommon_CW.GetSignListFromDocTextC(strOutText, claimWords, True, oWin, rbn, Nothing)
 
             Dim dicSignText As IEnumerable(Of KeyValuePair(Of String, String)) _
-                = signWordList.Select(Function(x) New KeyValuePair(Of String, String)(x.m_strFromName, x.m_strToName)).Distinct
+                = signWordList.Select(Function(x) New KeyValuePair(Of String, String)(x.Word, x.Sign)).Distinct
             ' Longer keys are replaced first, so a shorter key that also occurs inside a longer
             ' one cannot consume part of the longer match before it is handled.
             dicSignText = dicSignText.OrderByDescending(Function(x) x.Key.Length)

@@ -262,6 +262,13 @@ Partial Public Class clsPatStoryCW_BL
             End Get
         End Property
 
+        ''' <summary>
+        ''' 名称がパターンを含むか
+        ''' </summary>
+        Public Function ContainName(strPtn As String) As Boolean
+            Return Regex.IsMatch("" & m_strName, strPtn)
+        End Function
+
         Public ReadOnly Property OriginalSignNameList As List(Of String)
             Get
                 Return m_lstOriginalSignName
@@ -370,6 +377,13 @@ Partial Public Class clsPatStoryCW_BL
         Public Sub AddCount(intAdd As Integer)
             m_intCnt += intAdd
         End Sub
+
+        ''' <summary>
+        ''' 同じ符号かどうか
+        ''' </summary>
+        Public Function CompareSign(odw As DocWordData) As Boolean
+            Return (odw.Sign = m_strSign)
+        End Function
     End Class
 
     Partial Public Class DocRange

@@ -14,14 +14,6 @@ Imports System.Runtime.InteropServices
 Imports WordOut = Microsoft.Office.Interop.Word
 
 Imports PatStoryCW.clsPatStory_Table_CW
-Imports ClaimDS = PatStoryCW.dsJPSpec_CW.t_claimDataTable
-Imports ClaimRow = PatStoryCW.dsJPSpec_CW.t_claimRow
-Imports TermDS = PatStoryCW.dsJPSpec_CW.t_termDataTable
-Imports TermRow = PatStoryCW.dsJPSpec_CW.t_termRow
-Imports ParaDS = PatStoryCW.dsJPSpec_CW.t_paraDataTable
-Imports ParaRow = PatStoryCW.dsJPSpec_CW.t_paraRow
-Imports PointDS = PatStoryCW.dsJPSpec_CW.t_pointDataTable
-Imports PointRow = PatStoryCW.dsJPSpec_CW.t_pointRow
 
 
 Partial Public Class clsPatStoryCW_BL

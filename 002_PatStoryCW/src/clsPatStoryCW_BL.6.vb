@@ -215,7 +215,7 @@ Partial Public Class clsPatStoryCW_BL
         ''' Finds where strTitle starts in rngTarget and appends that position to lst. It returns
         ''' Nothing and adds nothing for an empty title or when no candidate fits.
         ''' </summary>
-        Private Function AddIndexList(ByVal strID As String, ByVal strTitle As String, ByVal rngTarget As Word.Range, ByVal lst As List(Of ItemIndexInfo), ByVal blnHeaderFlg As Boolean, Optional ByVal intNumber As Integer = -1) As ItemIndexInfo
+        Private Function AddIndexList(ByVal strID As String, ByVal strTitle As String, ByVal rngTarget As Word.Range, ByVal lst As List(Of ItemIndexInfo), Optional ByVal blnHeaderFlg As Boolean = False, Optional ByVal intNumber As Integer = -1) As ItemIndexInfo
             Dim iidx As ItemIndexInfo = Nothing
             If strTitle = "" Then Return Nothing
             Dim rng As Word.Range = rngTarget.Duplicate
@@ -449,7 +449,7 @@ Partial Public Class clsPatStoryCW_BL
             If ngw Is Nothing Then
                 Return New List(Of String)
             End If
-            Dim ngWordsList As List(Of NGWords.NG_WORD_PARA) = ngw.NGWordsList.FindAll(Function(x) x.Category = nwt)
+            Dim ngWordsList As List(Of NGWords.NG_WORD_PARA) = ngw.NGWordsList.FindAll(Function(x) If(nwt = NG_WORD_TARGET_TYPE.Specification, x.CheckSpcification, x.CheckClaim))
             For j As Integer = 0 To ngWordsList.Count - 1
                 lst.Add(ngWordsList.Item(j).Word)
             Next

@@ -1,7 +1,7 @@
 Imports PatStoryCW.clsUtil_CW
 Imports PatStoryCW.mRegex_Common_CW
-Imports DRALARAAddin_BL
-Imports DRALARAAddin_BL.ParaInfo
+Imports PatStoryCW.DRALARAAddin_BL
+Imports PatStoryCW.DRALARAAddin_BL.ParaInfo
 Imports System.Text.RegularExpressions
 Imports Microsoft.Office.Interop.Word
 Imports Word = Microsoft.Office.Interop.Word
@@ -510,7 +510,7 @@ Partial Public Class clsPatStoryCW_BL
         ' Duplicates are dropped so that each Replace All runs only once per distinct prefix.
         lstS = lstS.Distinct.ToList
 
-        For Each str In lstS
+        For Each str As String In lstS
             Dim sch As Find = doc.Content.Find
             sch.Forward = True
             ' ^l is a manual line break and ^p a paragraph mark. The bracketed heading therefore

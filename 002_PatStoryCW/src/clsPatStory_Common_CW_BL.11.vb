@@ -21,6 +21,10 @@ Partial Public Class clsPatStory_Common_CW_BL
             Start
             Finish
             Include
+            EXCEPT_TYPE_EQUAL = Equal
+            EXCEPT_TYPE_START = Start
+            EXCEPT_TYPE_FINISH = Finish
+            EXCEPT_TYPE_INCLUDE = Include
         End Enum
 
         ''' <summary>
@@ -46,7 +50,7 @@ Partial Public Class clsPatStory_Common_CW_BL
         ''' <remarks></remarks>
         Private Sub GetAcceptPtn()
             Dim lstWord As List(Of String) = (From r As DataRow In m_dtAccept.Rows
-                Select ("" & r(KEY_WORD))).ToList
+                Select CStr("" & r(KEY_WORD))).ToList
             ' Longest words come first because a regex alternation takes the first branch that
             ' matches, so a shorter word that is a prefix of a longer one would otherwise win.
             ' Distinct then drops repeated words so no branch appears twice.
@@ -77,7 +81,7 @@ Partial Public Class clsPatStory_Common_CW_BL
             ' numeric text.
             Dim lstWord As List(Of String) = (From r As DataRow In m_dtExcept.Rows
                                               Where ConvStrToBln("" & r(KEY_USE)) AndAlso r(KEY_EXCEPT_TYPE) = CStr(EXCEPT_TYPE.Finish)
-                                              Select ("" & r(KEY_WORD))).ToList
+                                              Select CStr("" & r(KEY_WORD))).ToList
             ' Same ordering rule as the accept pattern: longest first so a longer word is not
             ' cut short by a shorter prefix, and duplicates are dropped.
             lstWord = (From str As String In lstWord Order By str.Length Descending).Distinct.ToList
@@ -170,6 +174,29 @@ Partial Public Class clsPatStory_Common_CW_BL
         Public ReadOnly Property ChemSignList() As List(Of WordCountInfo)
             Get
                 Return m_lstClaimChemSign
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' 用語テーブルの語句の列名
+        ''' </summary>
+        Public Const _strName As String = KEY_WORD
+
+        ''' <summary>
+        ''' チェック対象の語句（改行区切り）
+        ''' </summary>
+        Public ReadOnly Property InclusionWordsText() As String
+            Get
+                Return String.Join(vbLf, (From w In m_lstClaimWords Select w.Word).ToArray)
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' チェック対象外の語句（数詞単位・化学記号、改行区切り）
+        ''' </summary>
+        Public ReadOnly Property ExclusionWordsText() As String
+            Get
+                Return String.Join(vbLf, (From w In m_lstClaimNumUnit.Concat(m_lstClaimChemSign) Select w.Word).ToArray)
             End Get
         End Property
 
@@ -663,6 +690,40 @@ Partial Public Class clsPatStory_Common_CW_BL
         Private ReadOnly Property OriginalSign() As String
             Get
                 Return m_strBaseSignNum
+            End Get
+        End Property
+
+        ''' <summary>符号の種類</summary>
+        Public Enum KindNum
+            Number          ' 数字始まり
+            Alpha           ' アルファベット始まり
+            Other           ' 該当なし
+        End Enum
+
+        ''' <summary>項番符号の種類を取得する</summary>
+        Public ReadOnly Property Kind() As KindNum
+            Get
+                Select Case m_ptn
+                    Case NUM_PATTERN.NumFirst
+                        Return KindNum.Number
+                    Case NUM_PATTERN.AlphaNum
+                        Return KindNum.Alpha
+                End Select
+                Return KindNum.Other
+            End Get
+        End Property
+
+        ''' <summary>項番符号にアルファベットを含むか</summary>
+        Public ReadOnly Property ExistAlfa() As Boolean
+            Get
+                Return Regex.IsMatch("" & m_strBaseSignNum, "[A-Za-zＡ-Ｚａ-ｚ]")
+            End Get
+        End Property
+
+        ''' <summary>項番符号の数字部を取得する</summary>
+        Public ReadOnly Property Number() As Integer
+            Get
+                Return m_intNum
             End Get
         End Property
 

@@ -389,6 +389,9 @@ Partial Public Class clsPatStory_Common_CW_BL
             End Set
         End Property
 
+        '符号のある図面のID
+        Public Property ImageID As String = ""
+
         Public Event NameChanged(ByVal sender As Object, e As EventArgs)
         Private m_strName As String
         Public Property Name As String

@@ -105,6 +105,7 @@ Partial Public Class clsPatStory_Common_CW_BL
         Math = 3
         Math2 = 4
         Unknown = 5
+        OtherDoc = 6
     End Enum
 
     Public Interface ISignInfo
@@ -127,6 +128,8 @@ Partial Public Class clsPatStory_Common_CW_BL
         Subject = 0
         Method = 1
         SelectFigure = 2
+        FormuraOrChemicalFormula = 3
+        FigureSelectionFigure = SelectFigure
     End Enum
 
     ''' <summary>
@@ -138,6 +141,10 @@ Partial Public Class clsPatStory_Common_CW_BL
         Chem = 1
         Math = 2
         Math2 = 3
+        Other = Math2
+        Biao = Table    '表
+        Hua = Chem      '化
+        Shu = Math      '数
     End Enum
 
     Public Enum THESAURUS_SEARCH_TYPE As Integer

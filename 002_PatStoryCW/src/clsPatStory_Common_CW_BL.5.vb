@@ -458,7 +458,7 @@ Partial Public Class clsPatStory_Common_CW_BL
     ''' <param name="lstSign">符号情報リスト（処理の結果削除される可能性があります）</param>
     ''' <param name="lstImg">請求項字句検出の対象とする図面ID一覧</param>
     Public Shared Sub CleanSignList(lstSign As List(Of PatentDocSign), lstImg As List(Of PatentDocImage))
-        Dim lstImgID As List(Of String) = (From rowImg As PatentDocImage In lstImg Select rowImg.ImageID).ToList
+        Dim lstImgID As List(Of String) = (From rowImg As PatentDocImage In lstImg Select rowImg.FileID).ToList
         Dim lstWillRemove As List(Of PatentDocSign)
         ' The signs to remove are collected into a separate list first, so lstSign is not changed
         ' while FindAll scans it.

@@ -626,8 +626,6 @@ Partial Public Class clsPatStory_Common_CW_BL
     ''' <remarks></remarks>
     Partial Public Class PatentDocID
 
-        Public Const DOC_TYPE_TOKKYO_WO2_NAME As String = "专利WO"
-
 
 #Region "外国"
 #End Region

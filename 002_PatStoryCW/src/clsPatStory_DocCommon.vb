@@ -45,6 +45,8 @@ Partial Public Class clsPatStory_DocCommon_CW
         AllWord
         WithSignOnly
         WithAboveWordOnly
+        Sign = WithSignOnly
+        WithAbove = WithAboveWordOnly
     End Enum
 
 End Class

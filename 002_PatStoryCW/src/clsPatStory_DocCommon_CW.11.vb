@@ -237,7 +237,7 @@ NEXTPARA:
 
 #Region "メソッド_情報保持"
         Public Function GetDocText(ByVal strDocID As String, Optional ByVal blnDefaultTextIfEmpty As Boolean = False) As String
-            Return DocData.GetDocTextFromBody(Me.GetDocBody(strDocID, blnDefaultTextIfEmpty))
+            Return GetDocTextFromBody(Me.GetDocBody(strDocID, blnDefaultTextIfEmpty))
         End Function
         Public Function GetDocInfo(ByVal strDocID As String) As DocInfo
             If m_dicDocInfo.ContainsKey(strDocID) = True Then

@@ -622,7 +622,7 @@ Partial Public Class clsPatStory_DocCommon_CW
             Dim strBuf As String
             Dim i As Integer
 
-            htDoc = get_DocNameHash(m_blnIsTokkyo)
+            htDoc = DocNameHash(m_blnIsTokkyo)
 
             strBuf = "【文件名】　" & htDoc("CLAIM") & vbLf
             ' Claims are sorted by IDX, and each heading number is the IDX itself. For example,
@@ -654,7 +654,7 @@ Partial Public Class clsPatStory_DocCommon_CW
 
             Dim strTmp As String
 
-            htDoc = get_DocNameHash(m_blnIsTokkyo)
+            htDoc = DocNameHash(m_blnIsTokkyo)
 
             aryRow = m_dtCommonDoc_Work.Select("ID " & clsUtil_CW.ConvSQLChar_WhereEqual("SUMMARY", False), _
                                                "IDX")

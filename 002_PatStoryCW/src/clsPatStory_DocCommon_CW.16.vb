@@ -1,4 +1,5 @@
 Imports PatStoryCW.clsPatStory_Common_CW_BL
+Imports PatStoryCW.clsUtil_CW
 Imports System.Text.RegularExpressions
 Imports System.Web
 Partial Public Class clsPatStory_DocCommon_CW
@@ -616,7 +617,7 @@ Partial Public Class clsPatStory_DocCommon_CW
 
                 ' For JitsuyoOnly documents, the payment-year item must be present.
                 If m_typTokuJitsu = clsPatStory_DocCommon_CW.TOKU_JITSU_TYPE.JitsuyoOnly AndAlso
-                    Not ilsApp.Exists(Function(x As PSItemData) x.ItemID = "PAYMENT_YEAR") Then
+                    Not ilsApp.Exists(Function(x As PSItemData) x.ID = "PAYMENT_YEAR") Then
                     Dim strItemName As String = htDocItem("PAYMENT_YEAR")
                     m_dtc.AddWarn("APPLICATION", "PAYMENT_YEAR", htDocItem("PAYMENT_YEAR"),
                                              clsPatStory_DocCommon_CW.DataCheckWarn.CHECK_TYPE.Format,

@@ -240,7 +240,7 @@ Partial Public Class clsPatStory_DocCommon_CW
 			If blnChkDoc Then		   '書類チェックを行う場合
 
 				m_dtc = New DataCheck(blnTokkyo)
-				hsh = get_ItemNameHash(blnTokkyo)
+				hsh = ItemNameHash(blnTokkyo)
 
 				strSQL = "DOC_ID " & clsUtil_CW.ConvSQLChar_WhereEqual("SPECIFICATION", False) & " AND DATA_ALIGN = " & 1 & _
 						 " AND ID " & clsUtil_CW.ConvSQLChar_WhereEqual("DOC_SPECIFICATION", True) & _

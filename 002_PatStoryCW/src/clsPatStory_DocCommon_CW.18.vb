@@ -646,6 +646,23 @@ Partial Public Class clsPatStory_DocCommon_CW
             Return False
         End Function
 
+        'ブロック種別（符号の説明の項目か）
+        Public ReadOnly Property BlockType As Integer
+            Get
+                Return clsPatStory_DocCommon_CW.GetBlockType(m_strID)
+            End Get
+        End Property
+
+        '項目名が見出し（【】）かどうか
+        Public ReadOnly Property IsTitle As Boolean
+            Get
+                Return Regex.IsMatch("" & m_strItemName, "^\s*" & ITEM_PATTERN & "\s*$")
+            End Get
+        End Property
+
+        '同じ親の中の行の順番
+        Public Property ItemRowSeq As Integer = 0
+
     End Class
 
 #End Region

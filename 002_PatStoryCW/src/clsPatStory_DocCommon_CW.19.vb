@@ -391,6 +391,24 @@ Partial Public Class clsPatStory_DocCommon_CW
             Return strNo = m_strNo
         End Function
 
+        ''' <summary>
+        ''' 番号（表示用）
+        ''' </summary>
+        Public ReadOnly Property Idx() As String
+            Get
+                Return m_strNo
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' 番号の並び順のキー
+        ''' </summary>
+        Public ReadOnly Property Key() As clsPatStory_Common_CW_BL.SignNumSortKey
+            Get
+                Return New clsPatStory_Common_CW_BL.SignNumSortKey(m_strNo)
+            End Get
+        End Property
+
         Public Function IsModified(ByVal docImg As DocDataImage) As Boolean
             If docImg Is Nothing Then
                 Return True
@@ -466,10 +484,33 @@ Partial Public Class clsPatStory_DocCommon_CW
         ''' TypeWord differs. The first TypeWord wins.
         ''' </summary>
         Public Sub AddOriginalText(ByVal sot As SampledOriginalText)
+            m_intCount += 1
             If m_lstOriginalText.Exists(Function(x) x.Text = sot.Text) = False Then
                 m_lstOriginalText.Add(sot)
             End If
         End Sub
+
+        Private m_intCount As Integer = 0
+        ''' <summary>
+        ''' 出現回数
+        ''' </summary>
+        Public ReadOnly Property Count() As Integer
+            Get
+                Return m_intCount
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' 単語の種類（符号付きか上位語か）
+        ''' </summary>
+        Public ReadOnly Property Type() As WORD_TYPE
+            Get
+                If m_strSign <> "" Then
+                    Return WORD_TYPE.WithSignOnly
+                End If
+                Return WORD_TYPE.WithAboveWordOnly
+            End Get
+        End Property
 
     End Class
 
@@ -792,6 +833,50 @@ Partial Public Class clsPatStory_DocCommon_CW
             m_strSign = strSign
             m_strExplanation = strExplanation
         End Sub
+
+        ''' <summary>
+        ''' 符号（エラー行は空）
+        ''' </summary>
+        Public ReadOnly Property SignNum() As String
+            Get
+                If m_blnErr Then Return ""
+                Return m_strSign
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' 符号の名称（エラー行は空）
+        ''' </summary>
+        Public ReadOnly Property SignName() As String
+            Get
+                If m_blnErr Then Return ""
+                Return m_strExplanation
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' 符号の英字の前置部分（"S10"の"S"）
+        ''' </summary>
+        Public ReadOnly Property SignType() As String
+            Get
+                Return System.Text.RegularExpressions.Regex.Match("" & SignNum, "^[A-Za-zＡ-Ｚａ-ｚ]*").Value
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' 符号の並び順のキー
+        ''' </summary>
+        Public ReadOnly Property NumSortKey() As clsPatStory_Common_CW_BL.SignNumSortKey
+            Get
+                Return New clsPatStory_Common_CW_BL.SignNumSortKey(SignNum)
+            End Get
+        End Property
+
+        Public ReadOnly Property SortKey() As clsPatStory_Common_CW_BL.SignNumSortKey
+            Get
+                Return NumSortKey
+            End Get
+        End Property
     End Class
 
     ''' <summary>

@@ -63,12 +63,22 @@ Partial Public Class clsPatStory_DocCommon_CW
         Public Enum CHECK_TYPE
             Format
             Others
+            _01共通
+            _02禁則語
+            记号種類
+            NO_ITEM
+            Warn
+            NoData
         End Enum
         'Doc：ワード出願書類,Html：明細書(html)のみに関するチェック,Both：両方に関するチェック
         Public Enum MEDIUM_TYPE
             Doc
             Html
             Both
+            _02入力位置
+            下書き
+            Low
+            MEDIUM_BOTH = Both
         End Enum
         'NoData：データなし
         'NotSupported：書誌情報が取得できない
@@ -81,6 +91,15 @@ Partial Public Class clsPatStory_DocCommon_CW
             IsTokkyo
             IsPCT
             Others
+            _00小
+            _04中
+            Hollow
+            NotMatch
+            IllegalNotice
+            Inappropriate
+            NotInNewClaim
+            DEFAULT_VALUE
+            連用禁止
         End Enum
 
         Private m_strDocID As String
@@ -220,6 +239,15 @@ Partial Public Class clsPatStory_DocCommon_CW
         Public ReadOnly Property IsTokkyo_PCT() As Boolean
             Get
                 Return Me.m_blnIsTokkyo_PCT
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' 　データなし・書誌情報が取得できないエラーかどうか
+        ''' </summary>
+        Public ReadOnly Property Err() As Boolean
+            Get
+                Return Me.m_wot = WARN_TYPE.NoData OrElse Me.m_wot = WARN_TYPE.NotSupported
             End Get
         End Property
 

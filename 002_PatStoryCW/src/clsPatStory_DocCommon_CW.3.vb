@@ -100,7 +100,7 @@ Partial Public Class clsPatStory_DocCommon_CW
         strTextDo = ""
         ' Accepted words from the table and from lstAcceptWord are merged, deduplicated, escaped
         ' and joined longest first.
-        lstW = (From r As DataRow In objCWInfo.Item(True).Rows Select "" & r("WORD")).ToList
+        lstW = (From r As DataRow In objCWInfo.Item(True).Rows Select CStr("" & r("WORD"))).ToList
         If lstAcceptWord IsNot Nothing Then lstW.AddRange(lstAcceptWord)
         lstW = (From w In lstW Order By CInt(Len(w)) Descending).Distinct.ToList
         For Each str In lstW
@@ -253,7 +253,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                                 If strWord2.Length > 0 Then
                                     ' Entries are keyed by word and sign together, so one word
                                     ' with two signs yields two entries.
-                                    Dim objF As SampledWord = lstSampledWord.Find(Function(w) w.Word = strFindWord AndAlso w.Signs = strFindSign)
+                                    Dim objF As SampledWord = lstSampledWord.Find(Function(w) w.Word = strFindWord AndAlso w.Sign = strFindSign)
                                     If objF Is Nothing Then
                                         objF = New SampledWord(strFindWord, strFindSign)
                                         lstSampledWord.Add(objF)
@@ -671,7 +671,7 @@ PASS1:
                 Dim pair As KeyValuePair(Of String, String) = lstPrefx(c)
                 strPrefWord = pair.Key
                 strPrefSign = pair.Value
-                Dim wrd As SampledWord = lstSampledWord.Find(Function(w) w.Word = strPrefWord AndAlso w.Signs = strPrefSign)
+                Dim wrd As SampledWord = lstSampledWord.Find(Function(w) w.Word = strPrefWord AndAlso w.Sign = strPrefSign)
                 If wrd Is Nothing Then
                     wrd = New SampledWord(strPrefWord, strPrefSign)
                     lstSampledWord.Add(wrd)

@@ -7,7 +7,7 @@ Imports Microsoft.Office.Interop.Word
 Partial Public Class clsPatStory_DocCommon_CW
 
     ''' <summary>
-    ''' Builds one regex alternation from the banned words. Whitespace may appear between the
+    ''' Builds one regex alternation from the rows' KEYWORD texts. Whitespace may appear between the
     ''' characters of a word, and full- or half-width colons may follow it. For example, "AB" and
     ''' "C" give "A\s*B[：:]*|C[：:]*". The words are not escaped, so any regex metacharacters in them
     ''' act as regex syntax.
@@ -20,7 +20,7 @@ Partial Public Class clsPatStory_DocCommon_CW
         '禁則ワードを "|"でつなげる.
         strPattern = ""
         ' Words are joined in row order.
-        strKeyWords = (From dr As DataRow In adr Select NZ(dr("WARN_WORD_JPN"))).ToArray()
+        strKeyWords = (From dr As DataRow In adr Select NZ(dr("KEYWORD"))).ToArray()
         strPattern = Join(strKeyWords, "|")
 
         Dim strCurChar As String = ""

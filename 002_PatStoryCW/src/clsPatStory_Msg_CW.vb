@@ -19,6 +19,26 @@ Public Class clsPatStory_Msg_CW
         ''' Warning icon with OK/Cancel, Cancel as default.
         ''' </summary>
         WQUERY
+        '以下は同じ種類の別名
+        OK = INF
+        Info = INF
+        Information = INF
+        MsgInfo = INF
+        I_INFO = INF
+        MSG = INF
+        NONE = INF
+        Q = QUERY
+        MsgQuestion = QUERY
+        QES_OC = QUERY
+        Q_YESNO = QUERY
+        Abort = WAR
+        MT_UserErr = WAR
+        W_ERR = WAR
+        entr = WAR
+        check = WAR
+        Asterisk = WAR
+        MsgExclamation = WAR
+        ERR_MUST = ERR
     End Enum
     ''' <summary>
     ''' Public Const strings are copied into each referencing assembly at compile time, so changing

@@ -675,6 +675,20 @@ Public Class clsUtil_CW
         Return strRet
     End Function
 
+    ''' <summary>
+    ''' 全角・半角の違いを無視して比較する
+    ''' </summary>
+    Public Shared Function CompareIgnoreWidth(ByVal strText1 As String, ByVal strText2 As String) As Boolean
+        Return ConvNarrowCharMix("" & strText1) = ConvNarrowCharMix("" & strText2)
+    End Function
+
+    ''' <summary>
+    ''' 全角・半角の違いを無視して正規表現パターンと全体一致するか
+    ''' </summary>
+    Public Shared Function CompareIgnoreWidth_RegExp(ByVal strText As String, ByVal strPattern As String) As Boolean
+        Return Regex.IsMatch(ConvNarrowCharMix("" & strText), "^(?:" & strPattern & ")$")
+    End Function
+
     Public Shared Function ConvNarrowChar(ByVal strText As String) As String
         Dim f As String
         Dim d As String

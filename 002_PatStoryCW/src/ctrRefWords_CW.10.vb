@@ -78,7 +78,7 @@ Partial Public Class ctrRefWords_CW
 
             ' The filter list is checked by sign and name together, and is updated even when the
             ' term was already in the grid.
-            Dim findIndex As Integer = m_lstALLName_Filter.FindIndex(Function(pair As SignPair) pair.Sign = CheckSign AndAlso pair.Name = CheckName)
+            Dim findIndex As Integer = m_lstALLName_Filter.FindIndex(Function(pair As SignPair) pair.m_strSign = CheckSign AndAlso pair.m_strName = CheckName)
             If findIndex = -1 Then
                 m_lstALLName_Filter.Add(New SignPair(CheckSign, CheckName, False))
             End If
@@ -295,7 +295,7 @@ Partial Public Class ctrRefWords_CW
 
                         ' Here the filter list is checked by name only, unlike the sign and name
                         ' check in subAddListShow.
-                        Dim findIndex As Integer = m_lstALLName_Filter.FindIndex(Function(pair As SignPair) pair.Name = strTmpWord)
+                        Dim findIndex As Integer = m_lstALLName_Filter.FindIndex(Function(pair As SignPair) pair.m_strName = strTmpWord)
                         If findIndex = -1 Then
                             m_lstALLName_Filter.Add(New SignPair("", strTmpWord, True))
                         End If

@@ -369,7 +369,7 @@ Partial Public Class ctrRefWords_CW
         ' interop document does not expose in this form.
         Dim oDoc As Word.Document = m_oWin.Document
         m_doc = Globals.Factory.GetVstoObject(oDoc)
-        AddHandler m_doc.Shutdown, AddressOf ua
+        AddHandler m_doc.Shutdown, AddressOf doc_Shutdown
         AddHandler m_doc.SelectionChange, AddressOf doc_SelectionChange
         AddHandler rbnCW.SampleWordConfigChanged, AddressOf rbnCW_SampleWordConfigChanged
 
@@ -527,7 +527,7 @@ Partial Public Class ctrRefWords_CW
             End If
             ' FindIndex returns only the first pair matching both sign and name, so one delete
             ' removes one copy of a duplicated pair from the filter source.
-            Dim blnFirstLineNo As Integer = m_lstALLName_Filter.FindIndex(Function(oPair) oPair.Sign = strSign AndAlso oPair.Name = strName)
+            Dim blnFirstLineNo As Integer = m_lstALLName_Filter.FindIndex(Function(oPair) oPair.m_strSign = strSign AndAlso oPair.m_strName = strName)
             If blnFirstLineNo <> -1 Then
                 m_lstALLName_Filter.RemoveAt(blnFirstLineNo)
             End If

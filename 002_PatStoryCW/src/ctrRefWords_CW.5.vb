@@ -150,7 +150,7 @@ Partial Public Class ctrRefWords_CW
                 If oDocRange.ClaimDocData IsNot Nothing Then
                     Dim lstClaimWordItems As List(Of clsPatStory_DocCommon_CW.SampledWord) = GetWordsFromDocText(oDocRange.ClaimDocData.Text, oClaimWords, clsPatStory_DocCommon_CW.WORD_TYPE.WithAboveWordOnly, False, m_oWin, m_rbn, Nothing, Nothing)
                     Dim lstClaimWords2 As List(Of String) = (From currWord As clsPatStory_DocCommon_CW.SampledWord In lstClaimWordItems
-                                                             Where currWord.WordInfo.WordType = WORD_TYPE.Sign
+                                                             Where currWord.Type = WORD_TYPE.Sign
                                                              Select currWord.Word).ToList
 
                     ' Only claim words typed as signs are added.

@@ -231,7 +231,7 @@ Partial Public Class ctrRefWords_CW
         Dim clsSignNameInfo As clsPatStoryCW_BL.SignNameInfo = Nothing
         ' The original text is the name followed by the sign exactly as written in the document.
         Dim sbOriginal As String = strName & strOriginalSignText
-        clsSignNameInfo = lstSignNameInfo.Find(Function(info) info.m_strSign = strSign AndAlso info.m_strName = strName)
+        clsSignNameInfo = lstSignNameInfo.Find(Function(info) info.Sign = strSign AndAlso info.Name = strName)
         ' The sign and name together identify an entry. A repeat only adds its original text and
         ' document ID.
         If clsSignNameInfo Is Nothing Then

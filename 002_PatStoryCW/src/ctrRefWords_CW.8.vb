@@ -261,7 +261,7 @@ Partial Public Class ctrRefWords_CW
                         End If
 
                         'フィルター用
-                        Dim intFilter As Integer = m_lstALLName_Filter.FindIndex(Function(pair) pair.Sign = strFoundSign AndAlso pair.Word = strFoundWord)
+                        Dim intFilter As Integer = m_lstALLName_Filter.FindIndex(Function(pair) pair.m_strSign = strFoundSign AndAlso pair.m_strName = strFoundWord)
                         If intFilter = -1 Then
                             m_lstALLName_Filter.Add(New SignPair(strFoundSign, strFoundWord, False))
                         End If

@@ -279,8 +279,8 @@ Partial Public Class ctrRefWords_CW
             ' Names are sorted longest first so the regex alternation tries longer phrases before
             ' their prefixes. For example, "ab" and "abc" give "(abc|ab)", and "abcd" then matches
             ' "abc" rather than "ab".
-            Dim lstPartMatchstr = m_lstSignPairXml.OrderByDescending(Function(val) val.LENGTH).Select(Function(val) val.m_strName).ToList()
-            For Each str In lstPartMatchstr
+            Dim lstPartMatchstr = m_lstSignPairXml.OrderByDescending(Function(val) val.m_strName.Length).Select(Function(val) val.m_strName).ToList()
+            For Each str As String In lstPartMatchstr
                 If 0 < strPattern.Length Then
                     strPattern += "|"
                 End If
@@ -349,7 +349,7 @@ Partial Public Class ctrRefWords_CW
                     End If
                 End If
             Next
-            For Each str In lstPartMatchstr
+            For Each str As String In lstPartMatchstr
                 If Not lstName.Contains(str) Then
                     lstName.Add(str)
                     ' Phrases no row matched become new unsigned rows, and they are also recorded

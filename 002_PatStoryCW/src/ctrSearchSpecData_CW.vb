@@ -511,7 +511,7 @@ Partial Public Class ctrSearchSpecData_CW
             clsPatStory_Msg_CW.ShowMsg(clsPatStory_Msg_CW.MSG_TYPE.WAR, "确认", "数据不存在")
             Exit Sub
         End If
-        Dim strImgBasePath = clsPatStoryCW_DB.GetSpecImgBasePath(m_strDBPath)
+        Dim strImgBasePath = clsPatStory_DBCommon_CW.GetSpecImgBasePath(m_strDBPath)
 
         ' The image folder path comes from the database path of the last search. The message
         ' asks the user to keep it beside the DB file.
@@ -1091,7 +1091,7 @@ Partial Public Class ctrSearchSpecData_CW
             For Each r In From x As DataRow In dtSpecImage.Rows Order By x("HEADER_ID"), New clsPatStory_Common_CW_BL.SignNumSortKey("" & x("IMG_NO"))
                 Dim strImageNameInDoc = "" & r("IMG_FILE_NAME")
                 Dim intHeaderID As Integer = r("HEADER_ID")
-                Dim strImgPath = clsPatStoryCW_DB.GetSpecImgPath(clsPatStoryCW_DB.GetSpecImgBasePath(m_strDBPath), intHeaderID, strImageNameInDoc, False)
+                Dim strImgPath = clsPatStory_DBCommon_CW.GetSpecImgPath(clsPatStory_DBCommon_CW.GetSpecImgBasePath(m_strDBPath), intHeaderID, strImageNameInDoc, False)
 
                 Dim lstImgInfo As List(Of KeyValuePair(Of String, String))
                 If m_dicDocFigInfo.ContainsKey(intHeaderID) = True Then

@@ -4,11 +4,11 @@ Imports Microsoft.Office.Interop.Word
 Imports Microsoft.Office.Core
 Imports Microsoft.Office.Tools
 Imports Microsoft.Office.Tools.Word
-Imports clsPatStoryCW_BL
+Imports PatStoryCW.clsPatStoryCW_BL
 
-Imports AddInDB_BL_CW
-Imports clsPatStory_Common_CW_BL
-Imports clsPatStoryCW_DB
+Imports PatStoryCW.AddInDB_BL_CW
+Imports PatStoryCW.clsPatStory_Common_CW_BL
+Imports PatStoryCW.clsPatStoryCW_DB
 
 Partial Public Class ctrSearchTerm_CW
     Inherits System.Windows.Forms.UserControl
@@ -18,6 +18,9 @@ Partial Public Class ctrSearchTerm_CW
     'CBOのKEY
 
     '設定欄に表示するためにグリッドから設定した内容を選択する変数
+
+    '作業ウィンドウ
+    Private m_cp As Microsoft.Office.Tools.CustomTaskPane = Nothing
 
     'Wordの操作に使用する変数
     '文章内の図形や枠を操作するためのクラス

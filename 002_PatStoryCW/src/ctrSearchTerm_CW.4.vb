@@ -1,6 +1,7 @@
 Imports System.Text
 
-Imports AddInDB_BL_CW
+Imports PatStoryCW.AddInDB_BL_CW
+Imports PatStoryCW.clsUtil_CW
 Imports Word = Microsoft.Office.Interop.Word
 
 Partial Public Class ctrSearchTerm_CW
@@ -11,14 +12,6 @@ Partial Public Class ctrSearchTerm_CW
         Example
         Term
     End Enum
-    Private Structure GRID_DATA
-        Sub New(intCol As Integer, intRow As Integer, strText As String)
-            Column = intCol : Row = intRow : Text = strText
-        End Sub
-        Public Column As Integer
-        Public Row As Integer
-        Public Text As String
-    End Structure
 
     Private Delegate Sub SelectedCells(cels As IEnumerable(Of DataGridViewCell))
 

@@ -263,7 +263,7 @@ Partial Public Class dlgCheckClaim_CW
                     Dim cki As clsPatStory_Common_CW_BL.ClaimWords = m_clmCheck.ClaimWordsList.Find(Function(cw) cw.ClaimNo = crmNo)
 
                     Dim words As List(Of String)
-                    words = cki.WordsList.Select(Function(cwi) cwi.Words).ToList
+                    words = cki.WordsList.Select(Function(cwi) cwi.Word).ToList
 
                     '　依存請求項のファミリーのKeywords
 

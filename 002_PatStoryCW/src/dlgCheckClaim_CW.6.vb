@@ -235,7 +235,7 @@ Partial Public Class dlgCheckClaim_CW
             For intI As Integer = lst.Count - 1 To 0 Step -1
                 Dim clmNo As Integer = lst(intI)
                 If intI = lst.Count - 1 Then
-                    If m_clmCheck.ClaimDependInfoList.Exists(Function(x) x.FirstClaimNo = clmNo) Then
+                    If m_clmCheck.ClaimDependInfoList.Exists(Function(x) x.ClaimNo = clmNo) Then
                         lstRt.Insert(0, clmNo)
                     Else
                         Exit For
@@ -274,7 +274,7 @@ Partial Public Class dlgCheckClaim_CW
         ' With no valid chain, or a Nothing list, the smallest FirstClaimNo becomes the start.
         If lstRt.Count = 0 AndAlso m_clmCheck.ClaimDependInfoList.Count > 0 Then
             lstRt.Add((From clmInfo As clsPatStory2BL_CW.ClaimDependInfo In m_clmCheck.ClaimDependInfoList Order By
-                      clmInfo.FirstClaimNo).Select(Function(x) x.FirstClaimNo).First)
+                      clmInfo.ClaimNo).Select(Function(x) x.ClaimNo).First)
         End If
 
         If lstRt.Count > 0 Then

@@ -543,7 +543,7 @@ Public Class dlgSelectInsNameBySign_CW
             Dim lstUnit As New List(Of String)({"%", "％", "℃", _
                                                 "小时", "分钟", "秒", "年", "月", "日", _
                                                 "页", "度"})
-            Dim lstUnit2 As List(Of String) = (From r As DataRow In infClaimWords.dtUnit.Rows Select "" & r("WORD")).ToList
+            Dim lstUnit2 As List(Of String) = (From r As DataRow In infClaimWords.dtUnit.Rows Select CStr("" & r("WORD"))).ToList
 
             lstUnit.AddRange(lstUnit2)
             ' Regex alternation takes the first alternative that matches, so longer units must

@@ -1,4 +1,4 @@
-Imports clsPatStory_Common_CW_BL
+Imports PatStoryCW.clsPatStory_Common_CW_BL
 Imports PatStoryCW.modPatStoryCW
 Imports System.IO
 

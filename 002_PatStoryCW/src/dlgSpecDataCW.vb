@@ -1,6 +1,6 @@
 Imports System.Text
 Imports System.Text.RegularExpressions
-Imports AddInDB_BL_CW
+Imports PatStoryCW.AddInDB_BL_CW
 Imports PatStoryCW.clsPatStoryCW_DB
 Imports PatStoryCW.clsUtil_CW
 Imports PatStoryCW.clsPatStory_Msg_CW

@@ -98,7 +98,7 @@ Partial Public Class rbnCW
 
         clsAILink.AI_InstallCheck()
         ShowWarningWinFireWallMsg()
-        If m_AI_InsFile Is "" Then
+        If m_AI_InsFile = "" Then
         Else
             clsAILink.Service_start(Me.Parent, False)
         End If
@@ -338,9 +338,6 @@ Partial Public Class rbnCW
         SelectWordDoc(oWin)
     End Sub
 
-
-
-    Public Property ThemeSetting As EditThemeSetting
 
     ''' <summary>
     ''' This is the default property, so ribbon(oWin) returns the replacement words for that window.

@@ -214,7 +214,7 @@ Partial Public Class rbnCW
             HeaderClearFormatting(wordWin)
             docRange = New clsPatStoryCW_BL.DocRange(wordWin, False)
             If docRange.ClaimNoRangeList Is Nothing Then Return
-            firstItem = (From itemInfo In docRange.ClaimNoRangeList Order By itemInfo.Start).FirstOrDefault
+            firstItem = (From itemInfo In docRange.ClaimNoRangeList Order By itemInfo.ItemRange.Start).FirstOrDefault
             If firstItem Is Nothing Then Return
             ' The selection is captured before any edit, because selecting the summary range
             ' further down replaces the user's selection.

@@ -1,6 +1,11 @@
 Imports Microsoft.Office.Interop.Word
 Imports Word = Microsoft.Office.Interop.Word
 Imports System.Text.RegularExpressions
+Imports PatStoryCW.clsPatStory2BL_CW
+Imports PatStoryCW.clsPatStoryCW_BL
+Imports PatStoryCW.clsPatStory_DocCommon_CW
+Imports PatStoryCW.clsPatStory_Msg_CW
+Imports PatStoryCW.clsUtil_CW
 
 Partial Public Class rbnCW
     Inherits Microsoft.Office.Tools.Ribbon.RibbonBase
@@ -143,7 +148,7 @@ Partial Public Class rbnCW
                 ' Takes the categories in claim-number order and keeps only the first occurrence
                 ' of each. Empty categories are dropped, so the joined text follows claim order.
                 Dim lstFC0 = From item In oClaimCheck.ClaimDependInfoList
-                                 Order By item.Number
+                                 Order By item.ClaimNo
                                  Select New With {.FC0 = item.Category}
                 Dim FC As String
                 For Each iz In lstFC0
@@ -329,7 +334,7 @@ Partial Public Class rbnCW
         Dim strFieldDef As String = ""
         Dim lstFieldCategory As New List(Of String)
         Dim lstFC0 = From item In oClaimCheck.ClaimDependInfoList
-                         Order By item.Number
+                         Order By item.ClaimNo
                          Select New With {.FC0 = item.Category}
         Dim FC As String
         For Each iz In lstFC0
@@ -387,7 +392,7 @@ Partial Public Class rbnCW
             Dim bIsComponent As Boolean = False
 
             Dim oDep As ClaimDependInfo = (From item In oClaimCheck.ClaimDependInfoList
-                                          Where item.Number = iNo).FirstOrDefault
+                                          Where item.ClaimNo = iNo).FirstOrDefault
 
             If Not oDep Is Nothing Then
 

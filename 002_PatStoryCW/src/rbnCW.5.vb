@@ -291,7 +291,7 @@ Partial Public Class rbnCW
 
         Dim lstIRI As IOrderedEnumerable(Of ItemRangeInfo)
         ' Claims are processed by claim number, not by their position in the document.
-        lstIRI = docRngInfo.ClaimNoRangeList.OrderBy(Function(o) o.intClaimNo)
+        lstIRI = docRngInfo.ClaimNoRangeList.OrderBy(Function(o) o.Number)
         Dim lstRng As List(Of Range) = New List(Of Range)
         For Each IRI As ItemRangeInfo In lstIRI
             Dim rng As Range = IRI.TextRange
@@ -429,7 +429,7 @@ Partial Public Class rbnCW
         Dim rngClaimEnd As Range = Nothing
 
         Dim lstIRI As IOrderedEnumerable(Of ItemRangeInfo)
-        lstIRI = docRngInfo.ClaimNoRangeList.OrderBy(Function(o) o.intClaimNo)
+        lstIRI = docRngInfo.ClaimNoRangeList.OrderBy(Function(o) o.Number)
         Dim lstRng As List(Of Range) = New List(Of Range)
         For Each IRI As ItemRangeInfo In lstIRI
             Dim rng As Range = IRI.TextRange

@@ -343,9 +343,9 @@ Partial Public Class rbnCW
                 objCurClaimRange = lstClms.Find(Function(x As clsPatStoryCW_BL.ClaimNoRange) As Boolean
                                                     ' A claim with an empty title line is matched on its
                                                     ' text range instead.
-                                                    Dim blnIsStartRange As Boolean = x.TitleLine.Text.Length > 0
+                                                    Dim blnIsStartRange As Boolean = x.TitleRange.Text.Length > 0
                                                     If blnIsStartRange Then
-                                                        Return x.TitleLine.ContainsRangePos(intStartCaret)
+                                                        Return x.TitleRange.ContainsRangePos(intStartCaret)
                                                     Else
                                                         Return x.TextRange.ContainsRangePos(intStartCaret)
                                                     End If
@@ -665,7 +665,7 @@ Partial Public Class rbnCW
         '下一个权利要求
         Dim ClmCurRange As clsPatStoryCW_BL.ItemRangeInfo = patClsDocRge.ClaimNoRangeList _
                                             .Where(Function(x) x.ID = "CLAIM_SIGN") _
-                                            .OrderBy(Function(x) x.End) _
+                                            .OrderBy(Function(x) x.ItemRange.End) _
                                             .Last
         If ClmCurRange Is Nothing Then
             Exit Sub

@@ -7,15 +7,18 @@ Partial Public Class rbnCW
 
     Partial Public Class SignNameInfo2
         ''' <summary>
+        ''' （実際の）符号名情報一覧。他のメンバーから参照される可能性がある。
+        ''' （实际的）附图标记名称信息一览。该项目可能会被其他成员所访问。
         ''' Key is the sign string and Value the name, in the order subSignNameAdd2 stores them.
         ''' subNameReflect looks for the name followed directly by the sign string.
         ''' </summary>
-        Public m_lstSignNameInfo As List(Of KeyValuePair(Of String, String))
+        ''' <remarks></remarks>
+        Public m_lstSignNameInfo As New List(Of KeyValuePair(Of String, String))
         ''' <summary>
         ''' Key is a name as found and Value its replacement. An empty Value means no replacement is
         ''' set.
         ''' </summary>
-        Public m_lstReplaceWord As List(Of KeyValuePair(Of String, String))
+        Public m_lstReplaceWord As New List(Of KeyValuePair(Of String, String))
 
         ''' <summary>
         ''' Returns the replacement pairs whose name and replacement overlap, one containing the

@@ -75,11 +75,11 @@ Partial Public Class rbnCW
     Public Property ThemeSetting As EditThemeSetting
 
     ''' <summary>
+    ''' One SignNameInfo2 per Word window. StartR adds the entry before creating a reference-sign
+    ''' pane, and refreshes an existing pane only when its window has an entry.
     ''' Keyed by window, so two windows on the same document keep separate sign-name state.
     ''' </summary>
     Public m_dicDocBySignName As Dictionary(Of Word.Window, SignNameInfo2) = New Dictionary(Of Word.Window, SignNameInfo2)
-
-    Private Const MSG_REMOVE_SUPB_FORMAT As String = "在现行的例句读取功能中，对象文档内的上标、下标文字等格式信息未被反映在取入目标DB中。请知晓。"
 
     ''' <summary>
     ''' Per-window flags, each looked up by a string key.
@@ -90,4 +90,22 @@ Partial Public Class rbnCW
     ''' Stays Nothing until assigned, so readers must check it first.
     ''' </summary>
     Private m_sk As ShortCutKeyInfo = Nothing
+
+    ''' <summary>
+    ''' 現在の項目（GetFormSign が最初に並べる）。設定されない間は空の項目で、並べ替えは起きない。
+    ''' </summary>
+    Friend m_pr As New clsPatStory_DocCommon_CW.PSItemData("", "", "", "")
+
+    ''' <summary>
+    ''' ダイアログ・メッセージの親ウィンドウ（アクティブな Word ウィンドウ）。ウィンドウがない場合は Nothing。
+    ''' </summary>
+    Friend Shadows ReadOnly Property Parent As System.Windows.Forms.IWin32Window
+        Get
+            Try
+                Return New clsPatStoryCW_BL.WordWindow(WordHanleUtility.GetHandleByWordWindow(Globals.ThisAddIn_CW.Application.ActiveWindow))
+            Catch ex As Exception
+                Return Nothing
+            End Try
+        End Get
+    End Property
 End Class

@@ -38,6 +38,7 @@ Partial Public Class WBEditor_CW
         Try
             InitBrowser(wbMain)
             InitBrowser(wbWork)
+            If m_blnNeedLoadBody Then timLoad.Start()
             Dim objForm As Form = ParentForm
             If objForm IsNot Nothing Then
                 If Not objForm.Visible Then

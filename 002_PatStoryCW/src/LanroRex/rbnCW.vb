@@ -2,40 +2,21 @@ Imports PatStoryCW
 Imports Microsoft.Office.Tools.Ribbon
 Imports Word = Microsoft.Office.Interop.Word
 
-Imports LanroRex.clsLanroRex_BL
-Imports LanroRex.clsQuateVex_DocCommon_CW
-Imports LanroRex.clsQuateVex2BL_CW
-Imports LanroRex.clsQuateVex_Common_CW_BL
-Imports LanroRex.clsLanroRex_DB
+Imports PatStoryCW.clsPatStoryCW_BL
+Imports PatStoryCW.clsPatStory_DocCommon_CW
+Imports PatStoryCW.clsPatStory2BL_CW
+Imports PatStoryCW.clsPatStory_Common_CW_BL
+Imports PatStoryCW.clsPatStoryCW_DB
 
-Namespace Global.LanroRex
 Partial Public Class rbnCW
     Inherits Microsoft.Office.Tools.Ribbon.RibbonBase
 
-    ''' <summary>
-    ''' One SignNameInfo2 per Word window. StartR adds the entry before creating a reference-sign
-    ''' pane, and refreshes an existing pane only when its window has an entry.
-    ''' </summary>
-    Public m_dicDocBySignName As Dictionary(Of Word.Window, SignNameInfo2)
     ''' <summary>
     ''' Shown before example import and specification search, because superscript and subscript
     ''' formatting is not carried into the target database.
     ''' </summary>
     Private Const MSG_REMOVE_SUPB_FORMAT As String = _
         "在现行的例句读取功能中，对象文档内的上标、下标文字等格式信息未被反映在取入目标DB中。请知晓。"
-
-    Friend WithEvents tabAppCW As Microsoft.Office.Tools.Ribbon.RibbonTab
-    Friend WithEvents grpSpec As Microsoft.Office.Tools.Ribbon.RibbonGroup
-    Friend WithEvents ddnEditTheme As Microsoft.Office.Tools.Ribbon.RibbonDropDown
-    Friend WithEvents grpClaim As Microsoft.Office.Tools.Ribbon.RibbonGroup
-    Friend WithEvents grpSupport As Microsoft.Office.Tools.Ribbon.RibbonGroup
-    Friend WithEvents cmdSetUpDB As Microsoft.Office.Tools.Ribbon.RibbonButton
-    Friend WithEvents cmdImportSpecData As Microsoft.Office.Tools.Ribbon.RibbonButton
-    Friend WithEvents grpOther As Microsoft.Office.Tools.Ribbon.RibbonGroup
-    Friend WithEvents grpCheck As Microsoft.Office.Tools.Ribbon.RibbonGroup
-    Friend WithEvents tabCheckCW As Microsoft.Office.Tools.Ribbon.RibbonTab
-    Friend WithEvents grpALL_Chk As Microsoft.Office.Tools.Ribbon.RibbonGroup
-    Friend WithEvents cmdAboveChk As Microsoft.Office.Tools.Ribbon.RibbonButton
 
     ''' <summary>
     ''' 处理开始
@@ -112,7 +93,7 @@ Partial Public Class rbnCW
                     Case 1
                         strPreMsg = "在关键词管理表中没有提取出语句。" & vbCrLf
                     Case 2
-                        clsQuateVex_Msg_CW.ShowMsg(clsQuateVex_Msg_CW.MSG_TYPE.WAR, "确认", _
+                        clsPatStory_Msg_CW.ShowMsg(clsPatStory_Msg_CW.MSG_TYPE.WAR, "确认", _
                             "在关键词管理表中没有提取出语句。" & vbCrLf & "请将" & _
                             Chr(33127) & "有附图标记" & Chr(33128) & _
                             "功能关闭，或者通过关键词管理表的" & _
@@ -137,7 +118,7 @@ Partial Public Class rbnCW
             ' case.
             If rngOrg Is Nothing OrElse sel.Start = sel.End Then
                 '範囲が選択されていない（文章全体が対象）
-                Select Case clsQuateVex_Msg_CW.ShowMsg(clsQuateVex_Msg_CW.MSG_TYPE.QUERY_YNC, "确认", _
+                Select Case clsPatStory_Msg_CW.ShowMsg(clsPatStory_Msg_CW.MSG_TYPE.QUERY_YNC, "确认", _
                         strPreMsg & "要从整个文章中再次提取附图标记名称并加入列表中吗？" & vbCrLf & _
                         "   是 ：将当前的附图标记名称加入列表" & vbCrLf & _
                         "   否 ：更新为提取出的全部附图标记名称。" & vbCrLf & _
@@ -152,7 +133,7 @@ Partial Public Class rbnCW
             Else
                 '選択範囲が対象
                 rngTarget = rngOrg.Duplicate
-                Select Case clsQuateVex_Msg_CW.ShowMsg(clsQuateVex_Msg_CW.MSG_TYPE.QUERY_YNC, "确认", _
+                Select Case clsPatStory_Msg_CW.ShowMsg(clsPatStory_Msg_CW.MSG_TYPE.QUERY_YNC, "确认", _
                         strPreMsg & "要将所选范围内的附图标记名称加入到当前列表中吗？" & vbCrLf & _
                         "   是 ：将当前的附图标记名称加入列表。" & vbCrLf & _
                         "   否 ：更新为所选范围的附图标记名称。" & vbCrLf & _
@@ -218,7 +199,7 @@ Partial Public Class rbnCW
             ' 処理実行
             SearchSpecData()
         Catch ex As Exception
-            clsQuateVex_Msg_CW.ShowErr(Me.Parent, "rbnCW.cmdSearchSpecData_Click", ex)
+            clsPatStory_Msg_CW.ShowErr(Me.Parent, "rbnCW.cmdSearchSpecData_Click", ex)
         End Try
     End Sub
 
@@ -227,7 +208,7 @@ Partial Public Class rbnCW
             ' 処理実行
             SearchTermEtc()
         Catch ex As Exception
-            clsQuateVex_Msg_CW.ShowErr(Me.Parent, "rbnCW.cmdSearchTermEtc_Click", ex)
+            clsPatStory_Msg_CW.ShowErr(Me.Parent, "rbnCW.cmdSearchTermEtc_Click", ex)
         End Try
     End Sub
 
@@ -236,7 +217,7 @@ Partial Public Class rbnCW
             ' 処理実行
             SetUpDB()
         Catch ex As Exception
-            clsQuateVex_Msg_CW.ShowErr(Me.Parent, "rbnCW.cmdSetUpDB_Click", ex)
+            clsPatStory_Msg_CW.ShowErr(Me.Parent, "rbnCW.cmdSetUpDB_Click", ex)
         End Try
     End Sub
 
@@ -252,12 +233,12 @@ Partial Public Class rbnCW
             Return
         End If
 
-        ' clsLanroRex_DB.SetUpDB takes a WordWindow built from the window handle, not the
+        ' clsPatStoryCW_DB.SetUpDB takes a WordWindow built from the window handle, not the
         ' Word.Window itself.
         Dim oWin As New WordWindow(WordHanleUtility.GetHandleByWordWindow(win))
 
 
-        clsLanroRex_DB.SetUpDB(oWin)
+        clsPatStoryCW_DB.SetUpDB(oWin)
 
     End Sub
 
@@ -266,13 +247,13 @@ Partial Public Class rbnCW
             ' 処理実行
             ImportSpecData()
         Catch ex As Exception
-            clsQuateVex_Msg_CW.ShowErr(Me.Parent, "rbnCW.cmdImportSpecData_Click", ex)
+            clsPatStory_Msg_CW.ShowErr(Me.Parent, "rbnCW.cmdImportSpecData_Click", ex)
         End Try
     End Sub
 
     ''' <summary>
     ''' Header formatting is cleared and the formatting-loss warning shown before
-    ''' clsLanroRex_DB.ImportSpecData runs.
+    ''' clsPatStoryCW_DB.ImportSpecData runs.
     ''' </summary>
     Private Sub ImportSpecData()
 
@@ -288,7 +269,7 @@ Partial Public Class rbnCW
 
         ShowWarningRemoveSupbFormat(win)        'add 20151205
 
-        clsLanroRex_DB.ImportSpecData(win)
+        clsPatStoryCW_DB.ImportSpecData(win)
 
     End Sub
 
@@ -304,7 +285,7 @@ Partial Public Class rbnCW
 
         ' The message can be rejected by the user under this key.
         ShowRejectableMsg(oWin2, _
-            "REJECT_IMPORT_DOC_TEXT_WARN", clsQuateVex_Msg_CW.MSG_TYPE.WAR, "确认", _
+            "REJECT_IMPORT_DOC_TEXT_WARN", clsPatStory_Msg_CW.MSG_TYPE.WAR, "确认", _
             MSG_REMOVE_SUPB_FORMAT)
 
     End Sub
@@ -508,10 +489,10 @@ Partial Public Class rbnCW
     Private Function ExistUnavailableFields(ByVal oDoc As Word.Document) As Boolean
 
         ' Returns True to make the caller stop. The warning is shown here, so callers only return.
-        Dim blnExist As Boolean = clsLanroRex_BL.ExistUnavailableFields(oDoc)
+        Dim blnExist As Boolean = clsPatStoryCW_BL.ExistUnavailableFields(oDoc)
 
         If (blnExist) Then
-            clsQuateVex_Msg_CW.ShowMsg(clsQuateVex_Msg_CW.MSG_TYPE.WAR, _
+            clsPatStory_Msg_CW.ShowMsg(clsPatStory_Msg_CW.MSG_TYPE.WAR, _
                 "中断", "包含有在插件侧无法识别的字段信息。")
         End If
 
@@ -522,10 +503,10 @@ Partial Public Class rbnCW
     Private Function ExistFields(ByVal rng As Word.Range) As Boolean
 
         ' Same contract as ExistUnavailableFields, but limited to the given range.
-        Dim blnExist As Boolean = clsLanroRex_BL.ExistFields(rng)
+        Dim blnExist As Boolean = clsPatStoryCW_BL.ExistFields(rng)
 
         If (blnExist) Then
-            clsQuateVex_Msg_CW.ShowMsg(clsQuateVex_Msg_CW.MSG_TYPE.WAR, _
+            clsPatStory_Msg_CW.ShowMsg(clsPatStory_Msg_CW.MSG_TYPE.WAR, _
                 "中断", "对象范围内包含不能在插件侧处理的字段信息。")
         End If
 
@@ -538,7 +519,7 @@ Partial Public Class rbnCW
             ' 処理実行
             EditDocInfoSetUp()
         Catch ex As Exception
-            clsQuateVex_Msg_CW.ShowErr(Me.Parent, "rbnCW.cmdEditDocInfoSetUp_Click", ex)
+            clsPatStory_Msg_CW.ShowErr(Me.Parent, "rbnCW.cmdEditDocInfoSetUp_Click", ex)
         End Try
     End Sub
 
@@ -571,7 +552,7 @@ Partial Public Class rbnCW
                 clsUtil_CW.SaveAppUserPara(m_htParaUser)
             End If
         Catch ex As Exception
-            clsQuateVex_Msg_CW.ShowErr(Me.Parent, "rbnCW.ddnEditTheme_SelectionChanged", ex)
+            clsPatStory_Msg_CW.ShowErr(Me.Parent, "rbnCW.ddnEditTheme_SelectionChanged", ex)
         End Try
     End Sub
 
@@ -620,7 +601,7 @@ Partial Public Class rbnCW
             ' 処理実行
             RefDocToSign(lst)
         Catch ex As Exception
-            clsQuateVex_Msg_CW.ShowErr(Me.Parent, "rbnCW.subRefDocToSign", ex)
+            clsPatStory_Msg_CW.ShowErr(Me.Parent, "rbnCW.subRefDocToSign", ex)
         End Try
     End Sub
 
@@ -629,7 +610,7 @@ Partial Public Class rbnCW
             ' 処理実行
             System.Diagnostics.Process.Start("http://help.example/typec_all.html")
         Catch ex As Exception
-            clsQuateVex_Msg_CW.ShowErr(Me.Parent, "rbnCW.cmdHelp_Click", ex)
+            clsPatStory_Msg_CW.ShowErr(Me.Parent, "rbnCW.cmdHelp_Click", ex)
         End Try
     End Sub
 
@@ -638,7 +619,7 @@ Partial Public Class rbnCW
             ' 処理実行
             System.Diagnostics.Process.Start("http://help.example/typec_pro.html")
         Catch ex As Exception
-            clsQuateVex_Msg_CW.ShowErr(Me.Parent, "rbnCW.cmdHelp2_Click", ex)
+            clsPatStory_Msg_CW.ShowErr(Me.Parent, "rbnCW.cmdHelp2_Click", ex)
         End Try
     End Sub
 
@@ -678,7 +659,7 @@ Partial Public Class rbnCW
 
         ' File.Exists is False for an empty path, so the warning appears only when m_AI_InsFile
         ' names an existing file.
-        If m_AI_InsFile Is "" = False AndAlso _
+        If m_AI_InsFile <> "" AndAlso _
                 System.IO.File.Exists(m_AI_InsFile) Then
 
             Const MSG3 = _
@@ -686,7 +667,7 @@ Partial Public Class rbnCW
                 "请参照""QUATEVEX系列（AI引擎注意事项）.pdf""进行设置。"
 
             ShowRejectableMsg(Me.Parent, _
-                "AI_WIN_FIREWALL", clsQuateVex_Msg_CW.MSG_TYPE.WAR, "确认", _
+                "AI_WIN_FIREWALL", clsPatStory_Msg_CW.MSG_TYPE.WAR, "确认", _
                 MSG3)
 
         End If
@@ -740,19 +721,9 @@ Partial Public Class rbnCW
 #Region "クラス"
     '''<summary>符号に関連する情報をまとめたクラス（用于汇总符号关联信息的类）</summary>
     Partial Public Class SignNameInfo2
-        ''' <summary>
-        ''' （実際の）符号名情報一覧。他のメンバーから参照される可能性がある。
-        ''' （实际的）附图标记名称信息一览。该项目可能会被其他成员所访问。
-        ''' </summary>
-        ''' <remarks></remarks>
-        Public m_lstSignNameInfo As New List(Of KeyValuePair(Of String, String))
-
-        Public m_lstReplaceWord As New List(Of KeyValuePair(Of String, String))
-
         Public m_lstDelUpText As New List(Of String)
 
     End Class
 #End Region
 
 End Class
-End Namespace

@@ -1,0 +1,32 @@
+Imports System.Runtime.CompilerServices
+Imports Word = Microsoft.Office.Interop.Word
+
+''' <summary>
+''' Word ウィンドウのハンドル・アクティブ化・Range 位置判定
+''' </summary>
+Public Module WordHanleUtility
+
+    ''' <summary>
+    ''' Word ウィンドウのハンドル（ダイアログ・メッセージのオーナー用）
+    ''' </summary>
+    Public Function GetHandleByWordWindow(win As Word.Window) As IntPtr
+        Return New IntPtr(win.Hwnd)
+    End Function
+
+    ''' <summary>
+    ''' 作業ウィンドウ・ダイアログの操作後、文書ウィンドウに入力を戻す
+    ''' </summary>
+    Public Sub ActiveWordWindow(win As Word.Window)
+        win.Activate()
+        win.SetFocus()
+    End Sub
+
+    ''' <summary>
+    ''' 位置が Range の範囲内（Start～End、両端を含む）か
+    ''' </summary>
+    <Extension()>
+    Public Function ContainsRangePos(rng As Word.Range, intPos As Integer) As Boolean
+        Return rng.Start <= intPos AndAlso intPos <= rng.End
+    End Function
+
+End Module

@@ -1,0 +1,209 @@
+Imports System.IO.Compression
+Imports System.Data
+Imports AddInDBMng_CW
+Imports REQ = AddInDBMng_CW.AddInDB_BL_CW.REQ_TYPE
+Imports SQLT = AddInDBMng_CW.AddInDB_BL_CW.TransactSQLInfo.TRANSACT_SQL_TYPE
+
+''' <summary>D0–D11: AddInDBMng_CW.exe serves one request file through Main and writes its result file.</summary>
+Public Class AddInDBTests
+
+    Private ReadOnly m_strHome As String = NewTempDir()
+    Private ReadOnly m_strDB As String
+
+    ' A database made from the template, registered for the series in the HOME's registry.
+    Public Sub New()
+        m_strDB = Path.Combine(m_strHome, "ExampleDB.dbf")
+        File.Copy(Path.Combine(OutDir, "PatStory.tmp"), m_strDB)
+        RegisterDB(m_strDB)
+    End Sub
+
+    Private Sub RegisterDB(strDB As String)
+        Dim strKey = Path.Combine(m_strHome, ".mono", "registry", "CurrentUser", "software", "tornetix", "patstorycw")
+        Directory.CreateDirectory(strKey)
+        File.WriteAllText(Path.Combine(strKey, "values.xml"), "<values><value name=""TermDB"" type=""string"">" & Security.SecurityElement.Escape(strDB) & "</value></values>")
+    End Sub
+
+    Private Function NewPara(typ As REQ, ParamArray kv() As String) As AddInDB_BL_CW.ParaInfo
+        Dim pi As New AddInDB_BL_CW.ParaInfo With {.Series = "PatStoryCW", .Type = typ, .ResultPath = Path.Combine(m_strHome, "result.xml")}
+        For i = 0 To kv.Length - 1 Step 2
+            pi.AddPara(kv(i), kv(i + 1))
+        Next
+        Return pi
+    End Function
+
+    ' Runs the program with the request; returns the result (Nothing when no result file was written).
+    Private Function Run(pi As AddInDB_BL_CW.ParaInfo, Optional intExpect As Integer = 0) As AddInDB_BL_CW.DBResult
+        Dim strReq = Path.Combine(m_strHome, "request.xml")
+        If File.Exists(pi.ResultPath) Then File.Delete(pi.ResultPath)
+        pi.SaveXml(strReq)
+        Dim strOut As String = ""
+        Dim ret = RunMono(Path.Combine(OutDir, "AddInDBMng_CW.exe"), m_strHome, strOut, strReq)
+        Assert.True(ret = intExpect, "exit " & ret & ": " & strOut)
+        Return If(File.Exists(pi.ResultPath), New AddInDB_BL_CW.DBResult(pi.ResultPath), Nothing)
+    End Function
+
+    Private Function Exec(ParamArray sqls() As String) As AddInDB_BL_CW.DBResult
+        Dim pi = NewPara(REQ.ExecuteSQL)
+        For Each s In sqls
+            pi.AddExecuteSQL(s, SQLT.Execute)
+        Next
+        Return Run(pi)
+    End Function
+
+    Private Function SelectRows(strSQL As String) As DataTable
+        Return Run(NewPara(REQ.SelectSQL, "SQL", strSQL)).GetTable("DATA")
+    End Function
+
+    <Fact>
+    Public Sub D0_AvailableDB_OpensTheRegisteredDatabase()
+        Dim res = Run(NewPara(REQ.AvailableDB))
+        Assert.True(res.Available)
+        Assert.Equal(m_strDB, res.DBPath)
+    End Sub
+
+    ' A missing file is not a usable database (the check dlgTermDBInfo_CW makes before it accepts a path).
+    <Fact>
+    Public Sub MissingDatabase_IsNotAvailable()
+        Assert.False(clsPatStory_DBCommon_CW.IsAvailableTermDataBase(Path.Combine(m_strHome, "none.dbf"), Nothing, True))
+    End Sub
+
+    <Fact>
+    Public Sub D2_SelectSQL_JetLikeEscapeAndTextCompare()
+        Exec("INSERT INTO T_TERM (USER_DIV,TERM_WORD,DELETE_FLG) VALUES ('1','A_1%','0')",
+             "INSERT INTO T_TERM (USER_DIV,TERM_WORD,DELETE_FLG) VALUES ('1','AB1x','0')")
+        Dim dt = SelectRows("SELECT TERM_WORD FROM T_TERM WHERE TERM_WORD LIKE '%" & clsUtil_CW.ConvSQLAddEscape_MDB("_1%") & "%' OR TERM_WORD = ""ab1x"" ORDER BY ID")
+        Assert.Equal({"A_1%", "AB1x"}, dt.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub D2_SelectSQL_OverLimit_ReturnsMessageWithoutData()
+        Dim pi = NewPara(REQ.ExecuteSQL)
+        pi.AddExecuteSQL("INSERT INTO T_THESAURUS (TH_GROUP, TH_WORD) VALUES (1, 'w')", SQLT.Execute)
+        For i = 1 To 10
+            pi.AddExecuteSQL("INSERT INTO T_THESAURUS (TH_GROUP, TH_WORD) SELECT TH_GROUP, TH_WORD FROM T_THESAURUS", SQLT.Execute)
+        Next
+        Run(pi)
+        Dim res = Run(NewPara(REQ.SelectSQL, "SQL", "SELECT * FROM T_THESAURUS", "CHECK_LIMIT", "1"))
+        Assert.False(res.Available)
+        Assert.Contains("1000", res.Message)
+        Assert.Null(res.GetTable("DATA"))
+        Assert.Equal(1024, Run(NewPara(REQ.SelectSQL, "SQL", "SELECT * FROM T_THESAURUS")).GetTable("DATA").Rows.Count)
+    End Sub
+
+    ' The upsert sequence the add-in sends: update, count, update if found, insert if not.
+    <Fact>
+    Public Sub D3_ExecuteSQL_ConditionalUpsert()
+        For Each strMean In {"first", "second"}
+            Dim pi = NewPara(REQ.ExecuteSQL)
+            pi.AddExecuteSQL("UPDATE T_TERM SET DELETE_FLG = '0' WHERE 1=0", SQLT.Execute)
+            pi.AddExecuteSQL("SELECT COUNT(*) AS CNT FROM T_TERM WHERE TERM_WORD = 'w'", SQLT.NoData)
+            pi.AddExecuteSQL("UPDATE T_TERM SET TERM_MEAN = '" & strMean & "' WHERE TERM_WORD = 'w'", SQLT.ExecCondNot)
+            pi.AddExecuteSQL("INSERT INTO T_TERM (USER_DIV,TERM_WORD,TERM_MEAN,DELETE_FLG) VALUES ('1','w','" & strMean & "','0')", SQLT.ExecCond)
+            Assert.True(Run(pi).Available)
+        Next
+        Dim dt = SelectRows("SELECT TERM_MEAN FROM T_TERM")
+        Assert.Equal("second", CStr(dt.Rows.Cast(Of DataRow).Single()(0)))
+    End Sub
+
+    <Fact>
+    Public Sub D3_ExecuteSQL_BadStatement_RollsBackAll()
+        Dim pi = NewPara(REQ.ExecuteSQL)
+        pi.AddExecuteSQL("INSERT INTO T_TERM (USER_DIV,TERM_WORD,DELETE_FLG) VALUES ('1','kept?','0')", SQLT.Execute)
+        pi.AddExecuteSQL("INSERT INTO NO_SUCH_TABLE VALUES (1)", SQLT.Execute)
+        Assert.Null(Run(pi, 1))
+        Assert.Equal(0, SelectRows("SELECT * FROM T_TERM").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub D4_GetSpecData_KeywordAndApplicantFilters()
+        Exec("INSERT INTO T_SPEC_HEADER (HEADER_ID,SRC_FILE,DOC_NO,PATENT_NAME) VALUES (1,'a.docx','CN1','泵')",
+             "INSERT INTO T_SPEC_HEADER (HEADER_ID,SRC_FILE,DOC_NO,PATENT_NAME) VALUES (2,'b.docx','CN2','阀')",
+             "INSERT INTO T_SPEC (HEADER_ID,ITEM_ID,PARAGRAPH_NO,SENTENCE_NO,EX_SENTENCE) VALUES (1,'CLAIM',1,1,'一种泵，包括叶轮。')",
+             "INSERT INTO T_SPEC (HEADER_ID,ITEM_ID,PARAGRAPH_NO,SENTENCE_NO,EX_SENTENCE) VALUES (2,'CLAIM',1,1,'一种阀，包括叶轮。')",
+             "INSERT INTO T_SPEC_IMAGE (HEADER_ID,IMG_TYPE,DOC_ID,IMG_NO,IMG_FILE_NAME) VALUES (2,0,0,'1','0_0_1.png')",
+             "INSERT INTO M_APPLICANT (APPLICANT_ID,APPLICANT_NAME) VALUES (7,'东方公司')",
+             "INSERT INTO T_APPLICANT (HEADER_ID,APPLICANT_ID) VALUES (2,7)")
+        Dim pi = NewPara(REQ.GetSpecData, "ALL_ITEM_SQL", "'CLAIM'", "TARGET_ITEM_ID", "",
+                         "SEARCH_APP_DATE_FROM", "", "SEARCH_APP_DATE_TO", "", "SEARCH_FILE_TIME_STAMP_FROM", "", "SEARCH_FILE_TIME_STAMP_TO", "")
+        Dim dtPara As New DataTable
+        dtPara.Columns.Add("PARA_ITEM") : dtPara.Columns.Add("PARA_TEXT") : dtPara.Columns.Add("AND_OR_TYPE")
+        dtPara.Rows.Add("SEARCH_KEYWORDS", "叶轮", "AND")
+        dtPara.Rows.Add("SEARCH_APPLICANT", "东方", "AND")
+        pi.AddTable(dtPara, "SEARCH_PARA")
+        Dim res = Run(pi)
+        Assert.True(res.Available)
+        Assert.Equal("CN2", CStr(res.GetTable("SPEC_DATA").Rows.Cast(Of DataRow).Single()("DOC_NO")))
+        Assert.Equal("0_0_1.png", CStr(res.GetTable("SPEC_IMAGE").Rows(0)("IMG_FILE_NAME")))
+    End Sub
+
+    ' A workbook with one sheet "词" (header row + two rows), written as a minimal .xlsx.
+    Private Function MakeWorkbook() As String
+        Dim strFile = Path.Combine(m_strHome, "terms.xlsx")
+        Dim parts As New Dictionary(Of String, String) From {
+            {"[Content_Types].xml", "<Types xmlns=""http://schemas.openxmlformats.org/package/2006/content-types""><Default Extension=""rels"" ContentType=""application/vnd.openxmlformats-package.relationships+xml""/><Default Extension=""xml"" ContentType=""application/xml""/><Override PartName=""/xl/workbook.xml"" ContentType=""application/vnd.openxmlformats-officedocument.spreadsheetml.sheet.main+xml""/><Override PartName=""/xl/worksheets/sheet1.xml"" ContentType=""application/vnd.openxmlformats-officedocument.spreadsheetml.worksheet+xml""/></Types>"},
+            {"_rels/.rels", "<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/officeDocument"" Target=""xl/workbook.xml""/></Relationships>"},
+            {"xl/workbook.xml", "<workbook xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main"" xmlns:r=""http://schemas.openxmlformats.org/officeDocument/2006/relationships""><sheets><sheet name=""词"" sheetId=""1"" r:id=""rId1""/></sheets></workbook>"},
+            {"xl/_rels/workbook.xml.rels", "<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/worksheet"" Target=""worksheets/sheet1.xml""/></Relationships>"},
+            {"xl/worksheets/sheet1.xml", "<worksheet xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main""><sheetData>" &
+                "<row r=""1""><c r=""A1"" t=""inlineStr""><is><t>用语</t></is></c><c r=""B1"" t=""inlineStr""><is><t>解释</t></is></c></row>" &
+                "<row r=""2""><c r=""A2"" t=""inlineStr""><is><t>叶轮</t></is></c><c r=""B2""><v>12</v></c></row>" &
+                "<row r=""3""><c r=""A3"" t=""inlineStr""><is><t>泵</t></is></c></row></sheetData></worksheet>"}}
+        Using zip = ZipFile.Open(strFile, ZipArchiveMode.Create)
+            For Each kv In parts
+                Using w As New StreamWriter(zip.CreateEntry(kv.Key).Open())
+                    w.Write(kv.Value)
+                End Using
+            Next
+        End Using
+        Return strFile
+    End Function
+
+    <Fact>
+    Public Sub D6_D7_ExcelSchemaAndSelect()
+        Dim strXls = MakeWorkbook()
+        Dim dtSchema = Run(NewPara(REQ.ExcelSchema, "EXCEL_FILE", strXls)).GetTable("DATA")
+        Assert.Equal("词$", CStr(dtSchema.Select("TABLE_TYPE = 'TABLE'").Single()("TABLE_NAME")))
+        Dim dt = Run(NewPara(REQ.SelectSQL_Excel, "EXCEL_FILE", strXls, "SQL", "SELECT [用语] AS [TERM_WORD],[解释] AS [TERM_MEAN] FROM [词$]")).GetTable("DATA")
+        Assert.Equal(2, dt.Rows.Count)
+        Assert.Equal("12", dt.Rows(0)("TERM_MEAN"))
+        Assert.Equal("", dt.Rows(1)("TERM_MEAN"))
+    End Sub
+
+    ' NexC ranks the claim-1 sentences by the words they share; NexD scans the chosen item.
+    <Fact>
+    Public Sub D8_D9_NexClaimAndDisplay()
+        Exec("INSERT INTO T_SPEC_HEADER (HEADER_ID,SRC_FILE,DOC_NO,PATENT_NAME) VALUES (1,'a.docx','CN1','泵')",
+             "INSERT INTO T_SPEC (HEADER_ID,ITEM_ID,PARAGRAPH_NO,SENTENCE_NO,EX_SENTENCE) VALUES (1,'CLAIM',1,1,'一种泵，包括叶轮和壳体。')",
+             "INSERT INTO T_SPEC (HEADER_ID,ITEM_ID,PARAGRAPH_NO,SENTENCE_NO,EX_SENTENCE) VALUES (1,'EMBODIMENT',1,1,'叶轮安装在壳体内。')")
+        Dim res = Run(NewPara(REQ.SelectSQL_NexC, "NEX_KEYWORDS1", "泵,叶轮 壳体", "NEX_ACCEPTLIST", ""))
+        Assert.True(res.GetTable("DATA").Rows.Count = 1, res.Message)
+        Assert.Equal(1, CInt(res.GetTable("DATA").Rows(0)("HEADER_ID")))
+        res = Run(NewPara(REQ.SelectSQL_NexD, "TARGET_ITEM_ID", "EMBODIMENT", "NEX_KEYWORDS1", "泵,叶轮 壳体", "NEX_KEYWORDS2", "", "NEX_ACCEPTLIST", ""))
+        Assert.True(res.Available)
+        Assert.Equal("類似 1 件検索中 該当なし", res.Message)
+        res = Run(NewPara(REQ.SelectSQL_NexD, "TARGET_ITEM_ID", "NONE", "NEX_KEYWORDS1", "泵,叶轮 壳体", "NEX_KEYWORDS2", "", "NEX_ACCEPTLIST", ""))
+        Assert.Equal("対象項目データなし", res.Message)
+    End Sub
+
+    <Fact>
+    Public Sub D10_MakeDBClone_CopiesIntoUserFolder()
+        Directory.CreateDirectory(Path.Combine(m_strHome, "TorneTix", "PatStoryCW"))
+        Dim res = Run(NewPara(REQ.MakeDBClone))
+        Assert.True(res.Available)
+        Assert.Equal(File.ReadAllBytes(m_strDB), File.ReadAllBytes(res.DBPath))
+        Assert.EndsWith("NEXCloneDB.dbf", res.DBPath)
+    End Sub
+
+    ' _Set links words into groups, _Get writes the thesaurus file, _Del unlinks two words.
+    <Fact>
+    Public Sub D11_Thesaurus_SetGetDel()
+        Dim res = Run(NewPara(REQ.ThesaurusAction, "NEX_THS_MODE", "2", "NEX_KEYWORDS1", "叶轮 转子,壳体 外壳", "NEX_KEYWORDS2", ""))
+        Assert.Equal("OK", res.Message)
+        Run(NewPara(REQ.ThesaurusAction, "NEX_THS_MODE", "4", "NEX_KEYWORDS1", "壳体 外壳", "NEX_KEYWORDS2", ""))
+        Assert.Equal("OK", Run(NewPara(REQ.ThesaurusAction, "NEX_THS_MODE", "0", "NEX_KEYWORDS1", "", "NEX_KEYWORDS2", "")).Message)
+        Dim strXml = File.ReadAllText(Path.Combine(m_strHome, "TorneTix", "PatStoryCW", "NEXThesaurus.xml"))
+        Assert.Contains("转子", strXml)
+        Assert.DoesNotContain("外壳", strXml)
+    End Sub
+
+End Class
