@@ -182,7 +182,7 @@ Public Class clsAILink
 
             strExeFullName = m_AI_InsFile
 
-            If strExeFullName IsNot "" AndAlso IO.File.Exists(strExeFullName) Then
+            If strExeFullName <> "" AndAlso IO.File.Exists(strExeFullName) Then
                 ' Process.Start returns at once. Service_wait only checks that a process exists,
                 ' not that the engine answers requests yet.
                 Process.Start(strExeFullName)
@@ -325,7 +325,7 @@ Public Class clsAILink
         Dim strExceptMsg As String
 
         strExceptMsg = "请指定可读写的文件夹作为AI引擎安装位置的文件夹。" & vbCrLf &
-                "在系统文件夹（ " & Chr(&H8167) & "C:\Program Files2" & Chr(&H8168) & "、 " & Chr(&H8167) & "C:\Program Files（x86）" & Chr(&H8168) & "）中安装时，无法正常运行。"
+                "在系统文件夹（ " & ChrW(&H201C) & "C:\Program Files2" & ChrW(&H201D) & "、 " & ChrW(&H201C) & "C:\Program Files（x86）" & ChrW(&H201D) & "）中安装时，无法正常运行。"
 
         m_AI_Err = 0
 
@@ -361,11 +361,11 @@ Public Class clsAILink
             strProgramFiles = System.Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles)
             strProgramFilesX86 = System.Environment.GetFolderPath(Environment.SpecialFolder.ProgramFilesX86)
 
-            If m_AI_InsFile.IndexOf(strProgramFiles) > -1 Then
+            If strProgramFiles <> "" AndAlso m_AI_InsFile.IndexOf(strProgramFiles) > -1 Then
                 clsPatStory_Msg_CW.ShowMsg(clsPatStory_Msg_CW.MSG_TYPE.ERR, "中断", strExceptMsg)
                 m_AI_InsFile = ""
                 Exit Sub
-            ElseIf m_AI_InsFile.IndexOf(strProgramFilesX86) > -1 Then
+            ElseIf strProgramFilesX86 <> "" AndAlso m_AI_InsFile.IndexOf(strProgramFilesX86) > -1 Then
                 clsPatStory_Msg_CW.ShowMsg(clsPatStory_Msg_CW.MSG_TYPE.ERR, "中断", strExceptMsg)
                 m_AI_InsFile = ""
                 Exit Sub
@@ -460,7 +460,7 @@ Public Class clsAILink
         Dim ex As Exception
         Dim i As Integer
 
-        If m_AI_InsFile IsNot "" Then
+        If m_AI_InsFile <> "" Then
             If System.IO.File.Exists(m_AI_InsFile) Then
 
                 blnWrite = False

@@ -181,7 +181,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                 Dim strFigure As String = ""
                 Dim strTableEtc As String = ""
 
-                ary = modPatStoryCW.m_dtFormName.Select("IS_TOKKYO " &
+                ary = m_dtFormName.Select("IS_TOKKYO " &
                                                         clsUtil_CW.ConvSQLChar_WhereEqual(clsUtil_CW.ConvBlnToStr(m_blnIsTokkyo), False))
 
                 Dim strID As String
@@ -601,7 +601,7 @@ Partial Public Class clsPatStory_DocCommon_CW
 
             ' Takes the first FIRSTLINE keyword whose ID is not in lstExceptionID. When none
             ' matches, FirstOrDefault gives Nothing and the result is an empty string.
-            strKeyword = (From drKeywordBuf As DataRow In modPatStoryCW.m_dtDocKeyword.Rows
+            strKeyword = (From drKeywordBuf As DataRow In m_dtDocKeyword.Rows
                           Where "" & drKeywordBuf.Item("KEYWORD_TYPE") = KEYTYPE_FIRSTLINE AndAlso
                                 (lstExceptionID Is Nothing OrElse CBool(lstExceptionID.Contains("" & drKeywordBuf.Item("ID"))) = False)
                           Select CStr("" & drKeywordBuf.Item("KEYWORD"))).FirstOrDefault

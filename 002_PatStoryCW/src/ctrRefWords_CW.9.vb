@@ -136,7 +136,7 @@ Partial Public Class ctrRefWords_CW
         If IO.File.Exists(strFile) Then
             Dim msg = clsPatStory_Msg_CW.MSG_TYPE.QUERY_YN
             Dim ret = clsPatStory_Msg_CW.ShowMsg(msg, "确认", "存在相同的文件，要覆盖保存吗？" + vbCrLf +
-                                        "如果想追加保存，请选择" + Chr(&H8167) + "否" + Chr(&H8168) + "。")
+                                        "如果想追加保存，请选择" + ChrW(&H201C) + "否" + ChrW(&H201D) + "。")
 
             Select Case ret
                 Case Windows.Forms.DialogResult.Yes

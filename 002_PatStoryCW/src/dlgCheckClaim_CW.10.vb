@@ -259,7 +259,8 @@ Partial Public Class dlgCheckClaim_CW
         ''' <param name="strWord"></param>
         ''' <param name="intCnt"></param>
         ''' <remarks></remarks>
-        Public Sub New(ByVal strWord As String, ByVal intCnt As Integer)
+        Public Sub New(ByVal strWord As String, ByVal intCnt As Integer, Optional ByVal intType As Integer = 0)
+            m_intType = intType
             m_strWord = strWord
             ' Prefixing "" turns a Nothing word into an empty string before the regex runs. Only a
             ' leading 第 is stripped, followed by Arabic digits of any length or one Chinese
@@ -303,6 +304,16 @@ Partial Public Class dlgCheckClaim_CW
                 Return m_intCnt
             End Get
         End Property
+
+        ''' <summary>
+        ''' 詞語的種類
+        ''' </summary>
+        Public ReadOnly Property Type() As Integer
+            Get
+                Return m_intType
+            End Get
+        End Property
+        Private m_intType As Integer
 
     End Class
 #End Region ' WordGridData
@@ -666,9 +677,21 @@ Partial Public Class dlgCheckClaim_CW
         ''' <remarks></remarks>
         Public Sub New(ByVal intX As Integer, _
                        ByVal intY As Integer, _
-                       ByVal intVal As Integer)
+                       ByVal intVal As Integer, _
+                       Optional ByVal blnIsMatch As Boolean = False)
             SetInit(New Point(intX, intY), intVal)
+            m_blnIsMatch = blnIsMatch
         End Sub
+
+        ''' <summary>
+        ''' 該位置的兩個字相同
+        ''' </summary>
+        Public ReadOnly Property IsMatch() As Boolean
+            Get
+                Return m_blnIsMatch
+            End Get
+        End Property
+        Private m_blnIsMatch As Boolean
 
         Public Sub New(ByVal pos As Point, ByVal intVal As Integer)
             SetInit(pos, intVal)

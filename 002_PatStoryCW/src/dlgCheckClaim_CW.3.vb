@@ -85,7 +85,7 @@ Partial Public Class dlgCheckClaim_CW
 
                     m_clmCheck = New clsPatStory2BL_CW.ClaimCheck(m_drg.SpecificationDocData, m_drg.ClaimDocData, True, _
                                                                   ctrPM.PartialMatchPara, chkAllAboveWord.Checked, _
-                                                                  m_lstCheckWordFormID.ToArray, True, m_oWin, m_rbn, m_drgReview.SpecificationDocData)
+                                                                  m_lstCheckWordFormID.ToArray, True, m_oWin, m_rbn)
 
                     ' The claim tree is rebuilt only when the ClaimCheck object was just
                     ' recreated.
@@ -180,7 +180,7 @@ Partial Public Class dlgCheckClaim_CW
 
             Dim doc As Word.Document = m_oWin.Document
             m_doc = Globals.Factory.GetVstoObject(doc)
-            AddHandler m_doc.Shutdown, AddressOf ThisDocument_Shutdown
+            AddHandler m_doc.Shutdown, AddressOf doc_Shutdown
 
 
             ' The labels are set here so they reflect m_blnNoClaimData on both the success and the
@@ -605,6 +605,10 @@ Partial Public Class dlgCheckClaim_CW
 
     Private Sub cmdPrintTree_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdPrintTree.Click
         Try
+            Using dlg As New PrintDialog
+                dlg.Document = pdcTree
+                If dlg.ShowDialog(Me) = DialogResult.OK Then pdcTree.Print()
+            End Using
         Catch ex As Exception
             clsPatStory_Msg_CW.ShowErr(Me, "dlgCheckClaim.cmdPrintTree_Click", ex)
         End Try

@@ -311,15 +311,15 @@ Partial Public Class dlgCheckClaim_CW
             ' dropped.
             lstWgd = (From wgd In lstWgd
                       Where wgd.Word <> ""
-                      Order By wgd.CNT
+                      Order By wgd.WordCount
                       Group By Key = wgd.Word
-                          Into CNT = Sum(wgd.CNT)
+                          Into CNT = Sum(wgd.WordCount)
                       Select New WordGridData(Key, CNT, 0)).ToList()
 
             ' Only words that appear more than once across all sections are checked for variants.
             Dim lstAll As List(Of WordGridData) = (From wgd In lstWgd
-                                                   Where wgd.CNT > 1
-                                                   Order By wgd.CNT).ToList()
+                                                   Where wgd.WordCount > 1
+                                                   Order By wgd.WordCount).ToList()
             Call SetFluctuationList(lstAll)
 
             SetdgvFluctuation()
@@ -350,7 +350,7 @@ Partial Public Class dlgCheckClaim_CW
         lstAll.AddRange(m_lstRefName)
 
         lstAll.AddRange((From wgd In lstWgd
-                                Where wgd.CNT > 1 AndAlso wgd.Type <> 2
+                                Where wgd.WordCount > 1 AndAlso wgd.Type <> 2
                                 Select wgd.Word))
 
         For nInRefName As Integer = 0 To m_lstRefName.Count - 1
@@ -477,11 +477,11 @@ Partial Public Class dlgCheckClaim_CW
 
         For nIx As Integer = 1 To len1
             For nOne As Integer = 1 To len2
-                lstLcsMat.Add(New LCSMatrix(nIx, nOne, matrix(nIx, nOne)))
+                lstLcsMat.Add(New LCSMatrix(nIx, nOne, matrix(nIx, nOne), sc1(nIx - 1) = sc2(nOne - 1)))
             Next
         Next
 
-        Dim posOne As New LCSPos(Nothing)
+        Dim posOne As New LCSPos()
         ' 取得LCS字符串
 
         Dim lstNeartPos As List(Of LCSPos) = (From ParentPos In GetNearestMatrix(lstLcsMat, 0, posOne)

@@ -214,7 +214,7 @@ Partial Public Class dlgCheckClaim_CW
                          Where similarwordinfo.Word.Length >= intMinWordLen _
                                 AndAlso SimilarWordInfo.SimilarWordList.Count > 0 _
                                 AndAlso Regex.IsMatch(SimilarWordInfo.Word, strChrExceptSymbol) _
-                         Order By SimilarWordInfo.SortKey).ToList
+                         Order By New FluctuationWordSortKey(SimilarWordInfo.Word, cboSort_Fluctuation.SelectedValue)).ToList
 
         For ii As Integer = 0 To lstTmpSimWord.Count - 1
 
@@ -229,11 +229,11 @@ Partial Public Class dlgCheckClaim_CW
             ' Variants must differ from RefWord, differ from it only by symbols, and occur more
             ' than once. Shorter variants come first.
             lstSimilarWord = (From smw As SimilarWord In wordinfo.SimilarWordList
-                             Where smw.WordList.Count > 0 _
+                             Where smw.PosList.Count > 0 _
                              AndAlso smw.ToString <> smw.RefWord _
                              AndAlso SameWithoutSymbol(smw) _
                              AndAlso smw.count > 1 _
-                             Order By smw.Word.Length, smw.Word).ToList
+                             Order By smw.ToString.Length, smw.ToString).ToList
 
             If lstSimilarWord.Count > 0 Then
                 lstWordGroup.Add(New KeyValuePair(Of String, List(Of SimilarWord))(wordinfo.Word, lstSimilarWord))
@@ -259,7 +259,7 @@ Partial Public Class dlgCheckClaim_CW
             wordinfoEnd = lstWordGroup(ii + 1)
             strEndWord = wordinfoEnd.Key
 
-            If lstSimWordEnd.Exists(Function(smw) smw.Word = strEndWord) Then
+            If lstSimWordEnd.Exists(Function(smw) smw.ToString = strEndWord) Then
 
                 If Not blnIsContinuous Then
                     ' The flag flips once per new group, so consecutive groups alternate LightCyan

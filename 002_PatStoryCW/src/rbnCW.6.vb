@@ -475,8 +475,8 @@ Partial Public Class rbnCW
                 clsPatStory_Msg_CW.ShowMsg( _
                     clsPatStory_Msg_CW.MSG_TYPE.WAR, _
                     "确认", _
-                    "无法识别基本的" & Chr(&H8167) & "权利要求1" & Chr(&H8168) & "。" & vbCrLf & _
-                    "请制作" & Chr(&H8167) & "权利要求１" & Chr(&H8168) & "。" _
+                    "无法识别基本的" & ChrW(&H201C) & "权利要求1" & ChrW(&H201D) & "。" & vbCrLf & _
+                    "请制作" & ChrW(&H201C) & "权利要求１" & ChrW(&H201D) & "。" _
                 )
                 Exit Sub
             End If

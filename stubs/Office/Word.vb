@@ -829,8 +829,14 @@ Namespace Microsoft.Office.Interop.Word
             If m_fmtCopied.HasValue Then m_story.SetFmt(m_start, m_end, Sub(a) a(0) = m_fmtCopied.Value)
         End Sub
 
+        ''' <summary>HTML をコピーした後（アドインの WebBrowser など）はクリップボードのテキストを貼り付ける（段落は vbCr）</summary>
         Public Sub PasteAndFormat(Type As WdRecoveryType)
-            Paste()
+            If Not Windows.Forms.Clipboard.ContainsData(Windows.Forms.DataFormats.Html) Then
+                Paste()
+                Return
+            End If
+            Text = Windows.Forms.Clipboard.GetText().Replace(vbCrLf, vbCr).Replace(vbLf, vbCr)
+            Collapse(WdCollapseDirection.wdCollapseEnd)
         End Sub
 
         Public Sub InsertFile(FileName As String, Optional Range As Object = Nothing, Optional ConfirmConversions As Object = Nothing,

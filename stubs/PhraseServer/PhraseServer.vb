@@ -5,7 +5,7 @@
 ' dict\user_dict.txt beside the program are read at start and kept whole as nouns.
 ' It runs until its process is ended. The add-in finds and ends it by its process name "server";
 ' under Mono every managed program is named after the runtime, so there it first restarts itself
-' through a copy of the runtime named server (runtime/server beside the program).
+' through a copy of the runtime named server (runtime/server beside the program) and waits for it.
 Imports System.IO
 Imports System.Net
 Imports System.Text
@@ -25,13 +25,14 @@ Module PhraseServer
     Function Main() As Integer
         If RestartAsServer() Then Return 0
 
-        Dim objSeg As New JiebaSegmenter()
-        Dim intUserWords As Integer = LoadUserDict(objSeg, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, USER_DICT))
-        m_objPosSeg = New PosSegmenter(objSeg)
-
+        '先に待ち受けを始める（辞書の読み込み中に来た要求は読み込み後に応える）
         Dim objListener As New HttpListener()
         objListener.Prefixes.Add(PREFIX)
         objListener.Start()
+
+        Dim objSeg As New JiebaSegmenter()
+        Dim intUserWords As Integer = LoadUserDict(objSeg, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, USER_DICT))
+        m_objPosSeg = New PosSegmenter(objSeg)
         Console.WriteLine("Noun phrase server on " & PREFIX & " (" & intUserWords & " user words).")
 
         Do
@@ -47,8 +48,8 @@ Module PhraseServer
     End Function
 
     ''' <summary>
-    ''' プロセス名が server でなければ（Mono上）、server という名のランタイムの複製でこのプログラムを起動し直す。
-    ''' 起動し直したときは True を返す。
+    ''' プロセス名が server でなければ（Mono上）、server という名のランタイムの複製でこのプログラムを起動し直し、
+    ''' その終了を待つ。起動し直したときは True を返す。
     ''' </summary>
     Private Function RestartAsServer() As Boolean
         Dim objCur As Process = Process.GetCurrentProcess()
@@ -64,7 +65,8 @@ Module PhraseServer
         End If
         Dim sti As New ProcessStartInfo(strRuntime, """" & strExe & """")
         sti.UseShellExecute = False
-        Process.Start(sti)
+        '終了まで待つ（終了したプロセスをこのプロセスが片付ける）
+        Process.Start(sti).WaitForExit()
         Return True
     End Function
 
