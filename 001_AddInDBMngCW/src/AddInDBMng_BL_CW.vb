@@ -398,7 +398,6 @@ Public Class AddInDBMng_BL_CW
 
             Dim blnResult As Boolean = False
             Dim strMessage As String = ""
-#If DOC_IMPORT Then
             Using dlg As New dlgImportSpecDataFile_CW(wndOwner, lstFile, blnReqImage)
                 Dim dr = dlg.ShowDialog(wndOwner)
                 blnResult = dr = Windows.Forms.DialogResult.OK
@@ -406,7 +405,6 @@ Public Class AddInDBMng_BL_CW
                 ' reported.
                 strMessage = dlg.Message
             End Using
-#End If
 
             Dim objReuslt As New AddInDB_BL_CW.DBResult
             objReuslt.DBPath = objDBInfo.DBPath

@@ -197,7 +197,7 @@ Partial Public Class clsPatStory_Common_CW_BL
                         End If
 
                         If "" & dr(KEY_EXCEPT_TYPE) = "" Then
-                            dr(KEY_EXCEPT_TYPE) = CStr(ExceptType.DocContainsExceptWord)
+                            dr(KEY_EXCEPT_TYPE) = CStr(EXCEPT_TYPE.Include)
                         End If
                     Next
                     ' Accepts the filled-in defaults so they are not held as pending changes.
@@ -248,13 +248,13 @@ Partial Public Class clsPatStory_Common_CW_BL
         ''' </summary>
         Public Function GetExceptTypeName(ByVal strType As String) As String
             Select Case strType
-                Case CStr(ExceptType.EqualExceptWord)
+                Case CStr(EXCEPT_TYPE.Equal)
                     Return EXCEPT_TYPE_EQUAL
-                Case CStr(ExceptType.StartExceptWord)
+                Case CStr(EXCEPT_TYPE.Start)
                     Return EXCEPT_TYPE_START
-                Case CStr(ExceptType.FinishExceptWord)
+                Case CStr(EXCEPT_TYPE.Finish)
                     Return EXCEPT_TYPE_FINISH
-                Case CStr(ExceptType.DocContainsExceptWord)
+                Case CStr(EXCEPT_TYPE.Include)
                     Return EXCEPT_TYPE_INCLUDE
                 Case Else
                     Return ""
@@ -264,13 +264,13 @@ Partial Public Class clsPatStory_Common_CW_BL
         Public Shared Function GetExceptTypeByName(ByVal strName As String) As String
             Select Case strName
                 Case EXCEPT_TYPE_EQUAL
-                    Return CStr(ExceptType.EqualExceptWord)
+                    Return CStr(EXCEPT_TYPE.Equal)
                 Case EXCEPT_TYPE_START
-                    Return CStr(ExceptType.StartExceptWord)
+                    Return CStr(EXCEPT_TYPE.Start)
                 Case EXCEPT_TYPE_FINISH
-                    Return CStr(ExceptType.FinishExceptWord)
+                    Return CStr(EXCEPT_TYPE.Finish)
                 Case EXCEPT_TYPE_INCLUDE
-                    Return CStr(ExceptType.DocContainsExceptWord)
+                    Return CStr(EXCEPT_TYPE.Include)
                 Case Else
                     Return ""
             End Select

@@ -183,6 +183,8 @@ Partial Public Class clsPatStory_DocCommon_CW
             Try
                 Using bmp As New Bitmap(m_tmpOrgFile.FileName)
                     m_tmpDispFile = New clsUtil_CW.TempFile("", False)
+                    m_resolutionX = bmp.HorizontalResolution
+                    m_resolutionY = bmp.VerticalResolution
 
                     ' Auto is resolved once and stored, so later calls reuse the detected type.
                     If m_fmtType = IMAGE_FORMAT_TYPE.Auto Then

@@ -22,7 +22,7 @@ Partial Public Class clsPatStory_Common_CW_BL
 
         Private Sub GetAcceptPtn()
             Dim lstPtn As List(Of String) = (From r As DataRow In m_dtAccept.Rows
-                                       Select "" & r.Item(KEY_WORD)).ToList()
+                                       Select CStr("" & r.Item(KEY_WORD))).ToList()
             ' Longest words first, because a regex alternation takes the first alternative that
             ' matches at a position. For "ab" and "abc", "abc|ab" matches all of "abc" instead of
             ' stopping at "ab". Distinct drops duplicate words.
@@ -44,7 +44,7 @@ Partial Public Class clsPatStory_Common_CW_BL
             Dim lstPtn As List(Of String) = (From r As DataRow In m_dtExcept.Rows
                                        Where clsUtil_CW.ConvStrToBln("" & r.Item(KEY_USE)) AndAlso
                                                   r.Item(KEY_EXCEPT_TYPE) = CStr(EXCEPT_TYPE.Finish)
-                                       Select "" & r.Item(KEY_WORD)).ToList()
+                                       Select CStr("" & r.Item(KEY_WORD))).ToList()
             lstPtn = (From c As String In lstPtn Order By c.Length Descending Distinct).ToList()
 
             m_strPrefixPtn = ""

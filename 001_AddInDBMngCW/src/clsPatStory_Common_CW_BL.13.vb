@@ -481,6 +481,8 @@ Partial Public Class clsPatStory_Common_CW_BL
         Public Const SIGN_NAME_GAP As Integer = 2
 
         Private Const NO_NAME As String = "？"
+        ''' <summary>符号が記された図の番号</summary>
+        Public Property FigIndex As Integer
         ''' <summary>基準符号。ただし、漢数字系は漢字にしてある</summary>
         Private m_strSign As String
         ''' <summary>名称。ただし内容は半角全角小文字が全角大文字に変換されている。</summary>

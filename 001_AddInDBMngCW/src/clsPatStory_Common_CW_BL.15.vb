@@ -53,6 +53,8 @@ Partial Public Class clsPatStory_Common_CW_BL
         ''' 代表図
         ''' </summary>
         SelectFigure
+        FormuraOrChemicalFormula
+        FigureSelectionFigure = SelectFigure
     End Enum
 #End Region
 
@@ -352,6 +354,7 @@ Partial Public Class clsPatStory_Common_CW_BL
         ''' 本来の図でも表でもない図(未タグ付けとか、内容が図ではない場合等です)
         ''' </summary>
         Unknown
+        OtherDoc
     End Enum
 #End Region
 

@@ -317,9 +317,9 @@ Continue_:
         ' trailing kanji or katakana.
         Dim mc As MatchCollection = Regex.Matches("" & strText, "(第(\d+|[一二三四五六七八九十])的?)(?<E_WORD>[Ａ-Ｚａ-ｚA-Za-z]+[\dＡ-Ｚａ-ｚA-Za-z]*)(?<K_CJK>[\p{IsCJKUnifiedIdeographs}\p{IsKatakana}]*)")
         If mc.Count > 0 Then
-            ' Ordered by COL_ORDER, highest first, so those exception words are tried first when
-            ' stripped from the end of the suffix.
-            Dim lstKey As List(Of String) = (From r As DataRow In objCWInfo.dtExcept.Rows Where r.Field(Of Integer)(clsPatStory_Common_CW_BL.ClaimWordsInfo.COL_TYPE) = clsPatStory_Common_CW_BL.ClaimWordsInfo.ClaimWordType.EngWord Order By r.Field(Of Integer)(clsPatStory_Common_CW_BL.ClaimWordsInfo.COL_ORDER) Descending Select r.Field(Of String)(clsPatStory_Common_CW_BL.ClaimWordsInfo.COL_WORD)).ToList
+            ' The except words of the word-end type, longest first, so a longer word is stripped
+            ' before a shorter one it ends with.
+            Dim lstKey As List(Of String) = (From r As DataRow In objCWInfo.dtExcept.Rows Where r.Field(Of String)(KEY_EXCEPT_TYPE) = CStr(ClaimWordsInfo.EXCEPT_TYPE.Finish) Order By Len(r.Field(Of String)(KEY_WORD)) Descending Select r.Field(Of String)(KEY_WORD)).ToList
             Dim strPtn As String = ""
             For Each strKey As String In lstKey
                 If strPtn <> "" Then strPtn &= "|"
@@ -329,9 +329,9 @@ Continue_:
 
             For Each m As Match In mc
                 Dim strHit As String = m.Groups("E_WORD").Value
-                ' Words already present in objCWInfo(True) are skipped. The same word can still be
+                ' Words already present in the accept words are skipped. The same word can still be
                 ' added more than once.
-                If (From dr As DataRow In objCWInfo(True).Rows Where dr.Field(Of String)(clsPatStory_Common_CW_BL.ClaimWordsInfo.COL_WORD) = strHit).Count <= 0 Then
+                If (From dr As DataRow In objCWInfo.dtAccept(True).Rows Where dr.Field(Of String)(KEY_WORD) = strHit).Count <= 0 Then
                     Dim blnExistClaimWord As Boolean = True
                     ' Trailing digits with an optional letter are treated as a reference sign, as
                     ' in "A12b" to "A". When stripped, no kanji suffix is attached.
@@ -396,7 +396,7 @@ Continue_:
             Dim strValue As String = m.Groups("VALUE").Value
             Dim strUnit As String = m.Groups(TABLE_UNIT).Value
             ' Each unit and value pair is kept once, with its first matched text.
-            If Not lstRet.Exists(Function(x) x.UnitStr = strUnit AndAlso x.UnitValue = strValue) Then
+            If Not lstRet.Exists(Function(x) x.Unit = strUnit AndAlso x.Value = strValue) Then
                 lstRet.Add(New UnitTextInfo(strUnit, strValue, m.Value))
             End If
         Next

@@ -67,7 +67,7 @@ Partial Public Class clsPatStory_DocCommon_CW
       ' blnChkDoc branch, so hsTmp stays Nothing otherwise.
       If blnChkDoc = True Then
         m_dtc = New DataCheck(blnIsTokkyo)
-        hsTmp = get_ItemNameHash(blnIsTokkyo)
+        hsTmp = ItemNameHash(blnIsTokkyo)
       End If
 
       'アイテム取得 

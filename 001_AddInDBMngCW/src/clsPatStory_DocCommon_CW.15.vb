@@ -437,6 +437,15 @@ Partial Public Class clsPatStory_DocCommon_CW
             End Set
         End Property
 
+        ''' <summary>
+        ''' 図番号の並び順のキー
+        ''' </summary>
+        Public ReadOnly Property IdxKey() As SignNumSortKey
+            Get
+                Return New SignNumSortKey(m_strNo)
+            End Get
+        End Property
+
         Public ReadOnly Property ExistImage() As Boolean
             Get
                 If (m_img Is Nothing OrElse Not m_img.ExistImage) Then
@@ -944,6 +953,38 @@ Partial Public Class clsPatStory_DocCommon_CW
             Set(ByVal Value As String)
                 m_strExplanation = Value
             End Set
+        End Property
+
+        ''' <summary>
+        ''' 文字列の種類（符号一覧から読めた符号か、読込みERRの説明か）
+        ''' </summary>
+        Public Enum STRING_TYPE
+            LIST_STRING
+            ERR_STRING
+        End Enum
+
+        Public ReadOnly Property StringType() As STRING_TYPE
+            Get
+                Return If(m_blnErr, STRING_TYPE.ERR_STRING, STRING_TYPE.LIST_STRING)
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' 本体の文字列（符号）
+        ''' </summary>
+        Public ReadOnly Property MainString() As String
+            Get
+                Return m_strSign
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' 符号の並び順のキー
+        ''' </summary>
+        Public ReadOnly Property SortKey() As clsPatStory_Common_CW_BL.SignNumSortKey
+            Get
+                Return New clsPatStory_Common_CW_BL.SignNumSortKey(m_strSign)
+            End Get
         End Property
 
 #End Region

@@ -302,6 +302,26 @@ Partial Public Class clsPatStory_DocCommon_CW
                 Return m_blnIsTokkyo_PCT
             End Get
         End Property
+        ''' <summary>
+        ''' 同じ警告を一つにまとめるキー（項目名）
+        ''' </summary>
+        Public ReadOnly Property Key As String
+            Get
+                Return m_strItemName
+            End Get
+        End Property
+        ''' <summary>
+        ''' 特許・実用（国内・PCT）関連語句の警告か
+        ''' </summary>
+        Public ReadOnly Property Warn As Boolean
+            Get
+                Return m_wot = WARN_TYPE.IsTokkyo OrElse m_wot = WARN_TYPE.IsPCT
+            End Get
+        End Property
+        ''' <summary>
+        ''' 警告の出たチェックファイル
+        ''' </summary>
+        Public Property FileName As String = ""
 
         '---------------------------
         ' 警告（チェック）タイプ
@@ -309,6 +329,11 @@ Partial Public Class clsPatStory_DocCommon_CW
         Public Enum CHECK_TYPE
             Format
             Others
+            NGWORD          '禁則語
+            REDUNDANCY      '重複
+            STORY           '必須項目
+            Usage           '用法
+            NoData          'データなし
         End Enum
 
         '---------------------------
@@ -318,6 +343,9 @@ Partial Public Class clsPatStory_DocCommon_CW
             Doc     'Wordのみ
             Html    'HTMLのみ
             Both    '両方
+            NECESSARY               '必須
+            VCHECK_WARN_MEDIUM5     '項目
+            Warn                    '警告
         End Enum
 
         '---------------------------
@@ -337,6 +365,12 @@ Partial Public Class clsPatStory_DocCommon_CW
             IsTokkyo
             IsPCT
             Others
+            [Error]                 'エラー
+            SILENT                  '通知のみ
+            Mixed                   '特許・実用の混在
+            NotWrite                '未記載
+            VCHECK_WARN_REQUIRED    '必須項目の未記載
+            Warning                 '警告
         End Enum
 
     End Class

@@ -115,7 +115,7 @@ Partial Public Class clsPatStory_DocCommon_CW
         ' 指定タイプの出力用動詞リストを生成
         Dim lst As List(Of String) = ( _
             From dr As DataRow In adr _
-            Where CStr(dr("EXCEPT_TYPE")) = clsPatStory_Common_CW_BL.ClaimWordsInfo.GetExceptTypeID(typ) _
+            Where CStr(dr("EXCEPT_TYPE")) = CStr(CInt(typ)) _
             Select CStr(dr("EXCEPT_WORD"))).ToList()
         ' Longer words come first because regex alternation takes the first alternative that
         ' matches, so a longer ending wins over a shorter one it contains.

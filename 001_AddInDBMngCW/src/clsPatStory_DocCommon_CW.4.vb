@@ -15,8 +15,8 @@ Partial Public Class clsPatStory_DocCommon_CW
 
         '　キーワードパターン取得
         strKeyWordPattern = ""
-        ' CStr throws on a DBNull NAME. An empty adr yields "".
-        Dim strNames As String() = adr.Select(Function(fi) CStr(fi("NAME"))).ToArray()
+        ' CStr throws on a DBNull KEYWORD. An empty adr yields "".
+        Dim strNames As String() = adr.Select(Function(fi) CStr(fi("KEYWORD"))).ToArray()
         strKeyWordPattern = Join(strNames, "|")
 
         'キーワードパターン作成
@@ -58,8 +58,8 @@ Partial Public Class clsPatStory_DocCommon_CW
         lstReturn = GetItemData(New PSItemData(strDocID, strID, strItemName, strText, ""), dtc, lstNGWords)
         If dtc IsNot Nothing Then
             Dim lstCheck As List(Of PSItemData)
-            ' Only items whose Dtl.IsEmpty is true get the character and forbidden-word checks.
-            lstCheck = lstReturn.FindAll(Function(itm) itm.Dtl.IsEmpty)
+            ' Only items without child items get the character and forbidden-word checks.
+            lstCheck = lstReturn.FindAll(Function(itm) itm.ChildItemList.Count = 0)
             For Each itmCheck In lstCheck
                 Dim strCheckText As String
                 Dim strCheckItemID As String

@@ -220,7 +220,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                               , DataCheckWarn.MEDIUM_TYPE.VCHECK_WARN_MEDIUM5 _
                               , DataCheckWarn.WARN_TYPE.VCHECK_WARN_REQUIRED _
                               , GetStringFormat("项""{0}""尚未描述。", _
-                                                CStr(get_ItemNameHash(dtc.IsTokkyo).Item(strSepKeyWord))) _
+                                                CStr(ItemNameHash(dtc.IsTokkyo).Item(strSepKeyWord))) _
                               , Nothing, Nothing, False)
                 End If
                 '継承項目でここにきた場合：継承中項目なので継承元へセパレートタグをセットするため再帰実行する
@@ -521,7 +521,7 @@ Partial Public Class clsPatStory_DocCommon_CW
 
         '対象：DOC_KEYWORD用テーブル
         adrKeyWord = m_dtDocKeyword.Select("DOC_ID " & ConvSQLChar_WhereEqual(strDocID) & _
-                                             " AND IS_TOKKYO " & ConvSQLNum_WhereEqual(blnIsTokkyo) & _
+                                             " AND IS_TOKKYO " & ConvSQLChar_WhereEqual(ConvBlnToStr(blnIsTokkyo), False) & _
                                              " AND CONVERT_FLAG " & ConvSQLNum_WhereEqual(2) _
                                              , "PRIORITY")  '2013/02/06 追加
 
@@ -580,7 +580,7 @@ Partial Public Class clsPatStory_DocCommon_CW
             Return ""
         End If
 
-        If UTrim(strKeyWordPattern) <> "" Then
+        If TrimMultiLine(strKeyWordPattern) <> "" Then
             strKeyWordPattern = "(" & strKeyWordPattern & ")"
         End If
 

@@ -7,6 +7,7 @@ Imports System.Drawing
 Imports System.Windows.Forms
 Imports Ionic.Zip
 Imports AddInDBMng_CW.clsPatStory_Exception_CW
+Imports AddInDBMng_CW.clsConst_CW
 Imports AddInDBMng_CW.clsPatStory_Common_CW_BL
 
 Partial Public Class clsPatStory_DocCommon_CW

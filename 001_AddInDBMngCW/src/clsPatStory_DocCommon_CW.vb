@@ -183,8 +183,8 @@ Partial Public Class clsPatStory_DocCommon_CW
         ' a shorter one it starts with. Keys enter the pattern unescaped and are read as regex.
         Dim lstExceptBegin As List(Of String) = (From row As DataRow In objCWInfo.dtExcept.Rows
             Where row("SHOUJI_KIGOU") <> "0" AndAlso row("MATCH_FLAG") = "0" AndAlso row("EXCEPT_KEY").ToString.EndsWith("①")
-            Order By clsUtil_CW.GetWideLength(row("EXCEPT_KEY")) Descending
-            Select row("EXCEPT_KEY").ToString).ToList
+            Order By clsUtil_CW.LenB(row("EXCEPT_KEY")) Descending
+            Select CStr(row("EXCEPT_KEY"))).ToList
 
         For Each strExcept As String In lstExceptBegin
             If strExcept = "" Then
@@ -201,8 +201,8 @@ Partial Public Class clsPatStory_DocCommon_CW
 
         Dim lstExceptEnd As List(Of String) = (From row As DataRow In objCWInfo.dtExcept.Rows
             Where row("SHOUJI_KIGOU") <> "0" AndAlso row("MATCH_FLAG") <> "0" AndAlso row("EXCEPT_KEY").ToString.EndsWith("①")
-            Order By clsUtil_CW.GetWideLength(row("EXCEPT_KEY")) Descending
-            Select row("EXCEPT_KEY").ToString).ToList
+            Order By clsUtil_CW.LenB(row("EXCEPT_KEY")) Descending
+            Select CStr(row("EXCEPT_KEY"))).ToList
 
         Dim strItemFinishText As String = ""
         For Each strExcept As String In lstExceptEnd
@@ -436,13 +436,13 @@ Partial Public Class clsPatStory_DocCommon_CW
 
         Dim lstExceptBegin As List(Of String) = (From row As DataRow In objCWInfo.dtExcept.Rows
             Where row("SHOUJI_KIGOU") <> "0" AndAlso row("MATCH_FLAG") = "0" AndAlso row("EXCEPT_KEY").ToString.EndsWith("①")
-            Order By clsUtil_CW.GetWideLength(row("EXCEPT_KEY")) Descending
-            Select row("EXCEPT_KEY").ToString).ToList
+            Order By clsUtil_CW.LenB(row("EXCEPT_KEY")) Descending
+            Select CStr(row("EXCEPT_KEY"))).ToList
 
         Dim lstExceptEnd As List(Of String) = (From row As DataRow In objCWInfo.dtExcept.Rows
             Where row("SHOUJI_KIGOU") <> "0" AndAlso row("MATCH_FLAG") <> "0" AndAlso row("EXCEPT_KEY").ToString.EndsWith("①")
-            Order By clsUtil_CW.GetWideLength(row("EXCEPT_KEY")) Descending
-            Select row("EXCEPT_KEY").ToString).ToList
+            Order By clsUtil_CW.LenB(row("EXCEPT_KEY")) Descending
+            Select CStr(row("EXCEPT_KEY"))).ToList
 
         For Each strExcept As String In lstExceptBegin
             If strExcept = "" Then

@@ -478,8 +478,9 @@ Public Class dlgImportSpecDataFile_CW
             Else
                 'エラーがなかった場合
                 Me.m_strMsg = clsUtil_CW.GetStringFormat("{0}件{1}已完成。", New String() {Me.m_intMaxCnt.ToString, "例文文件读入"})
-                ' OK is set only when every file was read.
-                Me.DialogResult = Windows.Forms.DialogResult.OK
+                ' OK is set only when every file was read. It is set on the form's thread, where a
+                ' modal form may close at once.
+                Me.Invoke(New Action(Sub() Me.DialogResult = Windows.Forms.DialogResult.OK))
             End If
 
             ' The message is already set, so the closing handler keeps it.

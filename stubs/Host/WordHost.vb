@@ -41,11 +41,24 @@ Public Class WordHost
             Console.Error.WriteLine("usage: WordHost.exe <document.txt> [/dump]")
             Return 2
         End If
-        Application.EnableVisualStyles()
-        Dim frm As New WordHost(Path.GetFullPath(args(0)), args.Contains("/dump"))
-        Application.Run(frm)
-        Return If(frm.m_addIn Is Nothing, 1, 0)
+        ' VSTO のように add-in を専用の AppDomain で動かす（構成ファイルは add-in の .dll.config、エントリアセンブリなし）
+        Dim setup As New AppDomainSetup With {.ApplicationBase = AppDomain.CurrentDomain.BaseDirectory,
+                                              .ConfigurationFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ADDIN_DLL & ".config")}
+        Dim dom As AppDomain = AppDomain.CreateDomain(ADDIN_DLL, Nothing, setup)
+        Dim runner As Runner = CType(dom.CreateInstanceAndUnwrap(GetType(Runner).Assembly.FullName, GetType(Runner).FullName), Runner)
+        Return runner.Run(Path.GetFullPath(args(0)), args.Contains("/dump"))
     End Function
+
+    Private Class Runner
+        Inherits MarshalByRefObject
+
+        Public Function Run(strFile As String, blnDump As Boolean) As Integer
+            Application.EnableVisualStyles()
+            Dim frm As New WordHost(strFile, blnDump)
+            Application.Run(frm)
+            Return If(frm.m_addIn Is Nothing, 1, 0)
+        End Function
+    End Class
 
     Public Sub New(strFile As String, blnDump As Boolean)
         m_blnDump = blnDump
@@ -126,7 +139,8 @@ Public Class WordHost
                 page.Controls.Add(flp)
                 m_tabs.TabPages.Add(page)
                 Dim tabX As RibbonTab = tab
-                m_lstRefresh.Add(Sub() SetTabVisible(page, tabX.Visible))
+                ' 部品のないタブ（空の組み込みタブ）は Word と同じく出さない
+                m_lstRefresh.Add(Sub() SetTabVisible(page, tabX.Visible AndAlso tabX.Groups.Count > 0))
                 For Each grp As RibbonGroup In tab.Groups
                     Dim box As New GroupBox With {.Text = grp.Label, .Height = 108}
                     flp.Controls.Add(box)
@@ -165,7 +179,12 @@ Public Class WordHost
             Dim intIdx As Integer = m_tabs.TabPages.Cast(Of TabPage).Count(Function(p) CInt(p.Tag) < CInt(page.Tag))
             m_tabs.TabPages.Insert(intIdx, page)
         Else
+            Dim blnSelected As Boolean = m_tabs.SelectedTab Is page
             m_tabs.TabPages.Remove(page)
+            If blnSelected AndAlso m_tabs.TabCount > 0 Then
+                m_tabs.SelectedIndex = 0
+                m_tabs.SelectedTab.Visible = True
+            End If
         End If
     End Sub
 
@@ -270,6 +289,11 @@ Public Class WordHost
             If TypeOf ctl Is RibbonSeparator Then Continue For
             DumpLine(intLevel, ctl)
             If TypeOf ctl Is RibbonMenu Then DumpItems(intLevel + 1, DirectCast(ctl, RibbonMenu).Items)
+            If TypeOf ctl Is RibbonDropDown Then
+                For Each item As RibbonDropDownItem In DirectCast(ctl, RibbonDropDown).Items
+                    Console.WriteLine("{0}item ""{1}""", New String(" "c, intLevel * 2 + 2), item.Label)
+                Next
+            End If
         Next
     End Sub
 

@@ -907,9 +907,18 @@ Namespace Global.System.Windows.Forms
             End Set
         End Property
 
+        ''' <summary>属性値。src・href は MSHTML と同じく文書の位置から解決した URL を返す</summary>
         Public Function GetAttribute(attributeName As String) As String
             Dim astr() As String = FindAttr(attributeName)
-            Return If(astr Is Nothing, "", astr(1))
+            Dim strValue As String = If(astr Is Nothing, "", astr(1))
+            Dim doc As HtmlDocument = Document
+            Dim uri As Uri = Nothing
+            If (LCase(attributeName) = "src" OrElse LCase(attributeName) = "href") AndAlso strValue <> "" AndAlso
+                    doc IsNot Nothing AndAlso doc.m_wb IsNot Nothing AndAlso doc.m_wb.Url IsNot Nothing AndAlso
+                    Uri.TryCreate(doc.m_wb.Url, strValue, uri) Then
+                strValue = uri.AbsoluteUri
+            End If
+            Return strValue
         End Function
 
         Public Sub SetAttribute(attributeName As String, value As String)

@@ -136,6 +136,38 @@ Public Class AddInDBTests
         Assert.Equal("0_0_1.png", CStr(res.GetTable("SPEC_IMAGE").Rows(0)("IMG_FILE_NAME")))
     End Sub
 
+    ' Two specification files, a Word document (read through Word) and an HTML file with a figure
+    ' image, are split into their items and stored; the figure goes into the database's image folder.
+    <Fact>
+    Public Sub D5_ImportDocData_DocxAndHtmlWithFigure()
+        Using zip = ZipFile.Open(Path.Combine(m_strHome, "spec1.docx"), ZipArchiveMode.Create)
+            Using w As New StreamWriter(zip.CreateEntry("word/document.xml").Open())
+                w.Write("<w:document xmlns:w=""http://schemas.openxmlformats.org/wordprocessingml/2006/main""><w:body>" &
+                    String.Concat({"权利要求书", "1. 一种泵，包括叶轮。", "说明书", "水泵", "技术领域", "本发明涉及一种水泵。", "具体实施方式", "叶轮安装在壳体内。"}.
+                                  Select(Function(s) "<w:p><w:r><w:t>" & s & "</w:t></w:r></w:p>")) & "</w:body></w:document>")
+            End Using
+        End Using
+        File.WriteAllBytes(Path.Combine(m_strHome, "fig1.png"), Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAAAgAAAAICAIAAABLbSncAAAAGElEQVR42mP4//8/AwMDJsmAVRREDkodAF1zX6GP/gE7AAAAAElFTkSuQmCC"))
+        File.WriteAllText(Path.Combine(m_strHome, "spec2.html"), "<html><head><meta charset=""utf-8""></head><body>" &
+            String.Concat({"权利要求书", "1. 一种阀，包括阀芯。", "说明书", "阀门", "附图说明", "图1是阀门的剖视图。", "具体实施方式", "阀芯设置在阀体内。",
+                           "说明书附图", "<img src=""fig1.png"">", "图1"}.Select(Function(s) "<p>" & s & "</p>")) & "</body></html>")
+        Dim dtDoc As New DataTable
+        dtDoc.Columns.Add("ORG_FILE") : dtDoc.Columns.Add("CONV_FILE")
+        dtDoc.Rows.Add(Path.Combine(m_strHome, "spec1.docx"), "")
+        dtDoc.Rows.Add(Path.Combine(m_strHome, "spec2.html"), "")
+        Dim pi = NewPara(REQ.ImportDocData, "REQ_IMAGE", "1")
+        pi.AddTable(dtDoc, "IMPORT_DOC")
+        Dim res = Run(pi)
+        Assert.True(res.Available, res.Message)
+        Dim dt = SelectRows("SELECT H.SRC_FILE, S.ITEM_ID, S.EX_SENTENCE FROM T_SPEC_HEADER H INNER JOIN T_SPEC S ON H.HEADER_ID = S.HEADER_ID")
+        Dim lst = dt.Rows.Cast(Of DataRow).Select(Function(r) r(0) & "|" & r(1) & "|" & r(2)).ToList()
+        Assert.Contains("spec1.docx|FIELD|本发明涉及一种水泵。", lst)
+        Assert.Contains("spec2.html|FIGURE|图1是阀门的剖视图。", lst)
+        Assert.Contains("spec2.html|FORM|阀芯设置在阀体内。", lst)
+        Dim drImg = SelectRows("SELECT HEADER_ID, IMG_FILE_NAME FROM T_SPEC_IMAGE").Rows.Cast(Of DataRow).Single()
+        Assert.True(File.Exists(Path.Combine(m_strHome, "ExampleDB.images", CStr(drImg(0)), CStr(drImg(1)))))
+    End Sub
+
     ' A workbook with one sheet "词" (header row + two rows), written as a minimal .xlsx.
     Private Function MakeWorkbook() As String
         Dim strFile = Path.Combine(m_strHome, "terms.xlsx")
