@@ -5,8 +5,10 @@ cd "$(dirname "$0")"
 export MONO_IOMAP=all
 dotnet build All.sln -c Debug -nologo -v q
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+# The tests run with a scratch HOME and registry (the add-in keeps its settings and keys there).
+scratch=$(mktemp -d)
 set +e
-xvfb-run -a mono "$runner" "tests/bin${BUILD_SLOT}/Debug/Tests.dll" -parallel none -noshadow "$@" | tee /tmp/xunit${BUILD_SLOT}.out
+HOME="$scratch" MONO_REGISTRY_PATH="$scratch/registry" xvfb-run -a mono "$runner" "out${BUILD_SLOT}/Tests.dll" -parallel none -noshadow "$@" | tee /tmp/xunit${BUILD_SLOT}.out
 rc=${PIPESTATUS[0]}
 set -e
 # The plain closing line: "N passed, N failed".

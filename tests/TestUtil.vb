@@ -6,7 +6,7 @@ Public Module TestUtil
     ''' <summary>The build's shared output folder (programs, add-in, data files, stand-ins).</summary>
     Public ReadOnly Property OutDir As String
         Get
-            Return Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "out" & Environment.GetEnvironmentVariable("BUILD_SLOT")))
+            Return AppDomain.CurrentDomain.BaseDirectory
         End Get
     End Property
 

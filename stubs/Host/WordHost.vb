@@ -21,7 +21,7 @@ Public Class WordHost
     Private m_addIn As AddInBase
     Private m_rm As RibbonManager
 
-    Private ReadOnly m_tabs As New TabControl With {.Dock = DockStyle.Top, .Height = 140}
+    Private ReadOnly m_tabs As New TabControl With {.Dock = DockStyle.Top, .Height = 160}
     Private ReadOnly m_rtb As New RichTextBox With {.Dock = DockStyle.Fill, .HideSelection = False, .AcceptsTab = True,
                                                     .Font = New Font("Noto Sans CJK SC", 11)}
     Private ReadOnly m_pnlPanes As New Panel With {.Dock = DockStyle.Right, .Width = 0}
@@ -142,7 +142,7 @@ Public Class WordHost
                 ' 部品のないタブ（空の組み込みタブ）は Word と同じく出さない
                 m_lstRefresh.Add(Sub() SetTabVisible(page, tabX.Visible AndAlso tabX.Groups.Count > 0))
                 For Each grp As RibbonGroup In tab.Groups
-                    Dim box As New GroupBox With {.Text = grp.Label, .Height = 108}
+                    Dim box As New GroupBox With {.Text = grp.Label, .Height = 110}
                     flp.Controls.Add(box)
                     Dim grpX As RibbonGroup = grp
                     m_lstRefresh.Add(Sub()
@@ -163,7 +163,14 @@ Public Class WordHost
     Private Sub LayoutGroup(box As GroupBox)
         Dim intX As Integer = 6, intRow As Integer = 0, intColW As Integer = 0
         For Each c As Control In box.Controls
-            If Not c.Visible Then Continue For
+            If Not DirectCast(c.Tag, RibbonControl).Visible Then Continue For
+            If TypeOf c.Tag Is RibbonSeparator Then
+                ' 区切りは縦線で次の列へ
+                If intRow > 0 Then intX += intColW + 6 : intRow = 0 : intColW = 0
+                c.Location = New Point(intX, 16)
+                intX += 8
+                Continue For
+            End If
             c.Location = New Point(intX, 16 + intRow * 28)
             intColW = Math.Max(intColW, c.Width)
             intRow += 1
@@ -179,12 +186,11 @@ Public Class WordHost
             Dim intIdx As Integer = m_tabs.TabPages.Cast(Of TabPage).Count(Function(p) CInt(p.Tag) < CInt(page.Tag))
             m_tabs.TabPages.Insert(intIdx, page)
         Else
-            Dim blnSelected As Boolean = m_tabs.SelectedTab Is page
-            m_tabs.TabPages.Remove(page)
-            If blnSelected AndAlso m_tabs.TabCount > 0 Then
-                m_tabs.SelectedIndex = 0
-                m_tabs.SelectedTab.Visible = True
+            ' 選ばれているタブは外す前に隣のタブへ選び替える（Mono は外した後の選び直しでページを出さない）
+            If m_tabs.SelectedTab Is page AndAlso m_tabs.TabCount > 1 Then
+                m_tabs.SelectedIndex = If(m_tabs.SelectedIndex = 0, 1, 0)
             End If
+            m_tabs.TabPages.Remove(page)
         End If
     End Sub
 
@@ -221,10 +227,11 @@ Public Class WordHost
                                     End Sub
             AddHandler c.Click, Sub(s, e) cms.Show(DirectCast(s, Control), New Point(0, DirectCast(s, Control).Height))
         ElseIf TypeOf ctl Is RibbonSeparator Then
-            c = New Label With {.Width = 2, .Height = 24, .BorderStyle = BorderStyle.Fixed3D}
+            c = New Label With {.Width = 2, .Height = 80, .BorderStyle = BorderStyle.Fixed3D}
         Else
             Return Nothing
         End If
+        c.Tag = ctl
         If TypeOf ctl IsNot RibbonSeparator Then
             m_lstRefresh.Add(Sub()
                                  If TypeOf c IsNot ComboBox Then c.Text = ctl.Label
@@ -366,6 +373,7 @@ Public Class WordHost
     Private Sub ShowDocument(sender As Object, e As EventArgs)
         If m_doc.Application.Documents.Count = 0 Then Return
         Dim sel As Word.Selection = m_doc.ActiveWindow.Selection
+        If m_rtb.SelectionStart <> sel.Start OrElse m_rtb.SelectionLength <> sel.End - sel.Start Then m_blnSelDirty = True
         If Not m_blnDocDirty AndAlso Not m_blnSelDirty Then Return
         m_blnUpdating = True
         Try

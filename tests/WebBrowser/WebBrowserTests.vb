@@ -19,7 +19,7 @@ Public Class WebBrowserTests
         Dim strDB As String = Path.Combine(strHome, "ExampleDB.dbf")
         File.Copy(Path.Combine(OutDir, "PatStory.tmp"), strDB)
         Dim strKey = Path.Combine(strHome, ".mono", "registry", "CurrentUser", "software", "tornetix",
-                                  LCase(Reflection.Assembly.GetEntryAssembly().GetName().Name))
+                                  LCase(If(Reflection.Assembly.GetEntryAssembly(), GetType(PatStoryCW.rbnCW).Assembly).GetName().Name))
         Directory.CreateDirectory(strKey)
         File.WriteAllText(Path.Combine(strKey, "values.xml"), "<values><value name=""TermDB"" type=""string"">" & Security.SecurityElement.Escape(strDB) & "</value></values>")
         Environment.SetEnvironmentVariable("HOME", strHome)
