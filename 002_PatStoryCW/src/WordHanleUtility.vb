@@ -22,11 +22,12 @@ Public Module WordHanleUtility
     End Sub
 
     ''' <summary>
-    ''' 位置が Range の範囲内（Start～End、両端を含む）か
+    ''' 位置が Range のある段落（先頭の段落の先頭～最後の段落の末尾、両端を含む）の中か
+    ''' （請求項の見出し「1.」の範囲なら、同じ行の条文のどこにカーソルがあっても含む）
     ''' </summary>
     <Extension()>
     Public Function ContainsRangePos(rng As Word.Range, intPos As Integer) As Boolean
-        Return rng.Start <= intPos AndAlso intPos <= rng.End
+        Return rng.Paragraphs.First.Range.Start <= intPos AndAlso intPos <= rng.Paragraphs.Last.Range.End
     End Function
 
 End Module

@@ -534,7 +534,7 @@ Partial Public Class clsPatStoryCW_BL
                 If dicInfo.ContainsKey(key) Then
                     info = dicInfo(key)
                 Else
-                    info = New SignNameInfo(strName, s1, "", "")
+                    info = New SignNameInfo(lstTarget.First().Sign, s1, "", "")
                     dicInfo.Add(key, info)
                 End If
                 info.OriginalSignNameList.AddRange(lstTmpSignName)

@@ -223,7 +223,7 @@ Partial Public Class clsPatStoryCW_BL
 
                     If ary.Count > 0 Then
                         ''文書範囲情報リスト(Me.m_lstDocRng)からaryに該当し、範囲終了位置が最後である項目名を取得する
-                        strBefore = (From inf In Me.m_lstDocRng Where ary.Contains(inf.ItemName) Order By inf.ItemRange.End Descending Select inf.ItemName).FirstOrDefault()
+                        strBefore = (From inf In Me.m_lstDocRng Where ary.Contains(inf.ID) Order By inf.ItemRange.End Descending Select inf.ItemName).FirstOrDefault()
                     End If
 
                     ''ドキュメントテンプレート取得
@@ -517,7 +517,7 @@ Partial Public Class clsPatStoryCW_BL
         ''' <returns>見つからない場合はNothing</returns>
         Private Function GetItemRange(ByVal lst As List(Of ItemRangeInfo), ByVal strID As String, ByVal typ As clsPatStoryCW_BL.ItemRangeInfo.RANGE_TYPE, Optional ByVal intLastEnd As Integer = -1) As Range
             ''ドキュメント範囲情報から見出しにより範囲リストを検索する
-            Dim item As ItemRangeInfo = lst.Find(Function(rng As ItemRangeInfo) rng.ItemName = strID AndAlso (intLastEnd = -1 OrElse rng.ItemRange.End = intLastEnd))
+            Dim item As ItemRangeInfo = lst.Find(Function(rng As ItemRangeInfo) rng.ID = strID AndAlso (intLastEnd = -1 OrElse rng.ItemRange.Start >= intLastEnd))
             ''見つからない場合Nothing,存在する場合
             If item Is Nothing Then Return Nothing
             ''typ=0ー＞name,typ=1ー＞text,その他ーｒangeを返す
@@ -529,7 +529,7 @@ Partial Public Class clsPatStoryCW_BL
                 Case Else
                     ' Any RANGE_TYPE other than Name or Text gives the whole item range. When
                     ' intLastEnd is -1, the first item with the ID is used. Otherwise the item
-                    ' must also end at that position.
+                    ' must also start at or after that position.
                     Return item.ItemRange
             End Select
 

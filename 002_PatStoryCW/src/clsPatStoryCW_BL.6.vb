@@ -315,9 +315,11 @@ Partial Public Class clsPatStoryCW_BL
                                 End If
 
                                 ' A non-empty strHeaderName here means text precedes the title on
-                                ' the same line, so the hit is dropped.
+                                ' the same line, so the hit is dropped. A kept hit is named by its
+                                ' whole line, so a line that is only the title (说明书) wins over a
+                                ' longer one that starts with it (说明书摘要).
                                 If strHeaderName = "" Then
-                                    strHeaderName = rng.Text
+                                    strHeaderName = rng.Paragraphs.First.Range.Text.Trim()
                                     dic.Add(crst, strHeaderName)
                                 End If
                             End If

@@ -54,7 +54,7 @@ Partial Public Class clsPatStory_DocCommon_CW
             Dim strLOW_LETTER$ = "[毫|微|纳|皮](米|秒|千克|公斤)"
 
             Dim lstUnit As List(Of String) = New String() {"%", "％", "℃", "小时", "分钟", "秒", "年", "月", "日", "页"}.ToList
-            lstUnit.AddRange((From row As DataRow In objCWInfo.dtUnit.Rows Select "" & row("WORD")))
+            lstUnit.AddRange((From row As DataRow In objCWInfo.dtUnit.Rows Select CStr("" & row("WORD"))))
             lstUnit = (From w In lstUnit Order By w.Length Descending).ToList
 
             For Each strUnit As String In lstUnit
@@ -124,7 +124,7 @@ Partial Public Class clsPatStory_DocCommon_CW
 
             Dim lstReplace As New List(Of String)
             If blnGetFlg Then
-                lstReplace = (From r In rbn.GetlstSignNameInfo(oWin) Select r.Key).ToList
+                lstReplace = (From r In rbn.GetlstSignNameInfo(oWin) Select r.Value).ToList
             Else
                 ' The text is sent one sentence per "。", and each response must line up with its
                 ' sentence. A status of "1" or a count mismatch is reported as a failure, no AI

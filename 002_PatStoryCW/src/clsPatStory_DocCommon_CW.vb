@@ -173,7 +173,7 @@ Partial Public Class clsPatStory_DocCommon_CW
 
         For i = 0 To astrFormInfo.Length - 1
             strID = "" & astrFormInfo(i)("ID")
-            Dim lstSpe = spe.SpecificationItemList.FindAll(Function(x) x.Number = strID)
+            Dim lstSpe = spe.SpecificationItemList.FindAll(Function(x) x.ID = strID)
             strWord = ""
             For Each sp As PSItemData In lstSpe
                 strWord &= sp.Text & vbLf
@@ -258,7 +258,7 @@ Partial Public Class clsPatStory_DocCommon_CW
             Dim lstSignName As List(Of KeyValuePair(Of String, String)) = rbn.GetlstSignNameInfo(oWin)
             ' Longest names first: each matched name is replaced by a line break in the working
             ' text, so a shorter name inside it is not counted again.
-            Dim lstWordList As List(Of String) = (From key In lstSignName Where key.Value = 1 Order By key.Key.Length Descending Distinct Select key.Key).ToList
+            Dim lstWordList As List(Of String) = (From key In lstSignName Where key.Value <> "" Order By key.Value.Length Descending Distinct Select key.Value).ToList
             Dim filteredTextLoop As String = strNumberFilteredText
             For Each strword0 In lstWordList
                 Dim regex2 As MatchCollection = Regex.Matches("" & filteredTextLoop, Regex.Escape(strword0))
@@ -323,7 +323,7 @@ Partial Public Class clsPatStory_DocCommon_CW
         '除外語彙CSVを使用する
         If lstJapanese.Count > 0 Then
             Dim drTarget() As DataRow = (From dataRow1 As DataRow In dtRes.Rows
-                                         Where "" & dataRow1("WORD_TYPE") = clsPatStory_Common_CW_BL.ClaimWordsInfo.WORD_TYPE.関連要注意語彙.ToString AndAlso
+                                         Where dtRes.Columns.Contains("WORD_TYPE") AndAlso "" & dataRow1("WORD_TYPE") = clsPatStory_Common_CW_BL.ClaimWordsInfo.WORD_TYPE.関連要注意語彙.ToString AndAlso
                                              "" & dataRow1("EXCEPT_TYPE") = clsPatStory_Common_CW_BL.ClaimWordsInfo.EXCEPT_TYPE.Equal.ToString).ToArray()
             Dim strExWordEq As String = GetExceptWordPtn(drTarget, clsPatStory_Common_CW_BL.ClaimWordsInfo.EXCEPT_TYPE.Equal)
             Dim strExWordFin As String = GetExceptWordPtn(drTarget, clsPatStory_Common_CW_BL.ClaimWordsInfo.EXCEPT_TYPE.Finish)

@@ -161,10 +161,10 @@ Partial Public Class ctrRefWords_CW
 
                 '末文節サーチ対象文節は記号つき
                 Dim ClaimWordsInfo As New clsPatStory_Common_CW_BL.ClaimWordsInfo(True)
-                ' This lists the sign column of the term table, which is passed to word
-                ' extraction.
+                ' This lists the words of the term table, which are passed to word extraction as
+                ' accepted words.
                 Dim lstSignName As List(Of String) = (From DataRow As DataRow In ClaimWordsInfo.Item(True).Rows
-                                                      Select CStr("" & DataRow("書誌記号"))).ToList
+                                                      Select CStr("" & DataRow("WORD"))).ToList
 
 
                 '記号書誌用語ペアからキーワードがあるものを抽出（テーブル表示用）

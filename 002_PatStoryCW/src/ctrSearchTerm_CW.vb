@@ -394,6 +394,8 @@ Partial Public Class ctrSearchTerm_CW
     Private Sub tim_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tim.Tick
         ' Stopping first makes each Start yield a single tick.
         tim.Stop()
+        ' A tick pending when the last rows were deleted finds no current cell.
+        If dgvTerm.CurrentCell Is Nothing Then Return
         '查询依存词语
         SetdgvTerm_Low(dgvTerm.CurrentCell.RowIndex)
     End Sub

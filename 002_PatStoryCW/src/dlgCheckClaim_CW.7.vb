@@ -485,7 +485,7 @@ Partial Public Class dlgCheckClaim_CW
         ' 取得LCS字符串
 
         Dim lstNeartPos As List(Of LCSPos) = (From ParentPos In GetNearestMatrix(lstLcsMat, 0, posOne)
-                                              Where ParentPos IsNot Nothing).ToList()
+                                              Where ParentPos IsNot Nothing AndAlso ParentPos.Parent IsNot Nothing).ToList()
 
         For Each lcspos1 As LCSPos In lstNeartPos
 

@@ -27,7 +27,7 @@ Partial Public Class dlgCheckClaim_CW
 
         '最も近いマトリックスリストを生成
         lstNearestMtx = (From mtx In lstMtx
-                       Where mtx.Value >= intCurVal _
+                       Where mtx.Value > intCurVal _
                          And mtx.IsMatch = True
                        Order By mtx.GetDistance(pParent.Pos)).ToList
 

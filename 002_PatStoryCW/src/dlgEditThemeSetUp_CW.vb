@@ -214,7 +214,9 @@ Public Class dlgEditThemeSetUp_CW
         Dim new_id As Integer = id_max + 1
         m_thmSet.ThemeList.Add(New EditTheme(new_id, _
                 NEW_THEME_DEFAULT_NAME))
+        m_blnLoaded = False
         CType(lbxTheme.DataSource, BindingSource).ResetBindings(False)
+        m_blnLoaded = True
         ' This selection raises SelectedIndexChanged, which stores the edits of the previously
         ' shown theme before showing the new one.
         lbxTheme.SelectedValue = new_id
@@ -255,8 +257,12 @@ Public Class dlgEditThemeSetUp_CW
     Private Sub SetData(Optional ByVal blnRestore As Boolean = True)
         '元のデータを復元
         If blnRestore Then Call RestoreData()
-        '一覧の再表示
+        '一覧の再表示（Mono では再表示で選択変更イベントが起き、選択も外れる：その間は SetData を呼ばず、選択を戻す）
+        Dim blnLoaded As Boolean = m_blnLoaded
+        m_blnLoaded = False
         CType(lbxTheme.DataSource, BindingSource).ResetBindings(False)
+        lbxTheme.SelectedIndex = CType(lbxTheme.DataSource, BindingSource).Position
+        m_blnLoaded = blnLoaded
         ' ResetBindings above runs first so that SelectedItem reflects any theme just added or
         ' deleted.
         Dim theme As EditTheme = lbxTheme.SelectedItem

@@ -370,7 +370,8 @@ Public Class dlgImportTermDataW_CW
 
             ' m_blnLoadData is still True, so this does not trigger SetdgvTerm. SetdgvTerm is
             ' called explicitly below.
-            Me.cboType.SelectedValue = stDefaultType
+            ' The value is passed as the column's type (Int32): Mono matches an enum against no row.
+            Me.cboType.SelectedValue = CInt(stDefaultType)
 
             '错误数据
             m_dtErr = New DataTable

@@ -39,6 +39,8 @@ Public Class dlgSelectInsSignByName_CW
              Where c.Key <> "" AndAlso c.Value <> "").ToList
         Dim lstName As List(Of String) = (From c In lstPair Order By c.Value.Length Descending Select c.Value Distinct).ToList
 
+        Dim strDocText As String = "" & m_oWin.Document.Content.Text
+        Const SIGN_PTN As String = "(?<SIGN>[\(（]?[\dA-Za-z]+['’]?[\)）]?)?"
         dgvWords.Rows.Clear()
         m_lstOrgText.Clear()
         For Each strName As String In lstName
@@ -46,10 +48,13 @@ Public Class dlgSelectInsSignByName_CW
             '同じ名称に複数の符号がある場合は最小の符号
             Dim strSign As String = (From c In lstPair Where c.Value = strNameTmp
                                      Order By New clsPatStory_Common_CW_BL.SignNumSortKey(c.Key) Select c.Key).First
-            For Each m As Match In Regex.Matches(strRngText, Regex.Escape(strName) & "(?<SIGN>[\dA-Za-z]+['’]?)?")
+            Dim strBareSign As String = strSign
+            '本文で括弧付きで書かれている符号は括弧付きで挿入する
+            If strDocText.Contains(strName & "（" & strSign & "）") Then strSign = "（" & strSign & "）"
+            For Each m As Match In Regex.Matches(strRngText, Regex.Escape(strName) & SIGN_PTN)
                 Dim strOrg As String = m.Value
                 If Not m_lstOrgText.Contains(strOrg) Then m_lstOrgText.Add(strOrg)
-                If m.Groups("SIGN").Value = strSign Then Continue For
+                If Regex.Replace(m.Groups("SIGN").Value, "[\(（\)）]", "") = strBareSign Then Continue For
                 If (From r As DataGridViewRow In dgvWords.Rows Where "" & r.Cells(COL_ORIGINAL_TEXT.Index).Value = strOrg).Any Then Continue For
                 Dim intRow As Integer = dgvWords.Rows.Add(True, strName, strSign, strOrg)
                 If m.Groups("SIGN").Value <> "" Then
@@ -58,7 +63,7 @@ Public Class dlgSelectInsSignByName_CW
                 End If
             Next
             '見つかった箇所を空白にして、短い名称が長い名称の中で見つからないようにする
-            strRngText = Regex.Replace(strRngText, Regex.Escape(strName) & "([\dA-Za-z]+['’]?)?", Function(m) clsUtil_CW.RepeatString("　", m.Length))
+            strRngText = Regex.Replace(strRngText, Regex.Escape(strName) & SIGN_PTN, Function(m) clsUtil_CW.RepeatString("　", m.Length))
         Next
 
         m_blnReady = dgvWords.Rows.Count > 0
@@ -130,13 +135,17 @@ Public Class dlgSelectInsSignByName_CW
             Dim lstInsName As List(Of String) = (From c In lstName Order By c.Key.Length Descending Select c.Key).ToList
             Dim lstEtc As List(Of String) = (From c In m_lstOrgText Order By c.Length Descending).ToList
             clsPatStory2BL_CW.GetRngBatch(m_oWin, m_rngTarget.Duplicate, lstInsName, lstEtc, dicRng)
+            '長い原文から置き換え、置き換えた箇所の中の短い原文（「名称」の中の「名称（符号）」等）は置き換えない
+            Dim lstDone As New List(Of Word.Range)
             For Each strKey As String In dicRng.Keys
                 Dim strValue As String = lstName.Find(Function(x) x.Key = strKey).Value
                 If strValue Is Nothing Then Continue For
                 For Each rng As Word.Range In dicRng(strKey)
                     If rng Is Nothing OrElse "" & rng.Text = "" Then Continue For
+                    If lstDone.Exists(Function(c) clsPatStoryCW_BL.IntersectRange(c, rng)) Then Continue For
                     Dim rng2 As Word.Range = rng.Duplicate
                     rng2.Text = strValue
+                    lstDone.Add(rng2.Duplicate)
                     clsPatStoryCW_BL.SetPasteRangeCond(rng2, Word.WdColorIndex.wdBlue)
                 Next
             Next

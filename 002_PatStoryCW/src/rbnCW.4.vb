@@ -41,7 +41,7 @@ Partial Public Class rbnCW
             m_htParaUser("CHECK_SIGNNAME_MSG") = ""
             SaveAppUserPara(m_htParaUser)
 
-            ShowMsg(MSG_TYPE.OK, "完成", "清除" + Chr(33127) + "下次隐藏" + Chr(33127) + "的设置。")
+            ShowMsg(MSG_TYPE.OK, "完成", "清除" + ChrW(&H201C) + "下次隐藏" + ChrW(&H201C) + "的设置。")
         Catch ex As Exception
             ShowErr(Me.Parent, "rbnCW.cmdClearSet_Click", ex)
         End Try

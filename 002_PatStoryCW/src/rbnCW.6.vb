@@ -654,8 +654,8 @@ Partial Public Class rbnCW
         '必要あり
         InsertClaimNo(False)
 
-        ' The document is parsed again so the claim just inserted is in the list. The CLAIM_SIGN
-        ' item with the largest end is the last claim, normally the one just added.
+        ' The document is parsed again so the claim just inserted is in the list. The claim item
+        ' with the largest end is the last claim, normally the one just added.
         Dim patClsDocRge As New clsPatStoryCW_BL.DocRange(objWin, False)
 
         If patClsDocRge.ClaimNoRangeList Is Nothing Then
@@ -664,7 +664,6 @@ Partial Public Class rbnCW
 
         '下一个权利要求
         Dim ClmCurRange As clsPatStoryCW_BL.ItemRangeInfo = patClsDocRge.ClaimNoRangeList _
-                                            .Where(Function(x) x.ID = "CLAIM_SIGN") _
                                             .OrderBy(Function(x) x.ItemRange.End) _
                                             .Last
         If ClmCurRange Is Nothing Then

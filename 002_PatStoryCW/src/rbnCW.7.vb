@@ -32,7 +32,7 @@ Partial Public Class rbnCW
             Exit Sub
         Else
             Dim oDoc_ClaimNo As clsPatStoryCW_BL.ItemRangeInfo '挿入先基点取得（クレームNo)
-            oDoc_ClaimNo = (From itmRngEx In oDR.ClaimNoRangeList Where itmRngEx.ItemName = "CLAIM").FirstOrDefault
+            oDoc_ClaimNo = (From itmRngEx In oDR.ClaimNoRangeList Where itmRngEx.Number = 1).FirstOrDefault
             If oDoc_ClaimNo Is Nothing Then
                 Call clsPatStory_Msg_CW.ShowMsg(clsPatStory_Msg_CW.MSG_TYPE.WAR, "中断", "无法从本申请中读取权利要求书")
                 Exit Sub

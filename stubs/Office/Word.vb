@@ -221,6 +221,9 @@ Namespace Microsoft.Office.Interop.Word
             End Get
         End Property
 
+        ''' <summary>文書の設定 w:doNotAutoCompressPictures（ファイル内の画像を圧縮しない）。新しい文書と同じく既定は圧縮する</summary>
+        Public Property DoNotAutoCompressPictures As Boolean
+
         ''' <summary>文書を保存する（wdFormatHTML は HTML、それ以外は UTF-8 テキスト）</summary>
         Public Sub SaveAs(Optional FileName As Object = Nothing, Optional FileFormat As Object = Nothing)
             Dim strFile As String = If(FileName Is Nothing, FullName, CStr(FileName))
@@ -550,6 +553,8 @@ Namespace Microsoft.Office.Interop.Word
                 Return m_story.Substring(m_start, m_end)
             End Get
             Set(value As String)
+                ' Word は CR LF を一つの段落記号にする
+                value = If(value, "").Replace(vbCrLf, vbCr)
                 Dim intStart As Integer = m_start
                 m_story.Replace(m_start, m_end, If(value, ""))
                 SetRange(intStart, intStart + If(value, "").Length)
@@ -567,8 +572,10 @@ Namespace Microsoft.Office.Interop.Word
             End Get
         End Property
 
+        ''' <summary>本文の範囲を選択する。ヘッダーの範囲の選択は本文の選択を動かさない（本文に戻ると元の選択のまま）。</summary>
         Public Overridable Sub [Select]()
-            m_story.m_doc.ActiveWindow.Selection.SetRange(m_start, m_end)
+            Dim sel As Selection = m_story.m_doc.ActiveWindow.Selection
+            If sel.m_story Is m_story Then sel.SetRange(m_start, m_end)
         End Sub
 
         Public Sub Collapse(Optional Direction As Object = Nothing)
@@ -580,12 +587,15 @@ Namespace Microsoft.Office.Interop.Word
         End Sub
 
         Public Sub InsertBefore(Text As String)
+            Text = Text.Replace(vbCrLf, vbCr)
+            Dim intStart As Integer = m_start
             Dim intEnd As Integer = m_end
             m_story.Replace(m_start, m_start, Text)
-            SetRange(m_start - Text.Length, intEnd + Text.Length)
+            SetRange(intStart, intEnd + Text.Length)
         End Sub
 
         Public Sub InsertAfter(Text As String)
+            Text = Text.Replace(vbCrLf, vbCr)
             Dim intStart As Integer = m_start
             Dim intEnd As Integer = m_end
             m_story.Replace(m_end, m_end, Text)
@@ -640,9 +650,19 @@ Namespace Microsoft.Office.Interop.Word
             Return If(intCount < 0, -intMoved, intMoved)
         End Function
 
+        ''' <summary>
+        ''' 端へ折り畳んで単位数だけ動かす。折り畳まれていない範囲の端が単位の境目にあれば、折り畳むことが一単位の移動になる。
+        ''' </summary>
         Public Function Move(Optional Unit As Object = Nothing, Optional Count As Object = Nothing) As Integer
-            Dim intPos As Integer = If(Count IsNot Nothing AndAlso CInt(Count) < 0, m_start, m_end)
-            Dim intRet As Integer = MovePos(intPos, Unit, Count)
+            Dim intCount As Integer = If(Count Is Nothing, 1, CInt(Count))
+            Dim intPos As Integer = If(intCount < 0, m_start, m_end)
+            Dim intRet As Integer = 0
+            If m_start <> m_end AndAlso intCount <> 0 AndAlso
+                (If(Unit Is Nothing, WdUnits.wdCharacter, CInt(Unit)) <> WdUnits.wdParagraph OrElse intPos = 0 OrElse m_story.Text(intPos - 1) = vbCr) Then
+                intRet = Math.Sign(intCount)
+                intCount -= intRet
+            End If
+            intRet += MovePos(intPos, Unit, intCount)
             SetRange(intPos, intPos)
             Return intRet
         End Function
@@ -747,7 +767,7 @@ Namespace Microsoft.Office.Interop.Word
             End Get
         End Property
 
-        ''' <summary>範囲の WordprocessingML（段落とテキストだけ）</summary>
+        ''' <summary>範囲の WordprocessingML（段落とテキスト、文書の設定）</summary>
         Public ReadOnly Property WordOpenXML As String
             Get
                 Dim sb As New StringBuilder("<?xml version=""1.0"" standalone=""yes""?><pkg:package xmlns:pkg=""http://schemas.microsoft.com/office/2006/xmlPackage""><pkg:part pkg:name=""/word/document.xml""><pkg:xmlData><w:document xmlns:w=""http://schemas.openxmlformats.org/wordprocessingml/2006/main""><w:body>")
@@ -760,7 +780,11 @@ Namespace Microsoft.Office.Interop.Word
                     Next
                     sb.Append("</w:r></w:p>")
                 Next
-                sb.Append("</w:body></w:document></pkg:xmlData></pkg:part></pkg:package>")
+                sb.Append("</w:body></w:document></pkg:xmlData></pkg:part>")
+                ' 文書の設定（settings.xml）の部分
+                sb.Append("<pkg:part pkg:name=""/word/settings.xml""><pkg:xmlData><w:settings xmlns:w=""http://schemas.openxmlformats.org/wordprocessingml/2006/main"">")
+                If m_story.m_doc.DoNotAutoCompressPictures Then sb.Append("<w:doNotAutoCompressPictures/>")
+                sb.Append("</w:settings></pkg:xmlData></pkg:part></pkg:package>")
                 Return sb.ToString()
             End Get
         End Property

@@ -76,12 +76,20 @@ Public Class AddInSession
         Return GetType(WordHost.WordHost).GetField(strName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(m_host)
     End Function
 
+    ''' <summary>Runs fn on the UI thread; a handler still blocked after two minutes (an unexpected modal box) fails the test.</summary>
     Public Function OnUI(Of T)(fn As Func(Of T)) As T
-        Return DirectCast(m_host.Invoke(fn), T)
+        Dim ar = m_host.BeginInvoke(fn)
+        If Not ar.AsyncWaitHandle.WaitOne(120000) Then
+            Throw New TimeoutException("The UI thread is blocked: " & String.Join(", ", Application.OpenForms.OfType(Of Form)().Select(Function(f) f.Text)))
+        End If
+        Return DirectCast(m_host.EndInvoke(ar), T)
     End Function
 
     Public Sub OnUI(act As Action)
-        m_host.Invoke(act)
+        OnUI(Function()
+                 act()
+                 Return True
+             End Function)
     End Sub
 
     ''' <summary>The ribbon control of that name (in any ribbon, group, menu).</summary>
@@ -100,14 +108,20 @@ Public Class AddInSession
     Public Sub Click(strName As String, Optional item As RibbonDropDownItem = Nothing)
         Dim ctl = Control(strName)
         Dim rm = DirectCast(GetField("m_rm"), RibbonManager)
-        OnUI(Sub() rm.OnAction(ctl, item))
+        OnUI(Sub() RaiseBehindGate(rm, ctl, item))
     End Sub
 
     ''' <summary>Starts the control's handler without waiting (for handlers that open modal dialogs).</summary>
     Public Sub ClickAsync(strName As String, Optional item As RibbonDropDownItem = Nothing)
         Dim ctl = Control(strName)
         Dim rm = DirectCast(GetField("m_rm"), RibbonManager)
-        m_host.BeginInvoke(New Action(Sub() rm.OnAction(ctl, item)))
+        m_host.BeginInvoke(New Action(Sub() RaiseBehindGate(rm, ctl, item)))
+    End Sub
+
+    ' The stand-in's ribbon raises no event of a disabled control (the licence gate disables most): enable it first.
+    Private Shared Sub RaiseBehindGate(rm As RibbonManager, ctl As RibbonControl, item As RibbonDropDownItem)
+        ctl.Enabled = True
+        rm.OnAction(ctl, item)
     End Sub
 
     ''' <summary>Waits for an open form (a dialog, a message box) that fits, and returns it.</summary>
@@ -136,6 +150,12 @@ Public Class AddInSession
                                           End Sub))
             m_thread.Join(30000)
         End If
+        ' VSTO loads each add-in in an AppDomain of its own: Globals takes its factory and add-in once. The next
+        ' session in this process loads the add-in anew, so they are cleared here.
+        Dim tGlobals = GetType(PatStoryCW.ThisAddIn_CW).Assembly.GetType("PatStoryCW.Globals")
+        For Each strField In {"_factory", "_ThisAddIn_CW", "_ThisRibbonCollection"}
+            tGlobals.GetField(strField, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
+        Next
     End Sub
 
 End Class
