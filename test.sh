@@ -1,16 +1,26 @@
 #!/usr/bin/env bash
 # Builds every part and runs all tests under mono (Windows Forms tests need an X display: xvfb-run).
+# Each test class runs in a runner of its own, with a scratch HOME and registry: the add-in keeps static state,
+# its settings and keys there. Arguments name classes to run (e.g. DraftingTests); none runs them all.
 set -eo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
 dotnet build All.sln -c Debug -nologo -v q
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
-# The tests run with a scratch HOME and registry (the add-in keeps its settings and keys there).
-scratch=$(mktemp -d)
-set +e
-HOME="$scratch" MONO_REGISTRY_PATH="$scratch/registry" xvfb-run -a mono "$runner" "out${BUILD_SLOT}/Tests.dll" -parallel none -noshadow "$@" | tee /tmp/xunit${BUILD_SLOT}.out
-rc=${PIPESTATUS[0]}
-set -e
+classes=("$@")
+[ ${#classes[@]} -gt 0 ] || mapfile -t classes < <(grep -rl "<Fact" tests --include=*.vb | xargs grep -h "^Public Class" | awk '{print $3}' | sort)
+log=/tmp/xunit${BUILD_SLOT}.out
+: > "$log"
+rc=0
+for c in "${classes[@]}"; do
+    scratch=$(mktemp -d)
+    # Output goes to a file, not a pipe: the phrase engine the add-in starts would hold a pipe open.
+    HOME="$scratch" MONO_REGISTRY_PATH="$scratch/registry" timeout 900 xvfb-run -a mono "$runner" "out${BUILD_SLOT}/Tests.dll" \
+        -parallel none -noshadow -class "Tests.$c" > "$log.1" 2>&1 || rc=1
+    cat "$log.1" | tee -a "$log" | grep -vE "^\s+at |^\s*$" || true
+    # End the engines the tests left running.
+    pkill -f "out${BUILD_SLOT}/(runtime/)?server" || true
+done
 # The plain closing line: "N passed, N failed".
-awk '/^=== TEST EXECUTION SUMMARY ===/{s=1} s && /Total:/{gsub(",","");for(i=1;i<=NF;i++){if($i=="Total:")t=$(i+1);if($i=="Failed:")f=$(i+1);if($i=="Errors:")e=$(i+1)}} END{printf "%d passed, %d failed\n", t-f-e, f+e}' /tmp/xunit${BUILD_SLOT}.out
+awk '/Total:/{gsub(",","");for(i=1;i<=NF;i++){if($i=="Total:")t+=$(i+1);if($i=="Failed:")f+=$(i+1);if($i=="Errors:")e+=$(i+1)}} END{printf "%d passed, %d failed\n", t-f-e, f+e}' "$log"
 exit $rc

@@ -417,7 +417,7 @@ Partial Public Class clsPatStory_Common_CW_BL
                 strEWord = mtc.Groups("E_WORD").Value
                 '括弧付き単語は単語構成単語になりえないためスキップ
                 If (From rowE As DataRow In objCWInfo(True).Rows
-                    Where CStr(rowE("w")) = strEWord).Count > 0 Then
+                    Where CStr(rowE("WORD")) = strEWord).Count > 0 Then
                     Continue For
                 End If
                 Dim blnValid As Boolean

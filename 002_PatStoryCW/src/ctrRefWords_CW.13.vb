@@ -64,6 +64,7 @@ Partial Public Class ctrRefWords_CW
         If strBefore = strAfter Then Exit Sub
         If e.ColumnIndex = COL_NAME.Index AndAlso strBefore <> "" AndAlso strAfter = "" Then
             dgvWord.CancelEdit()
+            dgvWord.EditingControl.Text = strBefore
             Exit Sub
         End If
         dgvWord(COL_EDITED.Index, e.RowIndex).Value = True

@@ -251,8 +251,7 @@ Partial Public Class ctrRefWords_CW
             If strXX <> "" Then
                 strXX = "(" & strXX & ")"
                 Dim mcNow As MatchCollection
-                ' Each distinct matched text becomes an entry with an empty name, that is, a sign
-                ' without a part name.
+                ' Each distinct matched text becomes a name without a sign.
                 mcNow = Regex.Matches("" & strTextSubDel2, strXX)
                 For Each mNow As Match In mcNow
                     Dim strM As String = mNow.Value
@@ -261,7 +260,7 @@ Partial Public Class ctrRefWords_CW
                     End If
                 Next
                 lstALLName_Filter.AddRange(From str As String In lstTextNum
-                                           Select New KeyValuePair(Of String, String)(str, ""))
+                                           Select New KeyValuePair(Of String, String)("", str))
             End If
 
             Dim o_clsSignName As rbnCW.SignNameInfo2 = Nothing

@@ -214,7 +214,7 @@ Namespace Global.System.Windows.Media.Imaging
         Friend Overrides ReadOnly Property Format As ImageFormat = ImageFormat.Gif
     End Class
 
-    ''' <summary>JPEG エンコーダー（QualityLevel 1～100、既定 75）。</summary>
+    ''' <summary>JPEG エンコーダー（QualityLevel 1～100、既定 75）。フレームの解像度を JFIF の密度（dpi）に書く。</summary>
     Public NotInheritable Class JpegBitmapEncoder
         Inherits BitmapEncoder
 
@@ -227,7 +227,18 @@ Namespace Global.System.Windows.Media.Imaging
             Dim ici As ImageCodecInfo = ImageCodecInfo.GetImageEncoders().First(Function(c) c.FormatID = ImageFormat.Jpeg.Guid)
             Using eps As New EncoderParameters(1)
                 eps.Param(0) = New EncoderParameter(Encoder.Quality, CLng(QualityLevel))
-                Frames(0).m_bmp.Save(stream, ici, eps)
+                Using ms As New MemoryStream()
+                    Dim bmp As Bitmap = Frames(0).m_bmp
+                    bmp.Save(ms, ici, eps)
+                    Dim byt() As Byte = ms.ToArray()
+                    ' libgdiplus は密度を縦横比（単位 0、1:1）で書くので、APP0 の JFIF に dpi を入れる
+                    If byt.Length > 18 AndAlso Text.Encoding.ASCII.GetString(byt, 6, 5) = "JFIF" & ChrW(0) AndAlso bmp.HorizontalResolution > 0 Then
+                        byt(13) = 1
+                        byt(14) = CByte(CInt(bmp.HorizontalResolution) >> 8) : byt(15) = CByte(CInt(bmp.HorizontalResolution) And &HFF)
+                        byt(16) = CByte(CInt(bmp.VerticalResolution) >> 8) : byt(17) = CByte(CInt(bmp.VerticalResolution) And &HFF)
+                    End If
+                    stream.Write(byt, 0, byt.Length)
+                End Using
             End Using
         End Sub
     End Class

@@ -38,6 +38,11 @@ Public Class AddInSession
         m_thread = New Thread(
             Sub()
                 Try
+                    ' Mono's WindowsFormsSynchronizationContext posts (BackgroundWorker events, Post) through one control made
+                    ' on the first UI thread of the process; each session has a UI thread of its own, so it takes a new one.
+                    Dim ctlPost As New Control
+                    ctlPost.CreateControl()
+                    GetType(WindowsFormsSynchronizationContext).GetField("invoke_control", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)?.SetValue(Nothing, ctlPost)
                     m_host = New WordHost.WordHost(strFile, False)
                     AddHandler m_host.Shown, Sub() m_host.BeginInvoke(New Action(Sub() m_ready.Set()))
                     Application.Run(m_host)
@@ -80,7 +85,8 @@ Public Class AddInSession
     Public Function OnUI(Of T)(fn As Func(Of T)) As T
         Dim ar = m_host.BeginInvoke(fn)
         If Not ar.AsyncWaitHandle.WaitOne(120000) Then
-            Throw New TimeoutException("The UI thread is blocked: " & String.Join(", ", Application.OpenForms.OfType(Of Form)().Select(Function(f) f.Text)))
+            Throw New TimeoutException("The UI thread is blocked: " & String.Join(", ", Application.OpenForms.OfType(Of Form)().Select(
+                Function(f) f.Text & " " & CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))))
         End If
         Return DirectCast(m_host.EndInvoke(ar), T)
     End Function
