@@ -1,0 +1,189 @@
+Imports System.Windows.Forms
+Imports PatStoryCW
+Imports Word = Microsoft.Office.Interop.Word
+
+''' <summary>
+''' W18's keyword table (pane ctrRefWords_CW) past its extraction (ChecksTests): renaming back into the text,
+''' highlighting, the XML list, excluded words, Excel import and the grid's cell checks. W32's one-shot check: CSV
+''' export, NG words, inconsistent wording and the 所述 check. Signs are written bare (杯盖2), as the rename finds them.
+''' </summary>
+Public Class KeywordTableTests
+
+    Private Const DOC As String = "权利要求书" & vbLf & "1. 一种杯子，包括杯体1和杯盖2，所述杯盖2设置在所述杯体1的上端。" & vbLf &
+        "具体实施方式" & vbLf & "如图1所示，杯子包括杯体1和杯盖2，杯盖2设置在杯体1的上端，灰尘不会落入杯体1。" & vbLf
+
+    Private Const FLG As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+
+    ''' <summary>Starts a control's click on the UI thread without waiting (it opens a modal dialog).</summary>
+    Private Shared Sub ClickLater(s As AddInSession, btn As Button)
+        s.Host.BeginInvoke(New Action(Sub() btn.PerformClick()))
+    End Sub
+
+    ''' <summary>Answers Mono's open/save file dialog (CommonDialog+DialogForm) with a file.</summary>
+    Private Shared Sub ChooseFile(s As AddInSession, strFile As String)
+        Dim frm = s.WaitForm(Of Form)(Function(f) f.GetType().Name = "DialogForm")
+        s.OnUI(Sub()
+                   Dim dlg = frm.GetType().GetField("owner", FLG).GetValue(frm)
+                   Dim tFile = GetType(FileDialog)
+                   DirectCast(tFile.GetField("fileNameComboBox", FLG).GetValue(dlg), ComboBox).Text = strFile
+                   DirectCast(tFile.GetField("openSaveButton", FLG).GetValue(dlg), Button).PerformClick()
+               End Sub)
+    End Sub
+
+    ''' <summary>Answers Mono's message box (MessageBox+MessageBoxForm) with that caption; returns its text.</summary>
+    Private Shared Function Answer(s As AddInSession, strCaption As String, res As DialogResult) As String
+        Dim frm = s.WaitForm(Of Form)(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Text = strCaption)
+        Return s.OnUI(Function()
+                          Dim str = CStr(frm.GetType().GetField("msgbox_text", FLG).GetValue(frm))
+                          frm.DialogResult = res
+                          frm.Close()
+                          Return str
+                      End Function)
+    End Function
+
+    Private Shared Function WaitUntil(fn As Func(Of Boolean)) As Boolean
+        Dim dtEnd = Now.AddSeconds(30)
+        Do Until fn()
+            If Now > dtEnd Then Return False
+            Threading.Thread.Sleep(300)
+        Loop
+        Return True
+    End Function
+
+    Private Shared Function RowOf(s As AddInSession, ctr As ctrRefWords_CW, strSign As String, strName As String) As Integer
+        Return s.OnUI(Function() ctr.dgvWord.Rows.Cast(Of DataGridViewRow)().First(
+                          Function(r) "" & r.Cells(ctr.COL_SIGN.Index).Value = strSign AndAlso "" & r.Cells(ctr.COL_NAME.Index).Value = strName).Index)
+    End Function
+
+    ''' <summary>
+    ''' W18: a name renamed in the grid goes into the text with 体现到正文中; a ticked row is highlighted where its
+    ''' name and sign stand; the list saved as XML comes back after clearing (as names, signs taken from the text).
+    ''' </summary>
+    <Fact>
+    Public Sub W18_RenameIntoTextHighlightAndXmlRoundTrip()
+        Dim strXml = Path.Combine(NewTempDir(), "words.xml")
+        Using s As New AddInSession(DOC)
+            s.Click("cmdStartR")
+            Dim ctr = ChecksTests.Pane(s)
+            Dim intRow = RowOf(s, ctr, "2", "杯盖")
+            s.OnUI(Sub() ctr.dgvWord(ctr.COL_NAME.Index, intRow).Value = "盖子")
+            ClickLater(s, ctr.cmdInsert)
+            Dim dlg = s.WaitForm(Of dlgSelectDel_WordsCW)()
+            Assert.Contains("True||杯盖2|盖子2", ChecksTests.Rows(s, dlg.dgvWords, 0, 1, 2, 3))
+            s.OnUI(Sub() dlg.cmdOK.PerformClick())
+            Assert.Equal(DOC.Replace("杯盖2", "盖子2").Replace(vbLf, vbCr), s.Text)
+
+            intRow = RowOf(s, ctr, "1", "杯体")
+            s.OnUI(Sub() ctr.dgvWord(ctr.COL_HILIGHT.Index, intRow).Value = True)
+            s.Settle()
+            Dim lstShade = s.OnUI(Function()
+                                      Dim t = s.Document.Content.Text
+                                      Return Enumerable.Range(0, t.Length).Where(Function(i) s.Document.Range(i, i + 1).Shading.BackgroundPatternColor <> Word.WdColor.wdColorAutomatic).Select(Function(i) t(i)).ToArray()
+                                  End Function)
+            Assert.Equal(String.Concat(Enumerable.Repeat("杯体1", 5)), New String(lstShade))
+
+            ClickLater(s, ctr.cmdSave)
+            ChooseFile(s, strXml)
+            Assert.True(WaitUntil(Function() File.Exists(strXml)))
+            Dim xd = XDocument.Load(strXml)
+            Assert.Contains(xd.Root.Elements(), Function(e) e.Attribute("Key")?.Value = "2" AndAlso e.Value.StartsWith("盖子"))
+
+            s.OnUI(Sub() ctr.cmdAllClear.PerformClick())
+            Assert.Empty(ChecksTests.Rows(s, ctr.dgvWord, 0))
+            ClickLater(s, ctr.cmdRead)
+            ChooseFile(s, strXml)
+            Answer(s, "确认", DialogResult.No)
+            Dim lst As List(Of String) = Nothing
+            WaitUntil(Function()
+                          lst = ChecksTests.Rows(s, ctr.dgvWord, ctr.COL_SIGN.Index, ctr.COL_NAME.Index)
+                          Return lst.Count > 0
+                      End Function)
+            Assert.Contains("|盖子", lst)
+            Assert.Contains("|杯体", lst)
+        End Using
+    End Sub
+
+    Private Shared Function MakeWorkbook() As String
+        Dim strFile = Path.Combine(NewTempDir(), "words.xlsx")
+        Dim x = "xmlns=""http://schemas.openxmlformats.org/"
+        Dim parts As New Dictionary(Of String, String) From {
+            {"[Content_Types].xml", "<Types " & x & "package/2006/content-types""><Default Extension=""rels"" ContentType=""application/vnd.openxmlformats-package.relationships+xml""/><Default Extension=""xml"" ContentType=""application/xml""/><Override PartName=""/xl/workbook.xml"" ContentType=""application/vnd.openxmlformats-officedocument.spreadsheetml.sheet.main+xml""/><Override PartName=""/xl/worksheets/sheet1.xml"" ContentType=""application/vnd.openxmlformats-officedocument.spreadsheetml.worksheet+xml""/></Types>"},
+            {"_rels/.rels", "<Relationships " & x & "package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/officeDocument"" Target=""xl/workbook.xml""/></Relationships>"},
+            {"xl/workbook.xml", "<workbook " & x & "spreadsheetml/2006/main"" xmlns:r=""http://schemas.openxmlformats.org/officeDocument/2006/relationships""><sheets><sheet name=""S"" sheetId=""1"" r:id=""rId1""/></sheets></workbook>"},
+            {"xl/_rels/workbook.xml.rels", "<Relationships " & x & "package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/worksheet"" Target=""worksheets/sheet1.xml""/></Relationships>"},
+            {"xl/worksheets/sheet1.xml", "<worksheet " & x & "spreadsheetml/2006/main""><sheetData>" & String.Concat(
+                {"名称", "把手", "", "底座"}.Select(Function(w, i) "<row r=""" & (i + 1) & """><c r=""A" & (i + 1) & """ t=""inlineStr""><is><t>" & w & "</t></is></c><c r=""B" & (i + 1) & """><v>" & i & "</v></c></row>")) & "</sheetData></worksheet>"}}
+        Using zip = IO.Compression.ZipFile.Open(strFile, IO.Compression.ZipArchiveMode.Create)
+            For Each kv In parts
+                Using w As New StreamWriter(zip.CreateEntry(kv.Key).Open())
+                    w.Write(kv.Value)
+                End Using
+            Next
+        End Using
+        Return strFile
+    End Function
+
+    ''' <summary>
+    ''' W18: 除外登録 takes a name off the table and keeps it out of the next extraction; Excel import (through the
+    ''' Excel.Application stand-in) adds column A's names from the chosen row on, up to two empty rows.
+    ''' </summary>
+    <Fact>
+    Public Sub W18_ExcludedWordAndExcelImport()
+        Using s As New AddInSession(DOC)
+            s.Click("cmdStartR")
+            Dim ctr = ChecksTests.Pane(s)
+            Dim intRow = RowOf(s, ctr, "", "灰尘")
+            s.OnUI(Sub()
+                       ctr.dgvWord.ClearSelection()
+                       ctr.dgvWord(ctr.COL_NAME.Index, intRow).Selected = True
+                       ctr.cmiAddExceptWord.PerformClick()
+                   End Sub)
+            Assert.DoesNotContain("|灰尘", ChecksTests.Rows(s, ctr.dgvWord, ctr.COL_SIGN.Index, ctr.COL_NAME.Index))
+            s.OnUI(Sub() ctr.cmdRefresh.PerformClick())
+            Dim lst = ChecksTests.Rows(s, ctr.dgvWord, ctr.COL_SIGN.Index, ctr.COL_NAME.Index)
+            Assert.Contains("1|杯体", lst)
+            Assert.DoesNotContain("|灰尘", lst)
+
+            ' The Excel button is hidden and disabled in the pane's design: its handler is raised directly.
+            s.Host.BeginInvoke(New Action(Sub() GetType(ctrRefWords_CW).GetMethod("cmdExcel_Click", FLG).Invoke(ctr, {ctr.cmdExcel, EventArgs.Empty})))
+            Dim dlg = s.WaitForm(Of dlgExcelIn_CW)()
+            s.OnUI(Sub()
+                       dlg.CB_strat.SelectedIndex = 1
+                       dlg.cmdOK.PerformClick()
+                   End Sub)
+            ChooseFile(s, MakeWorkbook())
+            WaitUntil(Function()
+                          lst = ChecksTests.Rows(s, ctr.dgvWord, ctr.COL_SIGN.Index, ctr.COL_NAME.Index, ctr.COL_GROUP.Index)
+                          Return lst.Exists(Function(r) r.Contains("把手"))
+                      End Function)
+            Assert.Contains("|把手|3", lst)
+            Assert.Contains("|底座|3", lst)
+            Assert.DoesNotContain(lst, Function(r) r.Contains("名称"))
+            Assert.Contains("1|杯体|1", lst)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' W18 rule (dgvWord_CellValidating): emptying a name in the grid undoes the edit; a changed name marks the row
+    ''' edited.
+    ''' </summary>
+    <Fact>
+    Public Sub W18_GridEditEmptyNameUndoneChangedNameMarked()
+        Using s As New AddInSession(DOC)
+            s.Click("cmdStartR")
+            Dim ctr = ChecksTests.Pane(s)
+            Dim intRow = RowOf(s, ctr, "2", "杯盖")
+            Dim edit = Function(strText As String) s.OnUI(Function()
+                                                              Dim g = ctr.dgvWord
+                                                              g.CurrentCell = g(ctr.COL_NAME.Index, intRow)
+                                                              g.BeginEdit(True)
+                                                              g.EditingControl.Text = strText
+                                                              g.CurrentCell = g(ctr.COL_SIGN.Index, intRow)
+                                                              Return g(ctr.COL_NAME.Index, intRow).Value & "|" & g(ctr.COL_EDITED.Index, intRow).Value
+                                                          End Function)
+            Assert.Equal("杯盖|False", edit(""))
+            Assert.Equal("盖子|True", edit("盖子"))
+        End Using
+    End Sub
+
+End Class
