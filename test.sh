@@ -1,5 +1,5 @@
 #!/usr/bin/env bash
-# Builds every part and runs all tests under mono (Windows Forms tests need an X display: xvfb-run).
+# Builds every part and runs all tests under mono (Windows Forms tests need an X display: one Xvfb for the run).
 # Each test class runs in a runner of its own, with a scratch HOME and registry: the add-in keeps static state,
 # its settings and keys there. Arguments name classes to run (e.g. DraftingTests); none runs them all.
 set -eo pipefail
@@ -9,13 +9,20 @@ dotnet build All.sln -c Debug -nologo -v q
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 classes=("$@")
 [ ${#classes[@]} -gt 0 ] || mapfile -t classes < <(grep -rl "<Fact" tests --include=*.vb | xargs grep -h "^Public Class" | awk '{print $3}' | sort)
+# Xvfb picks a free display and writes its number to fd 3 once it accepts connections.
+dispfile=$(mktemp)
+Xvfb -displayfd 3 -screen 0 1280x1024x24 -nolisten tcp 3>"$dispfile" >/dev/null 2>&1 &
+xvfb=$!
+trap 'kill $xvfb 2>/dev/null || true' EXIT
+for _ in $(seq 300); do [ -s "$dispfile" ] && break; sleep 0.1; done
+export DISPLAY=":$(tr -d '\n' < "$dispfile")"
 log=/tmp/xunit${BUILD_SLOT}.out
 : > "$log"
 rc=0
 for c in "${classes[@]}"; do
     scratch=$(mktemp -d)
     # Output goes to a file, not a pipe: the phrase engine the add-in starts would hold a pipe open.
-    HOME="$scratch" MONO_REGISTRY_PATH="$scratch/registry" timeout 900 xvfb-run -a mono "$runner" "out${BUILD_SLOT}/Tests.dll" \
+    HOME="$scratch" MONO_REGISTRY_PATH="$scratch/registry" timeout 900 mono "$runner" "out${BUILD_SLOT}/Tests.dll" \
         -parallel none -noshadow -class "Tests.$c" > "$log.1" 2>&1 || rc=1
     cat "$log.1" | tee -a "$log" | grep -vE "^\s+at |^\s*$" || true
     # End the engines the tests left running.

@@ -1,3 +1,4 @@
+Imports System.Diagnostics
 Imports System.Threading
 Imports System.Windows.Forms
 Imports Microsoft.Office.Tools.Ribbon
@@ -56,6 +57,27 @@ Public Class AddInSession
         m_thread.Start()
         If Not m_ready.Wait(120000) Then Throw New TimeoutException("The host did not start.")
         If m_exStart IsNot Nothing Then Throw New Exception("The host failed to start.", m_exStart)
+        WaitEngine(True)
+    End Sub
+
+    ''' <summary>
+    ''' Waits up to a minute until the phrase engine (a process named server) listens on its port, or with blnUp
+    ''' False, until none runs. The add-in waits only for the process to exist, and ends it without waiting for it
+    ''' to exit; the stand-in takes a moment before it listens.
+    ''' </summary>
+    Public Shared Sub WaitEngine(blnUp As Boolean)
+        Dim dtEnd = Now.AddSeconds(60)
+        Do While Now < dtEnd AndAlso Process.GetProcessesByName("server").Length > 0
+            If blnUp Then
+                Try
+                    Using tc As New Net.Sockets.TcpClient("127.0.0.1", 46145)
+                        Return
+                    End Using
+                Catch ex As Net.Sockets.SocketException
+                End Try
+            End If
+            Thread.Sleep(200)
+        Loop
     End Sub
 
     Public ReadOnly Property Host As WordHost.WordHost
@@ -156,6 +178,7 @@ Public Class AddInSession
                                           End Sub))
             m_thread.Join(30000)
         End If
+        WaitEngine(False)
         ' VSTO loads each add-in in an AppDomain of its own: Globals takes its factory and add-in once. The next
         ' session in this process loads the add-in anew, so they are cleared here.
         Dim tGlobals = GetType(PatStoryCW.ThisAddIn_CW).Assembly.GetType("PatStoryCW.Globals")
