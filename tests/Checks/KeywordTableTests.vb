@@ -20,7 +20,7 @@ Public Class KeywordTableTests
     End Sub
 
     ''' <summary>Answers Mono's open/save file dialog (CommonDialog+DialogForm) with a file.</summary>
-    Private Shared Sub ChooseFile(s As AddInSession, strFile As String)
+    Friend Shared Sub ChooseFile(s As AddInSession, strFile As String)
         Dim frm = s.WaitForm(Of Form)(Function(f) f.GetType().Name = "DialogForm")
         s.OnUI(Sub()
                    Dim dlg = frm.GetType().GetField("owner", FLG).GetValue(frm)
