@@ -509,34 +509,6 @@ Partial Public Class clsPatStory_Common_CW_BL
     End Function
 
     ''' <summary>
-    ''' Returns True when more than 85% of the locked bytes satisfy cz. The count includes every
-    ''' colour channel and the row padding. The work is done on a clone so that the caller's bitmap
-    ''' is never locked.
-    ''' </summary>
-    Public Shared Function IsBlackWhite(bmpOrg As Bitmap) As Boolean
-        Dim blnResult As Boolean
-        Using bmpWork As Bitmap = CType(bmpOrg.Clone(), Bitmap)
-            Dim bmpData As BitmapData
-            Dim bytData() As Byte
-            Dim intCount, intHeight, intTotal, intStride As Integer
-            Dim intWidth As Integer = bmpWork.Width
-            intHeight = bmpWork.Height
-            Dim ptr As IntPtr
-            Dim rect As New Rectangle(0, 0, intWidth, intHeight)
-            bmpData = bmpWork.LockBits(rect, ImageLockMode.ReadOnly, PixelFormat.Format24bppRgb)
-            intStride = bmpData.Stride
-            ReDim bytData(intStride * intHeight - 1)
-            ptr = bmpData.Scan0
-            Marshal.Copy(ptr, bytData, 0, intStride * intHeight)
-            bmpWork.UnlockBits(bmpData)
-            intTotal = bytData.Length
-            intCount = bytData.Where(New Func(Of Byte, Boolean)(AddressOf cz)).Count()
-            blnResult = intCount / intTotal > 0.85
-        End Using
-        Return blnResult
-    End Function
-
-    ''' <summary>
     ''' Weights are 0.299, 0.587 and 0.114. Their sum is 1, so the result stays within 0..255 and
     ''' fits a byte.
     ''' </summary>

@@ -128,7 +128,7 @@ Partial Public Class clsPatStory_DocCommon_CW
             Next sameItemEle
         Next keyWordEle
 
-        adrRangeKeyWord = drKeyWord.Where(AddressOf AdrRangeKeyWordWhereFn1).ToArray()
+        adrRangeKeyWord = drKeyWord.Where(AddressOf FuncHeydKeyWord).ToArray()
 
         If adrRangeKeyWord.Length > 0 Then
 
@@ -153,9 +153,9 @@ Partial Public Class clsPatStory_DocCommon_CW
                 Dim idRegText As String = "^(.+)" & ITEM_ID_DELIMITER
                 Dim idMatch As Match = Regex.Match("" & preCell, idRegText)
                 If idMatch.Success Then
-                    Dim strd As New clsPatStory_DocCommon_CW.AnonymousClass_strd()
-                    strd.strg = idMatch.Groups(1).Value
-                    Dim itemIdCollec As List(Of SameItemID) = SameItemIDs.FindAll(AddressOf strd.SameItemIdPreFn)
+                    Dim strd As New clsPatStory_DocCommon_CW.SameIDItem()
+                    strd.ItemID = idMatch.Groups(1).Value
+                    Dim itemIdCollec As List(Of SameItemID) = SameItemIDs.FindAll(AddressOf strd.FuncItem)
                     If itemIdCollec.Count > 0 Then
                         For Each item As SameItemID In itemIdCollec
                             Dim itemKeyCollec As New List(Of String)
@@ -192,7 +192,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                 preResultStr = preResultStr & preCell
             Next preIdx
             strText = preResultStr
-            adrRangeKeyWord = drKeyWord.Where(AddressOf AdrRangeKeyWordWhereFn2).ToArray()
+            adrRangeKeyWord = drKeyWord.Where(AddressOf FuncNoHeydKeyWord).ToArray()
             SetItemDelimiter_Sub(strText, strDocID, strParentID, dtc, adrRangeKeyWord, retCountUpAlphabet)
             ' Replace changes every occurrence, so markers copied into tags by the second pass are
             ' restored too.
@@ -205,7 +205,7 @@ Partial Public Class clsPatStory_DocCommon_CW
         '再帰処理で求められたセパレートキーワードが親項目の場合も考えられるので、
         '再帰処理で求められたセパレートキーワード一覧を再検索し、
         '親項目なら再帰処理する
-        lstParentItemId = lstParentItemId.Where(AddressOf LstParentItemIdWhereFn).ToList()    '2014/02/26 追加
+        lstParentItemId = lstParentItemId.Where(AddressOf FuncNumericOrNoNumeric).ToList()    '2014/02/26 追加
 
         ' Only children directly under strParentID are considered; a warning needs dtc, while
         ' recursion runs whether or not dtc is given.

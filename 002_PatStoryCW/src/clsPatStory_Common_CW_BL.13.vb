@@ -75,11 +75,6 @@ Partial Public Class clsPatStory_Common_CW_BL
         Tips = 1
     End Enum
 
-    Public Interface IHelpButtonControlForm
-        ReadOnly Property HelpKey() As String
-        ReadOnly Property Hash() As String
-    End Interface
-
     Public Enum IMAGE_ANGLE As Integer
         Angle0 = 0
         Angle90 = 1

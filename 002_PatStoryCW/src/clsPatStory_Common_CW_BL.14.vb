@@ -1,9 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports System.Drawing.Imaging
-Imports System.Runtime.InteropServices
-
 Partial Public Class clsPatStory_Common_CW_BL
 
     ''' <summary>
@@ -24,14 +21,6 @@ Partial Public Class clsPatStory_Common_CW_BL
         End Enum
 
         ''' <summary>
-        ''' システム除外語の分類
-        ''' </summary>
-        Private Enum pintWordClass As Integer
-            wordClassOther = EXCEPT_TYPE.Include    '語句に含まれる語
-            wordClassTwo = EXCEPT_TYPE.Finish       '方位詞など語句の末尾の語
-        End Enum
-
-        ''' <summary>
         ''' 用語（受容語）テーブル
         ''' </summary>
         Default Public ReadOnly Property Item(ByVal blnAddProgrammedWord As Boolean) As DataTable
@@ -41,38 +30,5 @@ Partial Public Class clsPatStory_Common_CW_BL
         End Property
 
     End Class
-
-    ''' <summary>
-    ''' 白黒画像（ほぼ黒か白の値だけでできている）かどうか
-    ''' </summary>
-    Public Shared Function IsBlackWhite(bmpOrg As Bitmap) As Boolean
-        Dim blnResult As Boolean
-        Using bmpWork As Bitmap = CType(bmpOrg.Clone(), Bitmap)
-            Dim bmpData As BitmapData
-            Dim bytData() As Byte
-            Dim intCount, intHeight, intTotal, intStride As Integer
-            Dim intWidth As Integer = bmpWork.Width
-            intHeight = bmpWork.Height
-            Dim ptr As IntPtr
-            Dim rect As New Rectangle(0, 0, intWidth, intHeight)
-            bmpData = bmpWork.LockBits(rect, ImageLockMode.ReadOnly, PixelFormat.Format24bppRgb)
-            intStride = bmpData.Stride
-            ReDim bytData(intStride * intHeight - 1)
-            ptr = bmpData.Scan0
-            Marshal.Copy(ptr, bytData, 0, intStride * intHeight)
-            bmpWork.UnlockBits(bmpData)
-            intTotal = bytData.Length
-            intCount = bytData.Where(New Func(Of Byte, Boolean)(AddressOf cz)).Count()
-            blnResult = intCount / intTotal > 0.85
-        End Using
-        Return blnResult
-    End Function
-
-    ''' <summary>
-    ''' 黒または白に近い値か
-    ''' </summary>
-    Private Shared Function cz(ByVal bytValue As Byte) As Boolean
-        Return bytValue < &H20 OrElse bytValue > &HDF
-    End Function
 
 End Class
