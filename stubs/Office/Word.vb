@@ -587,18 +587,18 @@ Namespace Microsoft.Office.Interop.Word
         End Sub
 
         Public Sub InsertBefore(Text As String)
-            Text = Text.Replace(vbCrLf, vbCr)
-            Dim intStart As Integer = m_start
-            Dim intEnd As Integer = m_end
-            m_story.Replace(m_start, m_start, Text)
-            SetRange(intStart, intEnd + Text.Length)
+            InsertAt(m_start, Text)
         End Sub
 
         Public Sub InsertAfter(Text As String)
+            InsertAt(m_end, Text)
+        End Sub
+
+        Private Sub InsertAt(intPos As Integer, Text As String)
             Text = Text.Replace(vbCrLf, vbCr)
             Dim intStart As Integer = m_start
             Dim intEnd As Integer = m_end
-            m_story.Replace(m_end, m_end, Text)
+            m_story.Replace(intPos, intPos, Text)
             SetRange(intStart, intEnd + Text.Length)
         End Sub
 

@@ -162,8 +162,7 @@ Namespace Global.System.Windows.Forms
 
         ''' <summary>選択を設定し、表示にも反映する</summary>
         Friend Sub SetSelection(intStart As Integer, intEnd As Integer)
-            m_intSelStart = intStart
-            m_intSelEnd = intEnd
+            TakeSelection(intStart, intEnd)
             If m_wb IsNot Nothing Then m_wb.ShowSelection(intStart, intEnd)
         End Sub
 
@@ -196,9 +195,7 @@ Namespace Global.System.Windows.Forms
             If intStart <= 0 AndAlso intEnd >= intOldLen Then
                 ' 本文全体
                 elmParent = Body
-                For Each elm As HtmlElement In elmParent.m_lstChild.ToArray()
-                    elm.Detach()
-                Next
+                elmParent.DetachChildren()
                 intIdx = 0
             Else
                 If intEnd > intStart Then
@@ -208,15 +205,7 @@ Namespace Global.System.Windows.Forms
                 GetInsertPoint(Map, intStart, elmParent, intIdx)
             End If
 
-            If strHtml <> "" Then
-                Dim elmFrag As New HtmlElement("#frag")
-                HtmlElement.Parse(strHtml, elmFrag)
-                For Each elm As HtmlElement In elmFrag.m_lstChild.ToArray()
-                    elm.Detach()
-                    elmParent.InsertChild(intIdx, elm)
-                    intIdx += 1
-                Next
-            End If
+            If strHtml <> "" Then elmParent.InsertHtml(intIdx, strHtml)
 
             Invalidate()
             Dim intLen As Integer = Map.Length - (intOldLen - (intEnd - intStart))
@@ -592,8 +581,12 @@ Namespace Global.System.Windows.Forms
             ''' <summary>"StartToEnd" なら、この範囲の開始を rng の終了へ</summary>
             Public Sub setEndPoint(how As String, rng As TextRange)
                 Dim astr() As String = LCase(how).Split(New String() {"to"}, StringSplitOptions.None)
-                Dim intPos As Integer = rng.GetPoint(astr(1))
-                If astr(0) = "start" Then
+                SetPoint(astr(0), rng.GetPoint(astr(1)))
+            End Sub
+
+            ''' <summary>開始（"start"）または終了を intPos へ（もう一方の端を越えれば、それも動かす）</summary>
+            Private Sub SetPoint(strWhich As String, intPos As Integer)
+                If strWhich = "start" Then
                     m_intStart = intPos
                     If m_intEnd < m_intStart Then m_intEnd = m_intStart
                 Else
@@ -612,22 +605,19 @@ Namespace Global.System.Windows.Forms
 
             ''' <summary>開始を文字単位で動かす（動いた文字数を返す）</summary>
             Public Function moveStart(unit As String, Optional count As Integer = 1) As Integer
-                Fix()
-                Dim intOld As Integer = m_intStart
-                m_intStart = Math.Min(Math.Max(m_intStart + count, 0), m_doc.Map.Length)
-                If m_intEnd < m_intStart Then m_intEnd = m_intStart
-                m_elmHint = Nothing
-                Return m_intStart - intOld
+                Return MovePoint("start", count)
             End Function
 
             ''' <summary>終了を文字単位で動かす（動いた文字数を返す）</summary>
             Public Function moveEnd(unit As String, Optional count As Integer = 1) As Integer
-                Fix()
-                Dim intOld As Integer = m_intEnd
-                m_intEnd = Math.Min(Math.Max(m_intEnd + count, 0), m_doc.Map.Length)
-                If m_intStart > m_intEnd Then m_intStart = m_intEnd
-                m_elmHint = Nothing
-                Return m_intEnd - intOld
+                Return MovePoint("end", count)
+            End Function
+
+            Private Function MovePoint(strWhich As String, count As Integer) As Integer
+                Dim intOld As Integer = GetPoint(strWhich)
+                Dim intNew As Integer = Math.Min(Math.Max(intOld + count, 0), m_doc.Map.Length)
+                SetPoint(strWhich, intNew)
+                Return intNew - intOld
             End Function
 
             Public Function getBookmark() As String
@@ -859,9 +849,7 @@ Namespace Global.System.Windows.Forms
                 Return sb.ToString()
             End Get
             Set(value As String)
-                For Each elm As HtmlElement In m_lstChild.ToArray()
-                    elm.Detach()
-                Next
+                DetachChildren()
                 Parse("" & value, Me)
                 Changed()
             End Set
@@ -877,14 +865,8 @@ Namespace Global.System.Windows.Forms
                 If m_elmParent Is Nothing Then Return
                 Dim elmParent As HtmlElement = m_elmParent
                 Dim intIdx As Integer = elmParent.m_lstChild.IndexOf(Me)
-                Dim elmFrag As New HtmlElement("#frag")
-                Parse("" & value, elmFrag)
                 Detach()
-                For Each elm As HtmlElement In elmFrag.m_lstChild.ToArray()
-                    elm.Detach()
-                    elmParent.InsertChild(intIdx, elm)
-                    intIdx += 1
-                Next
+                elmParent.InsertHtml(intIdx, "" & value)
                 elmParent.Changed()
             End Set
         End Property
@@ -895,9 +877,7 @@ Namespace Global.System.Windows.Forms
                 Return New HtmlDocument.TextMap(Me, False).Text
             End Get
             Set(value As String)
-                For Each elm As HtmlElement In m_lstChild.ToArray()
-                    elm.Detach()
-                Next
+                DetachChildren()
                 Dim astrLine() As String = Regex.Split("" & value, "\r\n|\r|\n")
                 For i As Integer = 0 To astrLine.Length - 1
                     If i > 0 Then InsertChild(m_lstChild.Count, New HtmlElement("br"))
@@ -1017,6 +997,23 @@ Namespace Global.System.Windows.Forms
                 m_elmParent.m_lstChild.Remove(Me)
                 m_elmParent = Nothing
             End If
+        End Sub
+
+        Friend Sub DetachChildren()
+            For Each elm As HtmlElement In m_lstChild.ToArray()
+                elm.Detach()
+            Next
+        End Sub
+
+        ''' <summary>HTML を読んで intIdx の位置に子として入れる</summary>
+        Friend Sub InsertHtml(intIdx As Integer, strHtml As String)
+            Dim elmFrag As New HtmlElement("#frag")
+            Parse(strHtml, elmFrag)
+            For Each elm As HtmlElement In elmFrag.m_lstChild.ToArray()
+                elm.Detach()
+                InsertChild(intIdx, elm)
+                intIdx += 1
+            Next
         End Sub
 
         ''' <summary>テキストノードを intOff で二つに分ける（後ろは直後の兄弟になる）</summary>
