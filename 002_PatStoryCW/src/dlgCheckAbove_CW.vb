@@ -19,7 +19,7 @@ Public Class dlgCheckAbove_CW
         If ClaimD Is Nothing Then Exit Sub
 
         Dim infClaimWords As New clsPatStory_Common_CW_BL.ClaimWordsInfo(True)
-        m_lstAboveWord = (From sw In clsPatStory_DocCommon_CW.GetWordsFromDocText(ClaimD.Text, infClaimWords, clsPatStory_DocCommon_CW.WORD_TYPE.WithAboveWordOnly, True, oWin, rbn)
+        m_lstAboveWord = (From sw In clsPatStory_DocCommon_CW.GetWordsFromDocText(ClaimD.Text, infClaimWords, clsPatStory_DocCommon_CW.WORD_TYPE.WithAboveWordOnly, False, oWin, rbn)
                           Where sw.Word <> ""
                           Select sw.Word Distinct).ToList
 

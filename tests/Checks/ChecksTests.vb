@@ -129,4 +129,42 @@ Public Class ChecksTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' W32: a word of the NG list checked in the specification (国际领先) is warned in 基本信息检查; the ticked
+    ''' warnings go to a CSV file under the document's name.
+    ''' </summary>
+    <Fact>
+    Public Sub W32_NgWordWarnedAndExportedToCsv()
+        Dim strCsv = Path.Combine(NewTempDir(), "warn.csv")
+        Using s As New AddInSession(Doc("所述杯体（1）的侧面设有杯盖（2）。").Replace("提供一种带", "提供一种国际领先的带"))
+            s.ClickAsync("cmdALLChk")
+            Dim dlg = s.WaitForm(Of dlgCheckClaim_CW)()
+            Dim intRow = Rows(s, dlg.dgvMsg, dlg.COL_ITEM_NAME.Index, dlg.COL_ITEM_MSG.Index).IndexOf("发明内容|在本文中使用了被设定为禁止语句的""国际领先""。")
+            Assert.True(intRow >= 0)
+            s.OnUI(Sub()
+                       dlg.tabCheckClaim.SelectedTab = dlg.tpgBatchCheck
+                       dlg.dgvMsg(dlg.DGV_CHECK.Index, intRow).Value = True
+                   End Sub)
+            s.Host.BeginInvoke(New Action(Sub() dlg.cmdExportListCSV.PerformClick()))
+            KeywordTableTests.ChooseFile(s, strCsv)
+            Assert.Equal("输出警告信息列表。", KeywordTableTests.Answer(s, "完成", DialogResult.OK))
+        End Using
+        Assert.Equal({"""文件名：doc.txt""", """文件名"",""项目"",""警告信息""", """说明书"",""发明内容"",""在本文中使用了被设定为禁止语句的""""国际领先""""。"""},
+                     File.ReadAllLines(strCsv))
+    End Sub
+
+    ''' <summary>
+    ''' W32 with 所述 in the claims: the keyword table is filled from dlgCheckAbove_CW's terms, those after 所述 and
+    ''' the subject of a claim referred to (杯子, written without 所述).
+    ''' </summary>
+    <Fact>
+    Public Sub W32_AboveTermsFillKeywordTable()
+        Using s As New AddInSession(Doc("所述杯体（1）的侧面设有杯盖（2）。").Replace("所述的杯子", "的杯子"))
+            s.ClickAsync("cmdALLChk")
+            s.WaitForm(Of dlgCheckClaim_CW)()
+            Dim ctr = Pane(s)
+            Assert.Equal({"|杯体", "|杯子", "|杯盖"}, Rows(s, ctr.dgvWord, ctr.COL_SIGN.Index, ctr.COL_NAME.Index).OrderBy(Function(x) x))
+        End Using
+    End Sub
+
 End Class

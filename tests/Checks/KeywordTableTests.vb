@@ -31,7 +31,7 @@ Public Class KeywordTableTests
     End Sub
 
     ''' <summary>Answers Mono's message box (MessageBox+MessageBoxForm) with that caption; returns its text.</summary>
-    Private Shared Function Answer(s As AddInSession, strCaption As String, res As DialogResult) As String
+    Friend Shared Function Answer(s As AddInSession, strCaption As String, res As DialogResult) As String
         Dim frm = s.WaitForm(Of Form)(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Text = strCaption)
         Return s.OnUI(Function()
                           Dim str = CStr(frm.GetType().GetField("msgbox_text", FLG).GetValue(frm))
@@ -71,7 +71,10 @@ Public Class KeywordTableTests
             Dim dlg = s.WaitForm(Of dlgSelectDel_WordsCW)()
             Assert.Contains("True||杯盖2|盖子2", ChecksTests.Rows(s, dlg.dgvWords, 0, 1, 2, 3))
             s.OnUI(Sub() dlg.cmdOK.PerformClick())
-            Assert.Equal(DOC.Replace("杯盖2", "盖子2").Replace(vbLf, vbCr), s.Text)
+            ' The rename runs once the dialog's modal loop has ended.
+            Dim strRenamed = DOC.Replace("杯盖2", "盖子2").Replace(vbLf, vbCr)
+            WaitUntil(Function() s.Text = strRenamed)
+            Assert.Equal(strRenamed, s.Text)
 
             intRow = RowOf(s, ctr, "1", "杯体")
             s.OnUI(Sub() ctr.dgvWord(ctr.COL_HILIGHT.Index, intRow).Value = True)
