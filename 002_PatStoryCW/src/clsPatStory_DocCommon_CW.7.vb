@@ -228,7 +228,7 @@ Partial Public Class clsPatStory_DocCommon_CW
             Dim strIDItem As String = lstItemID(ix)
             drsItem = m_dtDocItem.Select("DOC_ID " & clsUtil_CW.ConvSQLChar_WhereEqual(strDocID, False) & " AND PARENT_ID = '" & clsUtil_CW.ConvEscSingleQuot(strParentID) & "' AND ID " & clsUtil_CW.ConvSQLChar_WhereEqual(strIDItem, False))
             If drsItem.Length > 0 Then
-                If clsUtil_CW.ConvStrToBln(CStr(drsItem(0)("REQUIRED"))) = True Then
+                If clsUtil_CW.ConvStrToBln(CStr(drsItem(0)("REQUIRED"))) = True AndAlso lstKeyWord.Contains(strIDItem) = False Then
                     ' When dtc is Nothing no warning is recorded, but recursion still runs.
                     If dtc IsNot Nothing Then
                         dtc.AddWarn(strDocID, strParentID, strParentItemName, DataCheckWarn.CHECK_TYPE.NO_ITEM, DataCheckWarn.MEDIUM_TYPE.MEDIUM_BOTH, DataCheckWarn.WARN_TYPE.DEFAULT_VALUE, _

@@ -63,7 +63,9 @@ Public Class ChecksTests
             Assert.Equal({"杯体|（1）|杯体", "杯盖|（2）|杯盖", "杯盖|（2）|杯盖（3）"},
                          Rows(s, dlg.dgvWords, dlg.COL_WORD.Index, dlg.COL_SIGN.Index, dlg.COL_ORIGINAL_TEXT.Index).OrderBy(Function(x) x))
             s.OnUI(Sub() dlg.cmdOK.PerformClick())
-            Assert.Contains(CLAIM2 & "所述杯体（1）的侧面设有杯盖（2）和杯盖（2）以及杯体（1）。" & vbCr, s.Text)
+            ' The signs go in once the dialog's modal loop has ended.
+            Dim strSigned = CLAIM2 & "所述杯体（1）的侧面设有杯盖（2）和杯盖（2）以及杯体（1）。" & vbCr
+            ExampleTests.WaitUntil(s, Function() s.Document.Content.Text.Contains(strSigned))
         End Using
     End Sub
 
@@ -151,6 +153,23 @@ Public Class ChecksTests
         End Using
         Assert.Equal({"""文件名：doc.txt""", """文件名"",""项目"",""警告信息""", """说明书"",""发明内容"",""在本文中使用了被设定为禁止语句的""""国际领先""""。"""},
                      File.ReadAllLines(strCsv))
+    End Sub
+
+    ''' <summary>
+    ''' W32 rule: 基本信息检查 warns "尚未描述" only for a required item the specification lacks (背景技术 left out),
+    ''' none for a complete one (the title under its heading 发明名称).
+    ''' </summary>
+    <Fact>
+    Public Sub W32_BasicInfoWarnsOnlyMissingItems()
+        Dim strDoc = Doc("所述杯体（1）的侧面设有杯盖（2）。").Replace(vbLf & "杯子" & vbLf, vbLf & "发明名称" & vbLf & "杯子" & vbLf)
+        For Each strCut In {"", "背景技术" & vbLf & "现有的杯子没有杯盖，灰尘容易落入杯中。" & vbLf}
+            Using s As New AddInSession(If(strCut = "", strDoc, strDoc.Replace(strCut, "")))
+                s.ClickAsync("cmdALLChk")
+                Dim dlg = s.WaitForm(Of dlgCheckClaim_CW)()
+                Assert.Equal(If(strCut = "", {}, {"项""背景技术""尚未描述。"}),
+                             Rows(s, dlg.dgvMsg, dlg.COL_ITEM_MSG.Index).Where(Function(m) m.Contains("尚未描述")))
+            End Using
+        Next
     End Sub
 
     ''' <summary>
