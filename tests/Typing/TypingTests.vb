@@ -126,8 +126,10 @@ Public Class TypingTests
                 s.Host.BeginInvoke(New Action(Sub() dlg.cmdOK.PerformClick()))
                 Assert.True(WaitUntil(Function() s.OnUI(Function() Not dlg.Visible)))
 
+                ' The dictionary is written and the engine restarted once the dialog's modal loop has ended.
+                WaitUntil(Function() File.ReadAllLines(strDict).Length > 1)
                 Assert.Equal({clsAILink.ACCEPT1, "旋转驱动"}, File.ReadAllLines(strDict))
-                Assert.DoesNotContain(Process.GetProcessesByName("server"), Function(p) aintPid.Contains(p.Id))
+                Assert.True(WaitUntil(Function() Not Process.GetProcessesByName("server").Any(Function(p) aintPid.Contains(p.Id))))
                 Assert.Contains("旋转驱动", EngineAnswer("电机的旋转驱动。"))
             End Using
         Finally
