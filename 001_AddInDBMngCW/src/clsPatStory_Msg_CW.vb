@@ -741,6 +741,8 @@ Public Class clsPatStory_Msg_CW
             End If
         Else '親がWindows.Form以外のIntPtrの場合
             ' もしくは親がない場合
+            ' A zero handle (the desktop) means no owner; Mono's message box throws on it.
+            If wOwner IsNot Nothing AndAlso wOwner.Handle = IntPtr.Zero Then wOwner = Nothing
             msgResult = MessageBox.Show(wOwner, strMsg, strTitle, msgButtons, msgIcon, msgDefBtn)
         End If
 

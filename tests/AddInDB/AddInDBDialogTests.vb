@@ -92,4 +92,30 @@ Public Class AddInDBDialogTests
         Assert.DoesNotContain("外壳", strXml)
     End Sub
 
+    ' With no database registered, a request first gives the notice, then the database dialog; the chosen one serves it.
+    <Fact>
+    Public Sub NoDatabaseRegistered_NoticeThenChosenDatabaseServes()
+        RegisteredDB = ""
+        Dim strDB = NewDB("First.dbf")
+        Dim strNotice As String = Nothing
+        Dim th As New Thread(Sub()
+                                 Dim frm As Form = Nothing
+                                 Do While frm Is Nothing
+                                     Thread.Sleep(200)
+                                     frm = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible)
+                                 Loop
+                                 frm.Invoke(Sub()
+                                                strNotice = frm.Text
+                                                frm.Close()
+                                            End Sub)
+                             End Sub) With {.IsBackground = True}
+        th.Start()
+        Dim res = Serve(Of dlgTermDBInfo_CW)(REQ.SelectSQL, Sub(f)
+                                                                f.txtFileName.Text = strDB
+                                                                f.cmdOK.PerformClick()
+                                                            End Sub, "SQL", "SELECT COUNT(*) AS N FROM T_TERM")
+        Assert.Equal("数据库未注册", strNotice)
+        Assert.Equal(0, CInt(res.GetTable("DATA").Rows(0)(0)))
+    End Sub
+
 End Class
