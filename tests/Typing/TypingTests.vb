@@ -123,6 +123,8 @@ Public Class TypingTests
                            dlgW.txtWords.Text = "旋转驱动"
                            dlgW.cmdOK.PerformClick()
                        End Sub)
+                ' The word goes into the list once the word dialog's modal loop has ended.
+                WaitUntil(Function() s.OnUI(Function() dlg.dgvAccept.Rows.Cast(Of DataGridViewRow).Any(Function(r) r.Cells.Cast(Of DataGridViewCell).Any(Function(c) "" & c.Value = "旋转驱动"))))
                 s.Host.BeginInvoke(New Action(Sub() dlg.cmdOK.PerformClick()))
                 Assert.True(WaitUntil(Function() s.OnUI(Function() Not dlg.Visible)))
 
