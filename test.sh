@@ -19,15 +19,17 @@ export DISPLAY=":$(tr -d '\n' < "$dispfile")"
 log=/tmp/xunit${BUILD_SLOT}.out
 : > "$log"
 rc=0
+crashed=0
 for c in "${classes[@]}"; do
     scratch=$(mktemp -d)
     # Output goes to a file, not a pipe: the phrase engine the add-in starts would hold a pipe open.
     HOME="$scratch" MONO_REGISTRY_PATH="$scratch/registry" timeout 900 mono "$runner" "out${BUILD_SLOT}/Tests.dll" \
         -parallel none -noshadow -class "Tests.$c" > "$log.1" 2>&1 || rc=1
     cat "$log.1" | tee -a "$log" | grep -vE "^\s+at |^\s*$" || true
+    grep -q "Total:" "$log.1" || { echo "Tests.$c: the runner ended without a summary (counted as one failure)"; crashed=$((crashed + 1)); }
     # End the engines the tests left running.
     pkill -f "out${BUILD_SLOT}/(runtime/)?server" || true
 done
 # The plain closing line: "N passed, N failed".
-awk '/Total:/{gsub(",","");for(i=1;i<=NF;i++){if($i=="Total:")t+=$(i+1);if($i=="Failed:")f+=$(i+1);if($i=="Errors:")e+=$(i+1)}} END{printf "%d passed, %d failed\n", t-f-e, f+e}' "$log"
+awk -v crashed=$crashed '/Total:/{gsub(",","");for(i=1;i<=NF;i++){if($i=="Total:")t+=$(i+1);if($i=="Failed:")f+=$(i+1);if($i=="Errors:")e+=$(i+1)}} END{printf "%d passed, %d failed\n", t-f-e, f+e+crashed}' "$log"
 exit $rc

@@ -16,6 +16,16 @@ Public Module TestUtil
         Return strDir
     End Function
 
+    ''' <summary>Polls fn until it holds; False when it still doesn't after intSeconds.</summary>
+    Public Function WaitUntil(fn As Func(Of Boolean), Optional intSeconds As Integer = 30) As Boolean
+        Dim dtEnd = Now.AddSeconds(intSeconds)
+        Do Until fn()
+            If Now > dtEnd Then Return False
+            Threading.Thread.Sleep(300)
+        Loop
+        Return True
+    End Function
+
     ''' <summary>Runs exe under mono with HOME set to home; returns the exit code and the output.</summary>
     Public Function RunMono(exe As String, home As String, ByRef output As String, ParamArray args() As String) As Integer
         Dim psi As New ProcessStartInfo("mono", """" & exe & """ " & String.Join(" ", args.Select(Function(a) """" & a & """")))

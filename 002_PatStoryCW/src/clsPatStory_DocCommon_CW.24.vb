@@ -103,9 +103,9 @@ Partial Public Class clsPatStory_DocCommon_CW
 
             Dim tmp As clsUtil_CW.TempFile = If(m_tmpDispFile, m_tmpOrgFile)
             Dim bmp As Bitmap
-            ' ファイルをロックしないように複写する
+            ' ファイルをロックしないように複写する（32bppArgb: libgdiplus の RotateFlip は描画後の 24bpp 画像で落ちる）
             Using bmpFile As New Bitmap(tmp.FileName)
-                bmp = New Bitmap(bmpFile.Width, bmpFile.Height, Imaging.PixelFormat.Format24bppRgb)
+                bmp = New Bitmap(bmpFile.Width, bmpFile.Height, Imaging.PixelFormat.Format32bppArgb)
                 bmp.SetResolution(bmpFile.HorizontalResolution, bmpFile.VerticalResolution)
                 Using g As Graphics = Graphics.FromImage(bmp)
                     g.Clear(Color.White)

@@ -15,7 +15,7 @@ Public Class KeywordTableTests
     Private Const FLG As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
 
     ''' <summary>Starts a control's click on the UI thread without waiting (it opens a modal dialog).</summary>
-    Private Shared Sub ClickLater(s As AddInSession, btn As Button)
+    Friend Shared Sub ClickLater(s As AddInSession, btn As Button)
         s.Host.BeginInvoke(New Action(Sub() btn.PerformClick()))
     End Sub
 
@@ -39,15 +39,6 @@ Public Class KeywordTableTests
                           frm.Close()
                           Return str
                       End Function)
-    End Function
-
-    Private Shared Function WaitUntil(fn As Func(Of Boolean)) As Boolean
-        Dim dtEnd = Now.AddSeconds(30)
-        Do Until fn()
-            If Now > dtEnd Then Return False
-            Threading.Thread.Sleep(300)
-        Loop
-        Return True
     End Function
 
     Private Shared Function RowOf(s As AddInSession, ctr As ctrRefWords_CW, strSign As String, strName As String) As Integer

@@ -18,15 +18,6 @@ Public Class TypingTests
         End Using
     End Sub
 
-    Private Shared Function WaitUntil(fn As Func(Of Boolean), Optional intSeconds As Integer = 30) As Boolean
-        Dim dtEnd = Now.AddSeconds(intSeconds)
-        Do Until fn()
-            If Now > dtEnd Then Return False
-            Threading.Thread.Sleep(300)
-        Loop
-        Return True
-    End Function
-
     ''' <summary>Waits for Mono's message box (MessageBox+MessageBoxForm) with that caption, closes it, returns its text.</summary>
     Private Shared Function CloseMessage(s As AddInSession, strCaption As String) As String
         Dim frm = s.WaitForm(Of Form)(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Text = strCaption)
