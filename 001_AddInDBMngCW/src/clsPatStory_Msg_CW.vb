@@ -741,8 +741,9 @@ Public Class clsPatStory_Msg_CW
             End If
         Else '親がWindows.Form以外のIntPtrの場合
             ' もしくは親がない場合
-            ' A zero handle (the desktop) means no owner; Mono's message box throws on it.
-            If wOwner IsNot Nothing AndAlso wOwner.Handle = IntPtr.Zero Then wOwner = Nothing
+            ' Mono's message box takes only this program's windows as owner and throws on any other handle (the
+            ' desktop's 0, the add-in's window that D5 passes): such a box is shown unowned.
+            If wOwner IsNot Nothing AndAlso Control.FromHandle(wOwner.Handle) Is Nothing Then wOwner = Nothing
             msgResult = MessageBox.Show(wOwner, strMsg, strTitle, msgButtons, msgIcon, msgDefBtn)
         End If
 

@@ -33,6 +33,10 @@ Public Class AddInDBDialogTests
         For i = 0 To kv.Length - 1 Step 2
             pi.AddPara(kv(i), kv(i + 1))
         Next
+        Return Serve(pi, answer)
+    End Function
+
+    Private Function Serve(Of T As Form)(pi As AddInDB_BL_CW.ParaInfo, answer As Action(Of T)) As AddInDB_BL_CW.DBResult
         Dim strReq = Path.Combine(m_strDir, "request.xml")
         pi.SaveXml(strReq)
         Dim intRet As Integer = -1
@@ -92,11 +96,19 @@ Public Class AddInDBDialogTests
         Assert.DoesNotContain("外壳", strXml)
     End Sub
 
-    ' With no database registered, a request first gives the notice, then the database dialog; the chosen one serves it.
+    ' D5 with no database registered: the notice (owned by the add-in's window, another program's) comes first, then the
+    ' database dialog; the chosen database takes the import.
     <Fact>
-    Public Sub NoDatabaseRegistered_NoticeThenChosenDatabaseServes()
+    Public Sub D5_NoDatabaseRegistered_NoticeThenChosenDatabaseImports()
         RegisteredDB = ""
         Dim strDB = NewDB("First.dbf")
+        File.WriteAllLines(Path.Combine(m_strDir, "a.txt"), {"权利要求书", "1. 一种泵，包括叶轮。", "说明书", "水泵", "具体实施方式", "叶轮安装在壳体内。"})
+        Dim pi As New AddInDB_BL_CW.ParaInfo With {.Series = "PatStoryCW", .Type = REQ.ImportDocData, .ResultPath = Path.Combine(m_strDir, "result.xml"), .OwnerHandle = New IntPtr(77777)}
+        Dim dt As New DataTable
+        dt.Columns.Add("ORG_FILE") : dt.Columns.Add("CONV_FILE")
+        dt.Rows.Add(Path.Combine(m_strDir, "a.txt"), "")
+        pi.AddTable(dt, "IMPORT_DOC")
+        pi.AddPara("REQ_IMAGE", "0")
         Dim strNotice As String = Nothing
         Dim th As New Thread(Sub()
                                  Dim frm As Form = Nothing
@@ -110,12 +122,13 @@ Public Class AddInDBDialogTests
                                             End Sub)
                              End Sub) With {.IsBackground = True}
         th.Start()
-        Dim res = Serve(Of dlgTermDBInfo_CW)(REQ.SelectSQL, Sub(f)
-                                                                f.txtFileName.Text = strDB
-                                                                f.cmdOK.PerformClick()
-                                                            End Sub, "SQL", "SELECT COUNT(*) AS N FROM T_TERM")
+        Dim res = Serve(Of dlgTermDBInfo_CW)(pi, Sub(f)
+                                                     f.txtFileName.Text = strDB
+                                                     f.cmdOK.PerformClick()
+                                                 End Sub)
         Assert.Equal("数据库未注册", strNotice)
-        Assert.Equal(0, CInt(res.GetTable("DATA").Rows(0)(0)))
+        Assert.True(res.Available, res.Message)
+        Assert.Equal(strDB, res.DBPath)
     End Sub
 
 End Class
