@@ -328,10 +328,9 @@ Partial Public Class ctrRefWords_CW
                 '　・既に目録にない場合、変換前後の対比表に出力する
 
                 For Each kv As KeyValuePair(Of String, String) In m_lstSignNamePair
-                    ' Drops a new entry whose sign is already listed. Only the first such entry
-                    ' per existing sign is removed, and a miss removes nothing. After this,
-                    ' lstALLName_Filter holds only the new entries.
-                    Dim kvFind As KeyValuePair(Of String, String) = lstALLName_Filter.Find(Function(kvNow) kvNow.Key = kv.Key)
+                    ' Drops a new entry whose sign and name are already listed; a miss removes
+                    ' nothing. After this, lstALLName_Filter holds only the new entries.
+                    Dim kvFind As KeyValuePair(Of String, String) = lstALLName_Filter.Find(Function(kvNow) kvNow.Key = kv.Key AndAlso kvNow.Value = kv.Value)
                     lstALLName_Filter.Remove(kvFind)
                 Next
 
