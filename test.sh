@@ -15,6 +15,7 @@ Xvfb -displayfd 3 -screen 0 1280x1024x24 -nolisten tcp 3>"$dispfile" >/dev/null 
 xvfb=$!
 trap 'kill $xvfb 2>/dev/null || true' EXIT
 for _ in $(seq 300); do [ -s "$dispfile" ] && break; sleep 0.1; done
+[ -s "$dispfile" ] || { echo "Xvfb did not start"; exit 1; }
 export DISPLAY=":$(tr -d '\n' < "$dispfile")"
 log=/tmp/xunit${BUILD_SLOT}.out
 : > "$log"
