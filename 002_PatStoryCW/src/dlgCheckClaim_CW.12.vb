@@ -144,7 +144,7 @@ Partial Public Class dlgCheckClaim_CW
         Dim strText As String = ""
         For Each iri As clsPatStoryCW_BL.ItemRangeInfo In If(strID = KEY_FORM_ITEM_ALL, m_drg.ALLDocRng, m_drg.SpecItemRangeList)
             If iri.TextRange Is Nothing Then Continue For
-            If strID = KEY_FORM_ITEM_ALL OrElse iri.ID = strID Then strText &= iri.TextRange.Text & vbLf
+            If iri.ID = If(strID = KEY_FORM_ITEM_ALL, "SPECIFICATION", strID) Then strText &= iri.TextRange.Text & vbLf
         Next
 
         Dim lstWord As List(Of String) = (From cw In m_clmCheck.ClaimWordsList From w In cw.WordsList Select w.Word Distinct).ToList
