@@ -170,24 +170,10 @@ Public Class AddInDBTests
 
     ' A workbook with one sheet "词" (header row + two rows), written as a minimal .xlsx.
     Private Function MakeWorkbook() As String
-        Dim strFile = Path.Combine(m_strHome, "terms.xlsx")
-        Dim parts As New Dictionary(Of String, String) From {
-            {"[Content_Types].xml", "<Types xmlns=""http://schemas.openxmlformats.org/package/2006/content-types""><Default Extension=""rels"" ContentType=""application/vnd.openxmlformats-package.relationships+xml""/><Default Extension=""xml"" ContentType=""application/xml""/><Override PartName=""/xl/workbook.xml"" ContentType=""application/vnd.openxmlformats-officedocument.spreadsheetml.sheet.main+xml""/><Override PartName=""/xl/worksheets/sheet1.xml"" ContentType=""application/vnd.openxmlformats-officedocument.spreadsheetml.worksheet+xml""/></Types>"},
-            {"_rels/.rels", "<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/officeDocument"" Target=""xl/workbook.xml""/></Relationships>"},
-            {"xl/workbook.xml", "<workbook xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main"" xmlns:r=""http://schemas.openxmlformats.org/officeDocument/2006/relationships""><sheets><sheet name=""词"" sheetId=""1"" r:id=""rId1""/></sheets></workbook>"},
-            {"xl/_rels/workbook.xml.rels", "<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/worksheet"" Target=""worksheets/sheet1.xml""/></Relationships>"},
-            {"xl/worksheets/sheet1.xml", "<worksheet xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main""><sheetData>" &
-                "<row r=""1""><c r=""A1"" t=""inlineStr""><is><t>用语</t></is></c><c r=""B1"" t=""inlineStr""><is><t>解释</t></is></c></row>" &
-                "<row r=""2""><c r=""A2"" t=""inlineStr""><is><t>叶轮</t></is></c><c r=""B2""><v>12</v></c></row>" &
-                "<row r=""3""><c r=""A3"" t=""inlineStr""><is><t>泵</t></is></c></row></sheetData></worksheet>"}}
-        Using zip = ZipFile.Open(strFile, ZipArchiveMode.Create)
-            For Each kv In parts
-                Using w As New StreamWriter(zip.CreateEntry(kv.Key).Open())
-                    w.Write(kv.Value)
-                End Using
-            Next
-        End Using
-        Return strFile
+        Return WriteWorkbook(Path.Combine(m_strHome, "terms.xlsx"), "词",
+            "<row r=""1""><c r=""A1"" t=""inlineStr""><is><t>用语</t></is></c><c r=""B1"" t=""inlineStr""><is><t>解释</t></is></c></row>" &
+            "<row r=""2""><c r=""A2"" t=""inlineStr""><is><t>叶轮</t></is></c><c r=""B2""><v>12</v></c></row>" &
+            "<row r=""3""><c r=""A3"" t=""inlineStr""><is><t>泵</t></is></c></row>")
     End Function
 
     <Fact>

@@ -98,23 +98,8 @@ Public Class KeywordTableTests
     End Sub
 
     Private Shared Function MakeWorkbook() As String
-        Dim strFile = Path.Combine(NewTempDir(), "words.xlsx")
-        Dim x = "xmlns=""http://schemas.openxmlformats.org/"
-        Dim parts As New Dictionary(Of String, String) From {
-            {"[Content_Types].xml", "<Types " & x & "package/2006/content-types""><Default Extension=""rels"" ContentType=""application/vnd.openxmlformats-package.relationships+xml""/><Default Extension=""xml"" ContentType=""application/xml""/><Override PartName=""/xl/workbook.xml"" ContentType=""application/vnd.openxmlformats-officedocument.spreadsheetml.sheet.main+xml""/><Override PartName=""/xl/worksheets/sheet1.xml"" ContentType=""application/vnd.openxmlformats-officedocument.spreadsheetml.worksheet+xml""/></Types>"},
-            {"_rels/.rels", "<Relationships " & x & "package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/officeDocument"" Target=""xl/workbook.xml""/></Relationships>"},
-            {"xl/workbook.xml", "<workbook " & x & "spreadsheetml/2006/main"" xmlns:r=""http://schemas.openxmlformats.org/officeDocument/2006/relationships""><sheets><sheet name=""S"" sheetId=""1"" r:id=""rId1""/></sheets></workbook>"},
-            {"xl/_rels/workbook.xml.rels", "<Relationships " & x & "package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/worksheet"" Target=""worksheets/sheet1.xml""/></Relationships>"},
-            {"xl/worksheets/sheet1.xml", "<worksheet " & x & "spreadsheetml/2006/main""><sheetData>" & String.Concat(
-                {"名称", "把手", "", "底座"}.Select(Function(w, i) "<row r=""" & (i + 1) & """><c r=""A" & (i + 1) & """ t=""inlineStr""><is><t>" & w & "</t></is></c><c r=""B" & (i + 1) & """><v>" & i & "</v></c></row>")) & "</sheetData></worksheet>"}}
-        Using zip = IO.Compression.ZipFile.Open(strFile, IO.Compression.ZipArchiveMode.Create)
-            For Each kv In parts
-                Using w As New StreamWriter(zip.CreateEntry(kv.Key).Open())
-                    w.Write(kv.Value)
-                End Using
-            Next
-        End Using
-        Return strFile
+        Return WriteWorkbook(Path.Combine(NewTempDir(), "words.xlsx"), "S", String.Concat(
+            {"名称", "把手", "", "底座"}.Select(Function(w, i) "<row r=""" & (i + 1) & """><c r=""A" & (i + 1) & """ t=""inlineStr""><is><t>" & w & "</t></is></c><c r=""B" & (i + 1) & """><v>" & i & "</v></c></row>")))
     End Function
 
     ''' <summary>
