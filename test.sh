@@ -19,18 +19,27 @@ for _ in $(seq 300); do [ -s "$dispfile" ] && break; sleep 0.1; done
 export DISPLAY=":$(tr -d '\n' < "$dispfile")"
 log=/tmp/xunit${BUILD_SLOT}.out
 : > "$log"
-rc=0
 crashed=0
 for c in "${classes[@]}"; do
     scratch=$(mktemp -d)
     # Output goes to a file, not a pipe: the phrase engine the add-in starts would hold a pipe open.
     HOME="$scratch" MONO_REGISTRY_PATH="$scratch/registry" timeout 900 mono "$runner" "out${BUILD_SLOT}/Tests.dll" \
-        -parallel none -noshadow -class "Tests.$c" > "$log.1" 2>&1 || rc=1
-    cat "$log.1" | tee -a "$log" | grep -vE "^\s+at |^\s*$" || true
-    grep -q "Total:" "$log.1" || { echo "Tests.$c: the runner ended without a summary (counted as one failure)"; crashed=$((crashed + 1)); }
+        -parallel none -noshadow -verbose -class "Tests.$c" > "$log.1" 2>&1 || true
+    cat "$log.1" | tee -a "$log" | grep -vE "^\s+at |^\s*$|\[STARTING\]" || true
+    if ! grep -q "Total:" "$log.1"; then
+        if grep -q "^  Finished:" "$log.1"; then
+            # Every test reported its result, and then the runner died unloading the test AppDomain: Mono aborts
+            # the domain's threads, and its timer thread, aborted while sorting its timers, raised an unhandled
+            # exception. The reported results count.
+            echo "Tests.$c: the runner died after its tests finished; their reported results count"
+            echo "   Tests  Total: $(grep -c "\[FINISHED\]" "$log.1"), Errors: 0, Failed: $(grep -c "\[FAIL\]" "$log.1")" >> "$log"
+        else
+            echo "Tests.$c: the runner ended without a summary (counted as one failure)"
+            crashed=$((crashed + 1))
+        fi
+    fi
     # End the engines the tests left running.
     pkill -f "out${BUILD_SLOT}/(runtime/)?server" || true
 done
-# The plain closing line: "N passed, N failed".
-awk -v crashed=$crashed '/Total:/{gsub(",","");for(i=1;i<=NF;i++){if($i=="Total:")t+=$(i+1);if($i=="Failed:")f+=$(i+1);if($i=="Errors:")e+=$(i+1)}} END{printf "%d passed, %d failed\n", t-f-e, f+e+crashed}' "$log"
-exit $rc
+# The plain closing line: "N passed, N failed"; any failure fails the run.
+awk -v crashed=$crashed '/Total:/{gsub(",","");for(i=1;i<=NF;i++){if($i=="Total:")t+=$(i+1);if($i=="Failed:")f+=$(i+1);if($i=="Errors:")e+=$(i+1)}} END{printf "%d passed, %d failed\n", t-f-e, f+e+crashed; exit (f+e+crashed > 0)}' "$log"
