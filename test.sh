@@ -17,7 +17,7 @@ trap 'kill $xvfb 2>/dev/null || true' EXIT
 for _ in $(seq 300); do [ -s "$dispfile" ] && break; sleep 0.1; done
 [ -s "$dispfile" ] || { echo "Xvfb did not start"; exit 1; }
 export DISPLAY=":$(tr -d '\n' < "$dispfile")"
-log=/tmp/xunit${BUILD_SLOT}.out
+log=$(mktemp /tmp/xunit.XXXXXX)
 : > "$log"
 crashed=0
 for c in "${classes[@]}"; do
