@@ -229,11 +229,33 @@ Namespace Microsoft.Office.Interop.Word
             Dim strFile As String = If(FileName Is Nothing, FullName, CStr(FileName))
             Dim strText As String = m_main.Text.Replace(vbCr, vbCrLf).Replace(ChrW(11), vbLf)
             If FileFormat IsNot Nothing AndAlso CInt(FileFormat) = WdSaveFormat.wdFormatHTML Then
-                Dim sb As New StringBuilder("<html><head><meta charset=""utf-8""></head><body>" & vbCrLf)
-                For Each strPara As String In m_main.Text.TrimEnd(ChrW(13)).Split(ChrW(13))
-                    sb.Append("<p>").Append(strPara.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace(ChrW(11), "<br>")).Append("</p>" & vbCrLf)
+                Dim sb As New StringBuilder("<html><head><meta charset=""utf-8""></head><body>" & vbCrLf & "<p>")
+                ' 図は <名前>_files/imageNNN.<拡張子> に書き出して <img> で指す
+                Dim strDir As String = IO.Path.GetFileNameWithoutExtension(strFile) & "_files"
+                Dim strFolder As String = IO.Path.GetDirectoryName(IO.Path.GetFullPath(strFile))
+                Dim intImg As Integer = 0
+                Dim strBody As String = m_main.Text.TrimEnd(ChrW(13))
+                For i As Integer = 0 To strBody.Length - 1
+                    Dim shp As InlineShape = m_main.m_shapes.Find(Function(s) s.m_rng.m_start = i)
+                    Select Case strBody(i)
+                        Case ChrW(13) : sb.Append("</p>" & vbCrLf & "<p>")
+                        Case ChrW(11) : sb.Append("<br>")
+                        Case "&"c : sb.Append("&amp;")
+                        Case "<"c : sb.Append("&lt;")
+                        Case ">"c : sb.Append("&gt;")
+                        Case Else
+                            If shp Is Nothing Then
+                                sb.Append(strBody(i))
+                            Else
+                                intImg += 1
+                                Dim strImg As String = strDir & "/image" & intImg.ToString("000") & IO.Path.GetExtension(shp.FileName)
+                                IO.Directory.CreateDirectory(IO.Path.Combine(strFolder, strDir))
+                                IO.File.WriteAllBytes(IO.Path.Combine(strFolder, strImg), shp.m_data)
+                                sb.Append("<img src=""").Append(strImg).Append(""">")
+                            End If
+                    End Select
                 Next
-                sb.Append("</body></html>")
+                sb.Append("</p>" & vbCrLf & "</body></html>")
                 strText = sb.ToString()
             End If
             IO.File.WriteAllText(strFile, strText, New UTF8Encoding(False))
@@ -464,8 +486,9 @@ Namespace Microsoft.Office.Interop.Word
             Return Text.LastIndexOf(vbCr, intPos - 2) + 1
         End Function
 
-        ''' <summary>ファイルの文字列（.docx は本文の段落、他は UTF-8 テキスト）を vbCr 段落で読む</summary>
-        Friend Shared Function ReadText(strFile As String) As String
+        ''' <summary>ファイルの文字列（.docx は本文の段落、他は UTF-8 テキスト）を vbCr 段落で読む。
+        ''' lstPics があれば .docx の行内の図を一文字 ChrW(1) とし、その位置・部品名・中身を加える</summary>
+        Friend Shared Function ReadText(strFile As String, Optional lstPics As List(Of Tuple(Of Integer, String, Byte())) = Nothing) As String
             Dim strText As String
             If IO.Path.GetExtension(strFile).ToLower() = ".docx" Then
                 Using zip As IO.Compression.ZipArchive = IO.Compression.ZipFile.OpenRead(strFile)
@@ -480,6 +503,20 @@ Namespace Microsoft.Office.Interop.Word
                                 Case "t" : sb.Append(e.Value)
                                 Case "tab" : sb.Append(vbTab)
                                 Case "br", "cr" : sb.Append(ChrW(11))
+                                Case "drawing"
+                                    ' wp:inline の a:blip r:embed → word/_rels/document.xml.rels → 画像の部品
+                                    Dim blip As Xml.Linq.XElement = e.Descendants().FirstOrDefault(Function(x) x.Name.LocalName = "blip")
+                                    If lstPics Is Nothing OrElse blip Is Nothing OrElse Not e.Elements().Any(Function(x) x.Name.LocalName = "inline") Then Continue For
+                                    Dim strId As String = blip.Attributes().First(Function(a) a.Name.LocalName = "embed").Value
+                                    Dim strPart As String
+                                    Using st As IO.Stream = zip.GetEntry("word/_rels/document.xml.rels").Open()
+                                        strPart = "word/" & Xml.Linq.XDocument.Load(st).Root.Elements().First(Function(r) r.Attribute("Id").Value = strId).Attribute("Target").Value
+                                    End Using
+                                    Using st As IO.Stream = zip.GetEntry(strPart).Open(), ms As New IO.MemoryStream
+                                        st.CopyTo(ms)
+                                        lstPics.Add(Tuple.Create(sb.Length, strPart, ms.ToArray()))
+                                    End Using
+                                    sb.Append(ChrW(1))
                             End Select
                         Next
                         sb.Append(vbCr)
@@ -865,7 +902,12 @@ Namespace Microsoft.Office.Interop.Word
 
         Public Sub InsertFile(FileName As String, Optional Range As Object = Nothing, Optional ConfirmConversions As Object = Nothing,
                               Optional Link As Object = Nothing, Optional Attachment As Object = Nothing)
-            Text = Story.ReadText(FileName)
+            Dim lstPics As New List(Of Tuple(Of Integer, String, Byte()))
+            Text = Story.ReadText(FileName, lstPics)
+            ' .docx の行内の図は InlineShape として置く
+            For Each pic As Tuple(Of Integer, String, Byte()) In lstPics
+                m_story.m_shapes.Add(New InlineShape(New Range(m_story, m_start + pic.Item1, m_start + pic.Item1 + 1), pic.Item2, pic.Item3))
+            Next
             Collapse(WdCollapseDirection.wdCollapseEnd)
         End Sub
 
@@ -1161,11 +1203,15 @@ Namespace Microsoft.Office.Interop.Word
         Friend ReadOnly m_rng As Range
         Private ReadOnly m_strFile As String
         Private ReadOnly m_size As Drawing.SizeF
+        ''' <summary>文書に入れた図の中身</summary>
+        Friend ReadOnly m_data As Byte()
 
-        Friend Sub New(rng As Range, strFile As String)
+        ''' <summary>strFile の図（data があればその中身、strFile は .docx の部品名）</summary>
+        Friend Sub New(rng As Range, strFile As String, Optional data As Byte() = Nothing)
             m_rng = rng
             m_strFile = strFile
-            Using img As Drawing.Image = Drawing.Image.FromFile(strFile)
+            m_data = If(data, IO.File.ReadAllBytes(strFile))
+            Using img As Drawing.Image = Drawing.Image.FromStream(New IO.MemoryStream(m_data))
                 m_size = New Drawing.SizeF(img.Width * 72.0F / img.HorizontalResolution, img.Height * 72.0F / img.VerticalResolution)
             End Using
         End Sub

@@ -168,6 +168,41 @@ Public Class AddInDBTests
         Assert.True(File.Exists(Path.Combine(m_strHome, "ExampleDB.images", CStr(drImg(0)), CStr(drImg(1)))))
     End Sub
 
+    ' A Word document whose drawing figures are two inline pictures: Word saves them beside its HTML,
+    ' and both are stored in the database's image folder.
+    <Fact>
+    Public Sub D5_ImportDocData_DocxWithTwoPictures()
+        Dim strPic = "<w:r><w:drawing><wp:inline><a:graphic><a:graphicData><pic:pic><pic:blipFill><a:blip r:embed=""rId{0}""/></pic:blipFill></pic:pic></a:graphicData></a:graphic></wp:inline></w:drawing></w:r>"
+        Dim strDoc = Path.Combine(m_strHome, "spec3.docx")
+        Using zip = ZipFile.Open(strDoc, ZipArchiveMode.Create)
+            Using w As New StreamWriter(zip.CreateEntry("word/document.xml").Open())
+                w.Write("<w:document xmlns:w=""http://schemas.openxmlformats.org/wordprocessingml/2006/main"" xmlns:wp=""http://schemas.openxmlformats.org/drawingml/2006/wordprocessingDrawing"" xmlns:a=""http://schemas.openxmlformats.org/drawingml/2006/main"" xmlns:pic=""http://schemas.openxmlformats.org/drawingml/2006/picture"" xmlns:r=""http://schemas.openxmlformats.org/officeDocument/2006/relationships""><w:body>" &
+                    String.Concat({"权利要求书", "1. 一种泵，包括叶轮。", "说明书", "水泵", "附图说明", "图1是泵的主视图。", "图2是叶轮的俯视图。", "具体实施方式", "叶轮安装在壳体内。", "说明书附图"}.
+                                  Select(Function(s) "<w:r><w:t>" & s & "</w:t></w:r>").Concat({String.Format(strPic, 1), "<w:r><w:t>图1</w:t></w:r>", String.Format(strPic, 2), "<w:r><w:t>图2</w:t></w:r>"}).
+                                  Select(Function(s) "<w:p>" & s & "</w:p>")) & "</w:body></w:document>")
+            End Using
+            Using w As New StreamWriter(zip.CreateEntry("word/_rels/document.xml.rels").Open())
+                w.Write("<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/image"" Target=""media/image1.png""/><Relationship Id=""rId2"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/image"" Target=""media/image2.png""/></Relationships>")
+            End Using
+            Dim pngs = {"iVBORw0KGgoAAAANSUhEUgAAAAIAAAACCAIAAAD91JpzAAAAEElEQVR42mP4z8AARAwQCgAf7gP9Y167WwAAAABJRU5ErkJggg==", "iVBORw0KGgoAAAANSUhEUgAAAAIAAAACCAIAAAD91JpzAAAAD0lEQVR42mNgYPgPRmAKABf2A/3HkIu0AAAAAElFTkSuQmCC"}
+            For i = 0 To 1
+                Using st = zip.CreateEntry("word/media/image" & (i + 1) & ".png").Open()
+                    Dim png = Convert.FromBase64String(pngs(i))
+                    st.Write(png, 0, png.Length)
+                End Using
+            Next
+        End Using
+        Dim dtDoc As New DataTable
+        dtDoc.Columns.Add("ORG_FILE") : dtDoc.Columns.Add("CONV_FILE")
+        dtDoc.Rows.Add(strDoc, "")
+        Dim pi = NewPara(REQ.ImportDocData, "REQ_IMAGE", "1")
+        pi.AddTable(dtDoc, "IMPORT_DOC")
+        Assert.True(Run(pi).Available)
+        Dim rows = SelectRows("SELECT HEADER_ID, IMG_NO, IMG_FILE_NAME FROM T_SPEC_IMAGE ORDER BY IMG_NO").Rows.Cast(Of DataRow).ToList()
+        Assert.Equal({"1", "2"}, rows.Select(Function(r) CStr(r(1))).ToArray())
+        Assert.All(rows, Sub(r) Assert.True(File.Exists(Path.Combine(m_strHome, "ExampleDB.images", CStr(r(0)), CStr(r(2))))))
+    End Sub
+
     ' A workbook with one sheet "词" (header row + two rows), written as a minimal .xlsx.
     Private Function MakeWorkbook() As String
         Return WriteWorkbook(Path.Combine(m_strHome, "terms.xlsx"), "词",
