@@ -180,9 +180,6 @@ Partial Public Class ctrRefWords_CW
 
         Dim copyfile As String = ""
 
-        ' Set back to True in the Finally block once reading has started.
-        m_blnLoaded = False
-
         Using objEx As New dlgExcelIn_CW
 
             If objEx.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then
@@ -254,6 +251,8 @@ Partial Public Class ctrRefWords_CW
 
         ' Paint the wait form now, because the Excel read below blocks the UI thread.
         h_Frm.Update()
+        ' Set back to True in the Finally block; the early exits above leave it as it was.
+        m_blnLoaded = False
         Try
 
             Dim lstWord As List(Of String)

@@ -46,6 +46,23 @@ Public Class KeywordTableTests
                           Function(r) "" & r.Cells(ctr.COL_SIGN.Index).Value = strSign AndAlso "" & r.Cells(ctr.COL_NAME.Index).Value = strName).Index)
     End Function
 
+    ''' <summary>Types a name into the row's name cell and leaves the cell; returns its name and edited mark.</summary>
+    Private Shared Function EditName(s As AddInSession, ctr As ctrRefWords_CW, intRow As Integer, strText As String) As String
+        Return s.OnUI(Function()
+                          Dim g = ctr.dgvWord
+                          g.CurrentCell = g(ctr.COL_NAME.Index, intRow)
+                          g.BeginEdit(True)
+                          g.EditingControl.Text = strText
+                          g.CurrentCell = g(ctr.COL_SIGN.Index, intRow)
+                          Return g(ctr.COL_NAME.Index, intRow).Value & "|" & g(ctr.COL_EDITED.Index, intRow).Value
+                      End Function)
+    End Function
+
+    ''' <summary>Starts the pane's Excel import without waiting: its button is hidden and disabled in the pane's design, so its handler is raised directly.</summary>
+    Private Shared Sub StartExcelImport(s As AddInSession, ctr As ctrRefWords_CW)
+        s.Host.BeginInvoke(New Action(Sub() GetType(ctrRefWords_CW).GetMethod("cmdExcel_Click", FLG).Invoke(ctr, {ctr.cmdExcel, EventArgs.Empty})))
+    End Sub
+
     ''' <summary>
     ''' W18: a name renamed in the grid goes into the text with 体现到正文中; a ticked row is highlighted where its
     ''' name and sign stand; the list saved as XML comes back after clearing (as names, signs taken from the text).
@@ -123,8 +140,7 @@ Public Class KeywordTableTests
             Assert.Contains("1|杯体", lst)
             Assert.DoesNotContain("|灰尘", lst)
 
-            ' The Excel button is hidden and disabled in the pane's design: its handler is raised directly.
-            s.Host.BeginInvoke(New Action(Sub() GetType(ctrRefWords_CW).GetMethod("cmdExcel_Click", FLG).Invoke(ctr, {ctr.cmdExcel, EventArgs.Empty})))
+            StartExcelImport(s, ctr)
             Dim dlg = s.WaitForm(Of dlgExcelIn_CW)()
             s.OnUI(Sub()
                        dlg.CB_strat.SelectedIndex = 1
@@ -152,16 +168,40 @@ Public Class KeywordTableTests
             s.Click("cmdStartR")
             Dim ctr = ChecksTests.Pane(s)
             Dim intRow = RowOf(s, ctr, "2", "杯盖")
-            Dim edit = Function(strText As String) s.OnUI(Function()
-                                                              Dim g = ctr.dgvWord
-                                                              g.CurrentCell = g(ctr.COL_NAME.Index, intRow)
-                                                              g.BeginEdit(True)
-                                                              g.EditingControl.Text = strText
-                                                              g.CurrentCell = g(ctr.COL_SIGN.Index, intRow)
-                                                              Return g(ctr.COL_NAME.Index, intRow).Value & "|" & g(ctr.COL_EDITED.Index, intRow).Value
-                                                          End Function)
-            Assert.Equal("杯盖|False", edit(""))
-            Assert.Equal("盖子|True", edit("盖子"))
+            Assert.Equal("杯盖|False", EditName(s, ctr, intRow, ""))
+            Assert.Equal("盖子|True", EditName(s, ctr, intRow, "盖子"))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' W18: an Excel import cancelled at its dialog, or refused for a file that is no workbook (文件格式不正确), leaves the
+    ''' pane working: the cell check undoes an emptied name, a renamed one is marked and 体现到正文中 writes it into the text.
+    ''' </summary>
+    <Fact>
+    Public Sub W18_PaneWorksAfterCancelledOrRefusedExcelImport()
+        Dim strTxt = Path.Combine(NewTempDir(), "words.txt")
+        File.WriteAllText(strTxt, "把手")
+        Using s As New AddInSession(DOC)
+            s.Click("cmdStartR")
+            Dim ctr = ChecksTests.Pane(s)
+            StartExcelImport(s, ctr)
+            Dim dlg = s.WaitForm(Of dlgExcelIn_CW)()
+            s.OnUI(Sub() dlg.cmdCancel.PerformClick())
+            StartExcelImport(s, ctr)
+            Dim dlg2 = s.WaitForm(Of dlgExcelIn_CW)(Function(f) f IsNot dlg)
+            s.OnUI(Sub() dlg2.cmdOK.PerformClick())
+            ChooseFile(s, strTxt)
+            Answer(s, "文件格式不正确", DialogResult.OK)
+
+            Dim intRow = RowOf(s, ctr, "2", "杯盖")
+            Assert.Equal("杯盖|False", EditName(s, ctr, intRow, ""))
+            Assert.Equal("盖子|True", EditName(s, ctr, intRow, "盖子"))
+            ClickLater(s, ctr.cmdInsert)
+            Dim dlgWords = s.WaitForm(Of dlgSelectDel_WordsCW)()
+            s.OnUI(Sub() dlgWords.cmdOK.PerformClick())
+            Dim strRenamed = DOC.Replace("杯盖2", "盖子2").Replace(vbLf, vbCr)
+            WaitUntil(Function() s.Text = strRenamed)
+            Assert.Equal(strRenamed, s.Text)
         End Using
     End Sub
 
