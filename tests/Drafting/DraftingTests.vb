@@ -113,6 +113,23 @@ Public Class DraftingTests
         End Using
     End Sub
 
+    ''' <summary>W7 after W8: the figure descriptions go under 附图说明, above the 附图标记说明 that W8 added.</summary>
+    <Fact>
+    Public Sub FigureDescriptionsAboveSignList()
+        Dim strDoc = DOC.Replace("杯子包括", "图1杯子的立体示意图。图2杯盖的剖视示意图。杯子包括")
+        Using s As New AddInSession(strDoc)
+            s.OnUI(Sub()
+                       Dim info As New rbnCW.SignNameInfo2
+                       info.subSignNameAdd2("1", "杯体")
+                       Globals.Ribbons.rbnCW.m_dicDocBySignName(s.Document.ActiveWindow) = info
+                   End Sub)
+            s.Click("cmdRefDocToSign")
+            s.Click("cmdRefFormToFig")
+            Assert.Contains("附图说明" & vbCr & "图1为杯子的立体示意图。" & vbCr & "图2为杯盖的剖视示意图。" & vbCr &
+                            "附图标记说明" & vbCr & "1 杯体。" & vbCr & "具体实施方式", s.Text)
+        End Using
+    End Sub
+
     ''' <summary>W9: the claims rewritten with the FORM template at the end of 具体实施方式.</summary>
     <Fact>
     Public Sub EmbodimentFromClaims()
