@@ -372,7 +372,8 @@ Public Class dlgImportSpecDataFile_CW
                                 End Select
                                 ' Empty rows are never stored.
                                 If lstText(i) <> "" Then
-                                    clsPatStory_DBCommon_CW.AddSpecDBData(objDB, intHeaderID, strID, intNo, lstText(i))
+                                    ' Claims are stored under their form ID CLAIM, the one the example search and NexC read.
+                                    clsPatStory_DBCommon_CW.AddSpecDBData(objDB, intHeaderID, If(strID = "DOC_CLAIM", clsPatStory_Common_CW_BL.GetDocIDByDocTitleID(strID), strID), intNo, lstText(i))
                                 End If
                             Next
                         Next
