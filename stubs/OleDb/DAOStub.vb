@@ -13,11 +13,11 @@ Namespace Global.DAO
                                    Optional objOptions As Object = Nothing, Optional objPwd As Object = Nothing)
             Global.System.Data.OleDb.OleDbConnection.InitProvider()
             If IO.File.Exists(strDst) Then Throw New IO.IOException("Database already exists: " & strDst)
-            Using con As New SqliteConnection(New SqliteConnectionStringBuilder() With {.DataSource = strSrc, .Mode = SqliteOpenMode.ReadWrite, .Pooling = False}.ToString())
+            Using con As New SqliteConnection(New SqliteConnectionStringBuilder() With {.DataSource = Global.System.Data.OleDb.OleDbConnection.NativePath(strSrc), .Mode = SqliteOpenMode.ReadWrite, .Pooling = False}.ToString())
                 con.Open()
                 Using cmd = con.CreateCommand()
                     cmd.CommandText = "VACUUM INTO @dst"
-                    cmd.Parameters.AddWithValue("@dst", strDst)
+                    cmd.Parameters.AddWithValue("@dst", Global.System.Data.OleDb.OleDbConnection.NativePath(strDst))
                     cmd.ExecuteNonQuery()
                 End Using
             End Using

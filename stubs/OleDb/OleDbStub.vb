@@ -88,6 +88,11 @@ Namespace Global.System.Data.OleDb
             End If
         End Sub
 
+        ' SQLite は MONO_IOMAP の外で開くため、Windows 以外ではパスの \ を / にして渡す
+        Friend Shared Function NativePath(strFile As String) As String
+            Return If(Path.DirectorySeparatorChar = "\"c, strFile, strFile.Replace("\"c, "/"c))
+        End Function
+
         Public Overrides Sub Open()
             InitProvider()
             Dim strFile As String = DataSource
@@ -100,7 +105,7 @@ Namespace Global.System.Data.OleDb
                 m_con.Open()
                 LoadExcel(strFile, GetPara("Extended Properties").IndexOf("HDR=NO", StringComparison.OrdinalIgnoreCase) < 0)
             Else
-                m_con = New SqliteConnection(New SqliteConnectionStringBuilder() With {.DataSource = strFile, .Mode = SqliteOpenMode.ReadWrite, .Pooling = False}.ToString())
+                m_con = New SqliteConnection(New SqliteConnectionStringBuilder() With {.DataSource = NativePath(strFile), .Mode = SqliteOpenMode.ReadWrite, .Pooling = False}.ToString())
                 Try
                     m_con.Open()
                     ' Jet は開いた時点で形式の誤りを返すため、ここで確かめる

@@ -136,6 +136,18 @@ Public Class AddInDBTests
         Assert.Equal("0_0_1.png", CStr(res.GetTable("SPEC_IMAGE").Rows(0)("IMG_FILE_NAME")))
     End Sub
 
+    ' Imports the files of the HOME folder (ImportDocData), storing their figures when strImage is "1".
+    Private Function Import(strImage As String, ParamArray files() As String) As AddInDB_BL_CW.DBResult
+        Dim dtDoc As New DataTable
+        dtDoc.Columns.Add("ORG_FILE") : dtDoc.Columns.Add("CONV_FILE")
+        For Each f In files
+            dtDoc.Rows.Add(Path.Combine(m_strHome, f), "")
+        Next
+        Dim pi = NewPara(REQ.ImportDocData, "REQ_IMAGE", strImage)
+        pi.AddTable(dtDoc, "IMPORT_DOC")
+        Return Run(pi)
+    End Function
+
     ' Two specification files, a Word document (read through Word) and an HTML file with a figure
     ' image, are split into their items and stored; the figure goes into the database's image folder.
     <Fact>
@@ -151,13 +163,7 @@ Public Class AddInDBTests
         File.WriteAllText(Path.Combine(m_strHome, "spec2.html"), "<html><head><meta charset=""utf-8""></head><body>" &
             String.Concat({"权利要求书", "1. 一种阀，包括阀芯。", "说明书", "阀门", "附图说明", "图1是阀门的剖视图。", "具体实施方式", "阀芯设置在阀体内。",
                            "说明书附图", "<img src=""fig1.png"">", "图1"}.Select(Function(s) "<p>" & s & "</p>")) & "</body></html>")
-        Dim dtDoc As New DataTable
-        dtDoc.Columns.Add("ORG_FILE") : dtDoc.Columns.Add("CONV_FILE")
-        dtDoc.Rows.Add(Path.Combine(m_strHome, "spec1.docx"), "")
-        dtDoc.Rows.Add(Path.Combine(m_strHome, "spec2.html"), "")
-        Dim pi = NewPara(REQ.ImportDocData, "REQ_IMAGE", "1")
-        pi.AddTable(dtDoc, "IMPORT_DOC")
-        Dim res = Run(pi)
+        Dim res = Import("1", "spec1.docx", "spec2.html")
         Assert.True(res.Available, res.Message)
         Dim dt = SelectRows("SELECT H.SRC_FILE, S.ITEM_ID, S.EX_SENTENCE FROM T_SPEC_HEADER H INNER JOIN T_SPEC S ON H.HEADER_ID = S.HEADER_ID")
         Dim lst = dt.Rows.Cast(Of DataRow).Select(Function(r) r(0) & "|" & r(1) & "|" & r(2)).ToList()
@@ -210,6 +216,21 @@ Public Class AddInDBTests
         Assert.True(res.Available)
         Assert.Equal(File.ReadAllBytes(m_strDB), File.ReadAllBytes(res.DBPath))
         Assert.EndsWith("NEXCloneDB.dbf", res.DBPath)
+    End Sub
+
+    ' Once D10 has made the clone (its path ends in "\NEXCloneDB.dbf"), NexC searches it and answers as over the database.
+    <Fact>
+    Public Sub D10_D8_NexClaimOverTheClone()
+        File.WriteAllText(Path.Combine(m_strHome, "spec.txt"), String.Join(vbLf, {"权利要求书", "1. 一种泵，包括叶轮和壳体。", "说明书", "水泵", "具体实施方式", "叶轮安装在壳体内。"}))
+        Assert.True(Import("0", "spec.txt").Available)
+        Dim fnNexC = Function()
+                         Dim r = Run(NewPara(REQ.SelectSQL_NexC, "NEX_KEYWORDS1", "泵,叶轮 壳体", "NEX_ACCEPTLIST", ""))
+                         Return r.Message & ":" & String.Join(",", r.GetTable("DATA").Rows.Cast(Of DataRow).Select(Function(dr) dr("HEADER_ID")))
+                     End Function
+        Dim strMain = fnNexC()
+        Directory.CreateDirectory(Path.Combine(m_strHome, "TorneTix", "PatStoryCW"))
+        Assert.EndsWith("\NEXCloneDB.dbf", Run(NewPara(REQ.MakeDBClone)).DBPath)
+        Assert.Equal(strMain, fnNexC())
     End Sub
 
     ' _Set links words into groups, _Get writes the thesaurus file, _Del unlinks two words.
