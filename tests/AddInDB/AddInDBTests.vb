@@ -198,12 +198,7 @@ Public Class AddInDBTests
                 End Using
             Next
         End Using
-        Dim dtDoc As New DataTable
-        dtDoc.Columns.Add("ORG_FILE") : dtDoc.Columns.Add("CONV_FILE")
-        dtDoc.Rows.Add(strDoc, "")
-        Dim pi = NewPara(REQ.ImportDocData, "REQ_IMAGE", "1")
-        pi.AddTable(dtDoc, "IMPORT_DOC")
-        Assert.True(Run(pi).Available)
+        Assert.True(Import("1", "spec3.docx").Available)
         Dim rows = SelectRows("SELECT HEADER_ID, IMG_NO, IMG_FILE_NAME FROM T_SPEC_IMAGE ORDER BY IMG_NO").Rows.Cast(Of DataRow).ToList()
         Assert.Equal({"1", "2"}, rows.Select(Function(r) CStr(r(1))).ToArray())
         Assert.All(rows, Sub(r) Assert.True(File.Exists(Path.Combine(m_strHome, "ExampleDB.images", CStr(r(0)), CStr(r(2))))))
@@ -244,16 +239,8 @@ Public Class AddInDBTests
         Assert.Equal("対象項目データなし", res.Message)
     End Sub
 
-    <Fact>
-    Public Sub D10_MakeDBClone_CopiesIntoUserFolder()
-        Directory.CreateDirectory(Path.Combine(m_strHome, "TorneTix", "PatStoryCW"))
-        Dim res = Run(NewPara(REQ.MakeDBClone))
-        Assert.True(res.Available)
-        Assert.Equal(File.ReadAllBytes(m_strDB), File.ReadAllBytes(res.DBPath))
-        Assert.EndsWith("NEXCloneDB.dbf", res.DBPath)
-    End Sub
-
-    ' Once D10 has made the clone (its path ends in "\NEXCloneDB.dbf"), NexC searches it and answers as over the database.
+    ' D10 copies the database into the user folder (its path ends in "\NEXCloneDB.dbf"); NexC then searches the clone
+    ' and answers as over the database.
     <Fact>
     Public Sub D10_D8_NexClaimOverTheClone()
         File.WriteAllText(Path.Combine(m_strHome, "spec.txt"), String.Join(vbLf, {"权利要求书", "1. 一种泵，包括叶轮和壳体。", "说明书", "水泵", "具体实施方式", "叶轮安装在壳体内。"}))
@@ -263,8 +250,12 @@ Public Class AddInDBTests
                          Return r.Message & ":" & String.Join(",", r.GetTable("DATA").Rows.Cast(Of DataRow).Select(Function(dr) dr("HEADER_ID")))
                      End Function
         Dim strMain = fnNexC()
+        Assert.EndsWith(":1", strMain)
         Directory.CreateDirectory(Path.Combine(m_strHome, "TorneTix", "PatStoryCW"))
-        Assert.EndsWith("\NEXCloneDB.dbf", Run(NewPara(REQ.MakeDBClone)).DBPath)
+        Dim res = Run(NewPara(REQ.MakeDBClone))
+        Assert.True(res.Available)
+        Assert.Equal(File.ReadAllBytes(m_strDB), File.ReadAllBytes(res.DBPath))
+        Assert.EndsWith("\NEXCloneDB.dbf", res.DBPath)
         Assert.Equal(strMain, fnNexC())
     End Sub
 
