@@ -214,7 +214,8 @@ Partial Public Class clsPatStoryCW_BL
             Using bmpNew As Bitmap = ConvTransparentToWhite(bmpOrg, False)
                 m_tmpBase = New clsUtil_CW.TempFile("", False)
                 bmpNew.Save(m_tmpBase.FileName, Imaging.ImageFormat.Png)
-                Dim tmpFile As clsUtil_CW.TempFile = SaveTempImage(ConvImageToGrayScale(bmpNew, 95, bmpOrg.HorizontalResolution, bmpOrg.VerticalResolution))
+                ' bmpNew has bmpOrg's resolution, with Mono's 0 dpi read as 96 (ConvTransparentToWhite).
+                Dim tmpFile As clsUtil_CW.TempFile = SaveTempImage(ConvImageToGrayScale(bmpNew, 95, bmpNew.HorizontalResolution, bmpNew.VerticalResolution))
                 m_img = New clsPatStory_DocCommon_CW.ImageInfo(IMAGE_TYPE.Unknown, tmpFile, clsPatStory_DocCommon_CW.ImageInfo.IMAGE_FORMAT_TYPE.Auto, 70, True)
             End Using
         End Sub

@@ -167,7 +167,8 @@ Partial Public Class clsPatStory_Common_CW_BL
         Dim intW As Integer = bmpBase.Width
         Dim intH As Integer = bmpBase.Height
         Using bmpA As New Bitmap(intW, intH, Imaging.PixelFormat.Format24bppRgb)
-            bmpA.SetResolution(bmpBase.HorizontalResolution, bmpBase.VerticalResolution)
+            ' libgdiplus (Mono) reads 0 dpi where GDI+ reads 96 (a BMP, a JPEG without dpi), and SetResolution(0, 0) throws.
+            bmpA.SetResolution(If(bmpBase.HorizontalResolution > 0, bmpBase.HorizontalResolution, 96), If(bmpBase.VerticalResolution > 0, bmpBase.VerticalResolution, 96))
 
             'Convert transparent to white.
             'Note: bmpBase != bmpA

@@ -767,16 +767,23 @@ Namespace Microsoft.Office.Interop.Word
             End Get
         End Property
 
-        ''' <summary>範囲の WordprocessingML（段落とテキスト、文書の設定）</summary>
+        ''' <summary>範囲の WordprocessingML（段落とテキストと図、文書の設定）</summary>
         Public ReadOnly Property WordOpenXML As String
             Get
-                Dim sb As New StringBuilder("<?xml version=""1.0"" standalone=""yes""?><pkg:package xmlns:pkg=""http://schemas.microsoft.com/office/2006/xmlPackage""><pkg:part pkg:name=""/word/document.xml""><pkg:xmlData><w:document xmlns:w=""http://schemas.openxmlformats.org/wordprocessingml/2006/main""><w:body>")
+                Dim sb As New StringBuilder("<?xml version=""1.0"" standalone=""yes""?><pkg:package xmlns:pkg=""http://schemas.microsoft.com/office/2006/xmlPackage""><pkg:part pkg:name=""/word/document.xml""><pkg:xmlData><w:document xmlns:w=""http://schemas.openxmlformats.org/wordprocessingml/2006/main"" xmlns:wp=""http://schemas.openxmlformats.org/drawingml/2006/wordprocessingDrawing"" xmlns:a=""http://schemas.openxmlformats.org/drawingml/2006/main"" xmlns:pic=""http://schemas.openxmlformats.org/drawingml/2006/picture""><w:body>")
+                Dim intPos As Integer = m_start
                 For Each strPara As String In Text.TrimEnd(ChrW(13)).Split(ChrW(13))
                     sb.Append("<w:p><w:r>")
                     Dim parts As String() = strPara.Split(ChrW(11))
                     For i As Integer = 0 To parts.Length - 1
                         If i > 0 Then sb.Append("<w:br/>")
-                        sb.Append("<w:t xml:space=""preserve"">").Append(Security.SecurityElement.Escape(parts(i))).Append("</w:t>")
+                        ' 図の文字 ChrW(1) は Word と同じく図の run（w:drawing）にする
+                        Dim texts As String() = parts(i).Split(ChrW(1))
+                        For j As Integer = 0 To texts.Length - 1
+                            If j > 0 Then sb.Append("</w:r>").Append(DrawingXml(intPos - 1)).Append("<w:r>")
+                            sb.Append("<w:t xml:space=""preserve"">").Append(Security.SecurityElement.Escape(texts(j))).Append("</w:t>")
+                            intPos += texts(j).Length + 1
+                        Next
                     Next
                     sb.Append("</w:r></w:p>")
                 Next
@@ -788,6 +795,20 @@ Namespace Microsoft.Office.Interop.Word
                 Return sb.ToString()
             End Get
         End Property
+
+        ''' <summary>
+        ''' 位置 intPos の図の run（w:drawing の wp:inline、大きさは EMU で 1pt = 12700）。図のデータは持たないので
+        ''' a:blip は部分を指さない。図のない位置には何も書かない。
+        ''' </summary>
+        Private Function DrawingXml(intPos As Integer) As String
+            Dim shp As InlineShape = m_story.m_shapes.FirstOrDefault(Function(s) s.m_rng.m_start = intPos)
+            If shp Is Nothing Then Return ""
+            Dim strExt As String = String.Format("cx=""{0}"" cy=""{1}""", CLng(shp.Width * 12700), CLng(shp.Height * 12700))
+            Return String.Format("<w:r><w:drawing><wp:inline distT=""0"" distB=""0"" distL=""0"" distR=""0""><wp:extent {0}/><wp:docPr id=""{1}"" name=""图片 {1}""/>" &
+                "<a:graphic><a:graphicData uri=""http://schemas.openxmlformats.org/drawingml/2006/picture""><pic:pic><pic:nvPicPr><pic:cNvPr id=""0"" name=""{2}""/><pic:cNvPicPr/></pic:nvPicPr>" &
+                "<pic:blipFill><a:blip/><a:stretch><a:fillRect/></a:stretch></pic:blipFill><pic:spPr><a:xfrm><a:off x=""0"" y=""0""/><a:ext {0}/></a:xfrm><a:prstGeom prst=""rect""><a:avLst/></a:prstGeom></pic:spPr>" &
+                "</pic:pic></a:graphicData></a:graphic></wp:inline></w:drawing></w:r>", strExt, m_story.m_shapes.IndexOf(shp) + 1, Security.SecurityElement.Escape(IO.Path.GetFileName(shp.FileName)))
+        End Function
 
         Public Sub Copy()
             Dim clip As New Story(m_story.m_doc)
