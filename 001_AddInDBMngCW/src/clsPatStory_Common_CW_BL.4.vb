@@ -130,7 +130,8 @@ Partial Public Class clsPatStory_Common_CW_BL
         Dim intWidth As Integer = bmpBase.Width
         intHeight = bmpBase.Height
         Using bmpWork As New Bitmap(intWidth, intHeight, PixelFormat.Format24bppRgb)
-            bmpWork.SetResolution(bmpBase.HorizontalResolution, bmpBase.VerticalResolution)
+            ' libgdiplus (Mono) reads 0 dpi where GDI+ reads 96 (a BMP, a JPEG without dpi), and SetResolution(0, 0) throws.
+            bmpWork.SetResolution(If(bmpBase.HorizontalResolution > 0, bmpBase.HorizontalResolution, 96), If(bmpBase.VerticalResolution > 0, bmpBase.VerticalResolution, 96))
             Using g As Graphics = Graphics.FromImage(bmpWork)
                 g.Clear(Color.White)
                 g.DrawImage(bmpBase, 0, 0, intWidth, intHeight)

@@ -159,10 +159,13 @@ Public Class AddInDBTests
                                   Select(Function(s) "<w:p><w:r><w:t>" & s & "</w:t></w:r></w:p>")) & "</w:body></w:document>")
             End Using
         End Using
-        File.WriteAllBytes(Path.Combine(m_strHome, "fig1.png"), Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAAAgAAAAICAIAAABLbSncAAAAGElEQVR42mP4//8/AwMDJsmAVRREDkodAF1zX6GP/gE7AAAAAElFTkSuQmCC"))
+        ' A BMP: libgdiplus reads no dpi from it.
+        Using bmp As New Drawing.Bitmap(8, 8)
+            bmp.Save(Path.Combine(m_strHome, "fig1.bmp"), Drawing.Imaging.ImageFormat.Bmp)
+        End Using
         File.WriteAllText(Path.Combine(m_strHome, "spec2.html"), "<html><head><meta charset=""utf-8""></head><body>" &
             String.Concat({"权利要求书", "1. 一种阀，包括阀芯。", "说明书", "阀门", "附图说明", "图1是阀门的剖视图。", "具体实施方式", "阀芯设置在阀体内。",
-                           "说明书附图", "<img src=""fig1.png"">", "图1"}.Select(Function(s) "<p>" & s & "</p>")) & "</body></html>")
+                           "说明书附图", "<img src=""fig1.bmp"">", "图1"}.Select(Function(s) "<p>" & s & "</p>")) & "</body></html>")
         Dim res = Import("1", "spec1.docx", "spec2.html")
         Assert.True(res.Available, res.Message)
         Dim dt = SelectRows("SELECT H.SRC_FILE, S.ITEM_ID, S.EX_SENTENCE FROM T_SPEC_HEADER H INNER JOIN T_SPEC S ON H.HEADER_ID = S.HEADER_ID")
