@@ -834,7 +834,7 @@ Namespace Microsoft.Office.Interop.Word
         End Property
 
         ''' <summary>
-        ''' 位置 intPos の図の run（w:drawing の wp:inline、大きさは EMU で 1pt = 12700）。図のデータは持たないので
+        ''' 位置 intPos の図の run（w:drawing の wp:inline、大きさは EMU で 1pt = 12700）。図のデータは含めないので
         ''' a:blip は部分を指さない。図のない位置には何も書かない。
         ''' </summary>
         Private Function DrawingXml(intPos As Integer) As String

@@ -1,7 +1,6 @@
 Imports System.Data
 Imports System.Drawing
 Imports System.Windows.Forms
-Imports REQ = PatStoryCW.AddInDB_BL_CW.REQ_TYPE
 
 ''' <summary>W22's figures: an imported example's figure shown from the search pane (dlgSpecImageDataCW), turned, and handed to Paint.</summary>
 Public Class FigureViewerTests
@@ -25,13 +24,7 @@ Public Class FigureViewerTests
         Dim strSave = Path.Combine(strDir, "saved.png")
 
         Using s As New AddInSession(ExampleTests.SAMPLE)
-            Dim pi As New PatStoryCW.AddInDB_BL_CW.ParaInfo With {.Type = REQ.ImportDocData}
-            Dim dt As New DataTable
-            dt.Columns.Add("ORG_FILE") : dt.Columns.Add("CONV_FILE")
-            dt.Rows.Add(Path.Combine(strDir, "valve.html"), "")
-            pi.AddTable(dt, "IMPORT_DOC")
-            pi.AddPara("REQ_IMAGE", "1")
-            Assert.True(s.OnUI(Function() PatStoryCW.clsPatStoryCW_DB.GetDBResult(pi, s.Host)).Available)
+            ExampleTests.ImportExamples(s, "1", Path.Combine(strDir, "valve.html"))
 
             s.OnUI(Sub() PatStoryCW.modPatStoryCW.m_htParaUser("REJECT_IMPORT_DOC_TEXT_WARN") = "1")
             s.Click("cmdSearchSpecData")
