@@ -424,6 +424,7 @@ Namespace Microsoft.Office.Interop.Word
 
         ''' <summary>[intStart, intEnd) を strNew に置き換え、他の範囲の位置をずらす</summary>
         Friend Sub Replace(intStart As Integer, intEnd As Integer, strNew As String, Optional fmts As IList(Of CharFmt) = Nothing)
+            m_shapes.RemoveAll(Function(s) s.m_rng.m_start >= intStart AndAlso s.m_rng.m_start < intEnd)
             Dim fmt As CharFmt = If(intStart > 0, m_fmt(intStart - 1), If(m_fmt.Count > 0, m_fmt(0), CharFmt.Default))
             If intEnd > intStart AndAlso intStart < m_fmt.Count Then fmt = m_fmt(intStart)
             m_sb.Remove(intStart, intEnd - intStart)
@@ -443,7 +444,6 @@ Namespace Microsoft.Office.Interop.Word
                     rng.m_end = Math.Max(rng.m_start, Shift(rng.m_end, intStart, intEnd, intNewEnd, intDelta))
                 End If
             Next
-            m_shapes.RemoveAll(Function(s) s.m_rng.m_end = s.m_rng.m_start)
             m_doc.OnChanged()
         End Sub
 
