@@ -236,7 +236,6 @@ Namespace Microsoft.Office.Interop.Word
                 Dim intImg As Integer = 0
                 Dim strBody As String = m_main.Text.TrimEnd(ChrW(13))
                 For i As Integer = 0 To strBody.Length - 1
-                    Dim shp As InlineShape = m_main.m_shapes.Find(Function(s) s.m_rng.m_start = i)
                     Select Case strBody(i)
                         Case ChrW(13) : sb.Append("</p>" & vbCrLf & "<p>")
                         Case ChrW(11) : sb.Append("<br>")
@@ -244,6 +243,7 @@ Namespace Microsoft.Office.Interop.Word
                         Case "<"c : sb.Append("&lt;")
                         Case ">"c : sb.Append("&gt;")
                         Case Else
+                            Dim shp As InlineShape = m_main.m_shapes.Find(Function(s) s.m_rng.m_start = i)
                             If shp Is Nothing Then
                                 sb.Append(strBody(i))
                             Else
