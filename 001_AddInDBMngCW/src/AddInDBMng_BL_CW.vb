@@ -1016,6 +1016,7 @@ Public Class AddInDBMng_BL_CW
                     If pdid <> hedid Then
                         mval = ""
                         md = ""
+                        pdid = hedid
                     End If
 
                     Dim bodytext As String = clsUtil_CW.NullToBlank(rs(4))
@@ -1025,8 +1026,8 @@ Public Class AddInDBMng_BL_CW
                     ' Rows are glued into one sentence. The text of a row without "。" is kept in
                     ' mval and put in front of the next row, until the joined text contains "。" or
                     ' reaches 100000 characters. Empty rows are carried the same way. mval and md
-                    ' are cleared whenever the row's HEADER_ID differs from that of the last
-                    ' evaluated sentence.
+                    ' are cleared whenever the row's HEADER_ID differs from that of the previous
+                    ' row.
                     If bodytext.Length = 0 OrElse (bodytext.Length > 0 AndAlso Not Regex.IsMatch(bodytext, "。") AndAlso bodytext.Length < 100000) Then
                         mval = bodytext
                     Else
