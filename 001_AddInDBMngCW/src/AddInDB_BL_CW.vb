@@ -208,8 +208,10 @@ Public Class AddInDB_BL_CW
             dtPara.Rows.Add(dr)
             dtPara.AcceptChanges()
 
-            ' REQ_PARA has no primary key, so Merge appends rows to an existing REQ_PARA table.
-            ' The reading constructor only looks at the first row.
+            ' REQ_PARA has no primary key, so any earlier REQ_PARA and EXECUTE_SQL tables are
+            ' removed first and rebuilt from the current values. The reading constructor only looks at the first row.
+            If m_ds.Tables.Contains(PARA_TABLE_NAME) Then m_ds.Tables.Remove(PARA_TABLE_NAME)
+            If m_ds.Tables.Contains(TRANSACT_SQL_TABLE_NAME) Then m_ds.Tables.Remove(TRANSACT_SQL_TABLE_NAME)
             m_ds.Merge(dtPara)
 
             If m_lstTransactSQL.Count > 0 Then
