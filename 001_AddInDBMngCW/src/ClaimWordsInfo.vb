@@ -213,19 +213,23 @@ Partial Public Class clsPatStory_Common_CW_BL
                         m_dtChemSign = ds.Tables(TABLE_CHEM_SIGN)
                     End If
 
-                    ' Files older than 4.6 are cleaned and saved as 4.7 at once.
+                    ' Files older than 4.6 are cleaned and saved as 4.7 once the 4.7 upgrade below
+                    ' has run.
                     If verFileLoaded < New Version(4, 6) Then
                         RemoveInitWordBeforeVer4_6()
 
                         Me.m_verCurrent = New System.Version(4, 7)
-                        SaveClaimWordsInfo()
                     End If
 
-                    ' Also runs for files older than 4.6, after the save above, so these changes
-                    ' reach the file only on a later save.
+                    ' Also runs for files older than 4.6, before their save, so these changes
+                    ' reach the file with it.
                     If verFileLoaded < New Version(4, 7) Then
                         AddSystemExceptWord()
                         DelSystemExceptWord()
+                    End If
+
+                    If verFileLoaded < New Version(4, 6) Then
+                        SaveClaimWordsInfo()
                     End If
                 Else
                     ' A first run with no file seeds the system except words without writing the
@@ -361,9 +365,10 @@ Partial Public Class clsPatStory_Common_CW_BL
         ''' 化合物記号追加
         ''' </summary>
         Public Sub AddChemSign(ByVal strSign As String)
-            ' Neither blank nor duplicate signs are filtered out.
+            ' Blank input is skipped, but duplicate signs are not filtered out.
             Dim chemsign As String = strSign
             Dim dr As DataRow
+            If Trim(chemsign) = "" Then Exit Sub
             dr = m_dtChemSign.NewRow
             dr(KEY_WORD) = Trim(chemsign)
             m_dtChemSign.Rows.Add(dr)
