@@ -146,6 +146,7 @@ Partial Public Class clsPatStory_DocCommon_CW
             End Get
             Set(value As clsUtil_CW.TempFile)
                 m_tmpOrgFile = value
+                m_sizImage = Size.Empty
                 ' The display files are rebuilt only when m_blnConvImageFormat is set.
                 If m_blnConvImageFormat Then
                     SetImageFormat()
@@ -182,6 +183,7 @@ Partial Public Class clsPatStory_DocCommon_CW
             End If
             Try
                 Using bmp As New Bitmap(m_tmpOrgFile.FileName)
+                    DisposeTempFile(m_tmpDispFile)
                     m_tmpDispFile = New clsUtil_CW.TempFile("", False)
                     m_resolutionX = bmp.HorizontalResolution
                     m_resolutionY = bmp.VerticalResolution
@@ -209,6 +211,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                                 ' A Bitmap built from a stream needs that stream open for its
                                 ' whole life; the nesting keeps ms alive past bmpMS.
                                 Using ms As MemoryStream = GetImageStream(bmp)
+                                    DisposeTempFile(m_tmpCurImg)
                                     m_tmpCurImg = clsPatStory_Common_CW_BL.SaveTempImage(ms)
                                     Using bmpMS As New Bitmap(ms)
                                         ' Explicit width and height stop DrawImage from rescaling
@@ -224,6 +227,9 @@ Partial Public Class clsPatStory_DocCommon_CW
 
             Catch ex As Exception
                 ' Any failure drops the original too, so ExistImage becomes False.
+                DisposeTempFile(m_tmpOrgFile)
+                DisposeTempFile(m_tmpDispFile)
+                DisposeTempFile(m_tmpCurImg)
                 m_tmpOrgFile = Nothing
                 m_tmpDispFile = Nothing
                 m_tmpCurImg = Nothing
