@@ -215,6 +215,9 @@ Public Class clsDB_Excel_CW
 
             objTempOleDbCommand = CType(m_objDbConnection.CreateCommand(), OleDbCommand)
             objTempOleDbCommand.CommandText = strSQL
+            If Not IsNothing(m_objDbTransaction) = True Then
+                objTempOleDbCommand.Transaction = CType(m_objDbTransaction, OleDb.OleDbTransaction)
+            End If
             objOleDbDataReader = objTempOleDbCommand.ExecuteReader()
             Return objOleDbDataReader
         Catch ex As Exception
