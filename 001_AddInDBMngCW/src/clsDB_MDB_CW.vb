@@ -23,7 +23,7 @@ Public Class clsDB_MDB_CW
     Private m_objDbConnection As IDbConnection  ''    DB Connection
     ''' <summary>
     ''' Only one transaction is tracked at a time. While it is set, commands from
-    ''' ExecuteNonQuery, GetDataSet and GetDataTable run inside it.
+    ''' ExecuteNonQuery, GetDataSet, GetDataTable and GetDataReader run inside it.
     ''' </summary>
     Private m_objDbTransaction As IDbTransaction    ''    Transaction Control
 
@@ -255,6 +255,9 @@ Public Class clsDB_MDB_CW
 
             objTempOleDbCommand = CType(m_objDbConnection.CreateCommand(), OleDbCommand)
             objTempOleDbCommand.CommandText = strSQL
+            If Not IsNothing(m_objDbTransaction) = True Then
+                objTempOleDbCommand.Transaction = CType(m_objDbTransaction, OleDb.OleDbTransaction)
+            End If
             objOleDbDataReader = objTempOleDbCommand.ExecuteReader()
             Return objOleDbDataReader
         Catch ex As Exception
