@@ -468,6 +468,7 @@ Public Class clsDocText_CW
         m_strClaimText = ""
         m_strSummaryText = ""
         m_strFigureText = ""
+        m_strSummaryFigText = ""
         m_strPatentName = ""
         m_strDocumentNo = ""
         m_blnReqEachDocText = blnReqEachDocText
@@ -831,6 +832,7 @@ Public Class clsDocText_CW
                         strGSPath = strDllPath
                     End If
                 End If
+                regLib.Close()
             Next
             If Not strGSDLLPath = "" Then
                 strDllPath = strGSDLLPath
@@ -843,6 +845,7 @@ Public Class clsDocText_CW
                     strExePath = ""
                 End If
             End If
+            regGS.Close()
         End If
         m_strGSExePath = strExePath
         m_blnConfirmedAvailablePDFPageToImg = True
@@ -906,6 +909,7 @@ Public Class clsDocText_CW
             If Not IsFormClosed(m_frmWait) Then
                 m_frmWait.Close()
             End If
+            m_frmWait = Nothing
         End Try
     End Sub
 
@@ -1086,6 +1090,8 @@ Public Class clsDocText_CW
             For Each m As Match In mtchSup
                 Dim strInfo As String = m.Groups(1).Value
                 If Decimal.TryParse(strInfo, sngInfo) Then
+                    strSup = ""
+                    strSub = ""
                     If sngInfo > 0 Then
                         strSup = "<sup>"
                         strSub = "</sup>"
@@ -1117,8 +1123,8 @@ Public Class clsDocText_CW
             End While
             ' Images are collected from the second document, so each img src resolves against
             ' cvt2.htm.
+            doc = wb.Document
             If m_blnReqImages Then
-                doc = wb.Document
                 GetImageList(doc)
             End If
 
@@ -1149,6 +1155,7 @@ Public Class clsDocText_CW
             If Not IsFormClosed(m_frmWait) Then
                 m_frmWait.Close()
             End If
+            m_frmWait = Nothing
         End Try
     End Sub
 
@@ -1256,6 +1263,7 @@ Public Class clsDocText_CW
             If Not IsFormClosed(m_frmWait) Then
                 m_frmWait.Close()
             End If
+            m_frmWait = Nothing
         End Try
     End Sub
 
@@ -1295,7 +1303,7 @@ Public Class clsDocText_CW
         End If
         Dim sngX, sngY, sngWidth, sngHeight As Single
         If Single.TryParse(strRects(0), sngX) AndAlso Single.TryParse(strRects(1), sngY) AndAlso Single.TryParse(strRects(2), sngWidth) AndAlso Single.TryParse(strRects(3), sngHeight) Then
-            Dim rc = New Rectangle(sngX, sngY, sngWidth, sngHeight)
+            Dim rc = New RectangleF(sngX, sngY, sngWidth, sngHeight)
             Return rc
         End If
 
@@ -1477,6 +1485,7 @@ Public Class clsDocText_CW
         For Each element As HtmlElement In lstElm
             Dim strImgFile As String
             Dim strLnkName = element.GetAttribute("href")
+            If strLnkName = "" Then Continue For
             Dim uriLnkName As Uri = New Uri(strLnkName)
             strImgFile = uriLnkName.LocalPath
             Dim strExt As String = LCase(Path.GetExtension(strImgFile))
@@ -1501,6 +1510,7 @@ Public Class clsDocText_CW
                                 strImgName = ""
                                 If dicTmpFile.ContainsKey(strDispName) Then
                                     strImgName = dicTmpFile.Item(strDispName)
+                                    psi = m_lstDocImg.Find(Function(x) x.FileID = strImgName)
                                 Else
                                     ' Trailing digits in the link text are the page, counted from
                                     ' 1, so "... 2" takes lstTmp(1). Type and number come from the
@@ -1539,13 +1549,15 @@ Public Class clsDocText_CW
                                     End If
                                 End If
                                 If Not strImgName = "" AndAlso Not psi.TempFile Is Nothing Then
-                                    m_lstDocImg.Add(psi)
+                                    If Not m_lstDocImg.Contains(psi) Then
+                                        m_lstDocImg.Add(psi)
+                                    End If
                                     element.OuterHtml = Replace(strImageTag, "##SOURCE##", psi.LocalFileName)
                                     blnExportImage = True
                                 End If
                             End If
                         Catch ex As Exception
-
+                            WriteLog("clsDocText.GetImageListOnXML", ERR_LEVEL.WAR, ex.ToString + vbCrLf + strImgFile)
                         End Try
 
                         ' Any failure, or an image without a caption, removes the link from the
