@@ -1142,7 +1142,7 @@ Public Class clsNexData2_CWn
         '不要文字除去
         strData = Regex.Replace("" & strData, "(実用新案|請求項|特徴|記載|乃至|発明|一項|付記|特許|場合|本発明|本明細|実施|形態|複数)", ChrW(&H3000))
         ' strAcceptWord is used as a regex pattern.
-        If strAcceptWord IsNot "" Then
+        If "" & strAcceptWord <> "" Then
             Dim strDataTmp As String
             Dim objMatchAcceptWord As MatchCollection
             Dim intLen As Integer
