@@ -552,7 +552,7 @@ Partial Public Class clsPatStory_Common_CW_BL
                     Dim strAlpha As String = "" & mtcSign.Groups(1).Value
                     Dim strNum As String = "" & mtcSign.Groups(2).Value
                     Dim strSub As String = "" & mtcSign.Groups(3).Value
-                    If Integer.TryParse(clsUtil_CW.ConvNarrowChar(strNum), m_intNum) Then
+                    If strNum = "" OrElse Integer.TryParse(clsUtil_CW.ConvNarrowChar(strNum), m_intNum) Then
                         m_ptn = NUM_PATTERN.AlphaNum
                         m_strAlpha = strAlpha
                         m_strSubNum = strSub

@@ -637,7 +637,7 @@ Partial Public Class clsPatStory_Common_CW_BL
                     Dim strAlpha As String = "" & match.Groups(1).Value
                     Dim strNum As String = "" & match.Groups(2).Value
                     Dim strSubNum As String = "" & match.Groups(3).Value
-                    If Integer.TryParse(ConvNarrowChar(strNum), m_intNum) Then
+                    If strNum = "" OrElse Integer.TryParse(ConvNarrowChar(strNum), m_intNum) Then
                         ' OK
                         m_ptn = NUM_PATTERN.AlphaNum
                         m_strAlpha = strAlpha
