@@ -762,6 +762,7 @@ Partial Public Class clsPatStory_Common_CW_BL
                           strFile As String _
                           )
             Dim tmpFile As New clsUtil_CW.TempFile("", False)
+            Try
 
             ' A bitmap loaded from a file keeps that file locked until the bitmap is disposed. The
             ' Finally below releases it even when shrinking or saving fails.
@@ -793,6 +794,10 @@ Partial Public Class clsPatStory_Common_CW_BL
                 If imgOriginal IsNot Nothing Then
                     imgOriginal.Dispose()
                 End If
+            End Try
+            Catch
+                tmpFile.Dispose()
+                Throw
             End Try
 
             Me.m_strFileID = strFileID

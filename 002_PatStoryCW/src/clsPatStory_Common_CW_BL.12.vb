@@ -572,6 +572,7 @@ Partial Public Class clsPatStory_Common_CW_BL
                        ByVal strFile As String)
             Dim finfo As ImageFormat
             Dim tmp As New clsUtil_CW.TempFile("", False)
+            Try
             ' A Bitmap built from a path keeps the file locked until it is disposed. Closing it
             ' here frees the source file once the temporary copy is written.
             Using bmp As New Bitmap(strFile)
@@ -594,6 +595,10 @@ Partial Public Class clsPatStory_Common_CW_BL
                     bmpShr.Save(tmp.FileName, finfo)
                 End Using
             End Using
+            Catch
+                tmp.Dispose()
+                Throw
+            End Try
             m_strFileID = strFileID
             SetInit(imgType, strImageNo, tmp, False)
         End Sub
