@@ -338,7 +338,7 @@ Partial Public Class clsPatStory_Common_CW_BL
                         If xSgnNext > 0 AndAlso xSgnNext + sz.Width > wIm Then
                             xSgnNext = 0
                             ySgnNextNextBase += intSignLineHeight
-                            ySgnImageMax += intTipHeight
+                            ySgnImageMax = Math.Max(ySgnImageMax, ySgnNextNextBase + intTipHeight)
                             intSignLineHeight = 0
                         End If
                         '纵坐标校正
@@ -364,6 +364,7 @@ Partial Public Class clsPatStory_Common_CW_BL
                 End Select
             Next
 
+            fntTip.Dispose()
 
             '特殊数字更新
             Select Case reg
@@ -388,8 +389,8 @@ Partial Public Class clsPatStory_Common_CW_BL
                     Else
                         m_intRightMargin = xTmp
                     End If
-                    If ySgnImageMax > hIm Then
-                        m_intBottomMargin = ySgnImageMax - hIm
+                    If ySgnImageMax > hIm + intImageTop Then
+                        m_intBottomMargin = ySgnImageMax - hIm - intImageTop
                     End If
             End Select
 
