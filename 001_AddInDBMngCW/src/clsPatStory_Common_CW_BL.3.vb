@@ -148,11 +148,13 @@ Partial Public Class clsPatStory_Common_CW_BL
 
                 mnuAppHelp = New ExToolStripMenuItem
                 mnuAppHelp.Text = "【Light ＭＵ】(&M)"
+				mnuAppHelp.Value = frmOwner
 				SetHelpMenuPara(mnuAppHelp, APP_ID_L_MU)
 				mnuWebHelp.DropDownItems.Add(mnuAppHelp)
 
                 mnuAppHelp = New ExToolStripMenuItem
                 mnuAppHelp.Text = "【Light Ｋ""ライトＶ】(&V)"
+				mnuAppHelp.Value = frmOwner
 				SetHelpMenuPara(mnuAppHelp, APP_ID_L_V)
 				mnuWebHelp.DropDownItems.Add(mnuAppHelp)
         End Select
@@ -168,7 +170,7 @@ Partial Public Class clsPatStory_Common_CW_BL
 		' Without any matching edition block, the menu is inserted only when the fallback call
 		' left a non-empty Tag on it; otherwise the caller's help menu gets no Web help entry.
 		If blnSupport = True OrElse mnuWebHelp.Tag <> "" Then
-			mnu.DropDownItems.Insert(1, mnuWebHelp)
+			mnu.DropDownItems.Insert(intInsertIdx, mnuWebHelp)
 		End If
 
     End Sub

@@ -213,11 +213,13 @@ Partial Public Class clsPatStory_Common_CW_BL
 
             mnuSub = New ExToolStripMenuItem
             mnuSub.Text = "【Light ＭＵ】(&M)"
+            mnuSub.Value = frmOwner
             SetHelpMenuPara(mnuSub, APP_ID_L_MU)
             mnuTop.DropDownItems.Add(mnuSub)
 
             mnuSub = New ExToolStripMenuItem
             mnuSub.Text = "【Light Ｋ""ライトＶ】(&V)"
+            mnuSub.Value = frmOwner
             SetHelpMenuPara(mnuSub, APP_ID_L_V)
             mnuTop.DropDownItems.Add(mnuSub)
 
@@ -232,10 +234,10 @@ Partial Public Class clsPatStory_Common_CW_BL
         End If
 
         If blnHaveKS OrElse mnuTop.Tag <> "" Then
-            ' Insert at index 1 throws if mnu has no drop-down items yet, so the caller must add
-            ' at least one item first. The top item is added only when a submenu exists or its Tag
-            ' is non-empty.
-            mnu.DropDownItems.Insert(1, mnuTop)
+            ' Insert at intInsertIdx throws if mnu has fewer drop-down items than that, so the
+            ' caller must add them first. The top item is added only when a submenu exists or its
+            ' Tag is non-empty.
+            mnu.DropDownItems.Insert(intInsertIdx, mnuTop)
         End If
 
     End Sub
