@@ -20,9 +20,9 @@ Partial Public Class clsPatStory_Common_CW_BL
         Dim strValue, strHex, strPict As String
         Dim strTempFile As String = ""
         Try
-            ' Only the first \pict group is used. The group ends at the first closing brace.
+            ' Only the first \pict group is used, including any nested groups.
             ' Without a picture or either goal size, the method returns Nothing.
-            mt = Regex.Match("" & strRtf, "\{\\pict([\s\S]+?)\}", RegexOptions.IgnoreCase)
+            mt = Regex.Match("" & strRtf, "\{\\pict((?>[^{}]+|\{(?<d>)|\}(?<-d>))*(?(d)(?!)))\}", RegexOptions.IgnoreCase)
             If mt.Success Then
                 strPict = "" & mt.Groups(1).Value
             Else
@@ -116,6 +116,14 @@ Partial Public Class clsPatStory_Common_CW_BL
             tmpResult = SaveTempImage(ms)
         Catch ex As Exception
             tmpResult = Nothing
+        Finally
+            If img IsNot Nothing Then img.Dispose()
+            If strTempFile <> "" AndAlso File.Exists(strTempFile) Then
+                Try
+                    File.Delete(strTempFile)
+                Catch
+                End Try
+            End If
         End Try
         Return tmpResult
     End Function
@@ -220,7 +228,7 @@ Partial Public Class clsPatStory_Common_CW_BL
                     For x As Integer = 0 To bmpWork.Width - 1
                         ' Left and right are searched only between the rows found for the top and
                         ' the bottom.
-                        For y As Integer = intTop To intBottom - 1
+                        For y As Integer = intTop To intBottom
                             intPos = y * intStride + x * 3
                             If ExistColorData(bytData(intPos), bytData(intPos + 1), bytData(intPos + 2), 0.95) Then
                                 intLeft = x
@@ -236,7 +244,7 @@ Partial Public Class clsPatStory_Common_CW_BL
                     If blnFound Then
                         blnFound = False
                         For x As Integer = bmpWork.Width - 1 To 0 Step -1
-                            For y As Integer = intTop To intBottom - 1
+                            For y As Integer = intTop To intBottom
                                 intPos = y * intStride + x * 3
                                 If ExistColorData(bytData(intPos), bytData(intPos + 1), bytData(intPos + 2), 0.95) Then
                                     intRight = x
@@ -506,6 +514,7 @@ Partial Public Class clsPatStory_Common_CW_BL
         Marshal.Copy(bytNew, 0, ptrNew, intHeight * intStrideNew)
         bmpNew.UnlockBits(bmpDataNew)
         bmpNew.Save(msResult, ImageFormat.Png)
+        bmpNew.Dispose()
         Return msResult
     End Function
 
