@@ -163,6 +163,14 @@ Rotated:
         ' Adjacent 】【 pairs separated only by spaces are put on separate lines, so each heading is
         ' judged as its own line.
         strAry = Split(Regex.Replace("" & ConvCrLfToLf(strText), "】( |　)*【", "】" & vbLf & "【"), vbLf)
+        For i = 0 To strAry.Length - 1
+            intLen = LenB(GetTextWithoutTag(strAry(i)))
+            If dicLen.ContainsKey(intLen) Then
+                dicLen(intLen) += 1
+            Else
+                dicLen.Add(intLen, 1)
+            End If
+        Next
 
         ' Dominant length: the most frequent length, with ties going to the longer length.
         kvp = (From kv In dicLen Order By kv.Value Descending, kv.Key Descending).FirstOrDefault()
@@ -171,8 +179,8 @@ Rotated:
         ' Text whose dominant length is outside 50 to 90 is returned unchanged.
         If intDominantLen < 50 OrElse intDominantLen > 90 Then Return strText
 
-        intLen = (From kvp2 In dicLen Where kvp2.Value >= intDominantLen Select kvp2.Value).Sum()
-        If intLen * 2 <= dicLen.Count Then Return strText
+        intLen = (From kvp2 In dicLen Where kvp2.Key >= intDominantLen - 1 AndAlso kvp2.Key <= intDominantLen + 3 Select kvp2.Value).Sum()
+        If intLen * 2 <= strAry.Length Then Return strText
 
         blnExistSymbol = False
         For i = 0 To strAry.Length - 1
@@ -232,7 +240,7 @@ Rotated:
                             End If
                         ElseIf intLen < intDominantLen + 3 Then
                             If Regex.IsMatch("" & strTextWOTag1, "^\s") AndAlso Not Regex.IsMatch("" & strTextWOTag2, "^\s") Then
-                                If intLen2 >= intDominantLen - 5 OrElse (Regex.IsMatch("" & intLen2, "[。｡]\s*$")) Then
+                                If intLen2 >= intDominantLen - 5 OrElse (Regex.IsMatch("" & strTextWOTag2, "[。｡]\s*$")) Then
                                     blnExistNewSen = False
                                     GoTo Continue_
                                 End If
@@ -340,7 +348,7 @@ Continue_:
                         blnExistClaimWord = strHit = strHit3
                         strHit = strHit3
                     End If
-                    If blnConvWide Then strHit = strHit
+                    If blnConvWide Then strHit = StrConv(strHit, VbStrConv.Wide, clsUtil_CW.LCID_JP)
                     If blnExistClaimWord Then
                         Dim strHit2 As String = m.Groups("K_CJK").Value
                         ' A suffix starting with a conjunction is not part of the term.
