@@ -106,8 +106,10 @@ Partial Public Class clsPatStory_Common_CW_BL
     ''' it.
     ''' </summary>
     Public Shared Sub SetFontNameComboBox(ByVal cbo As ComboBox, Optional ByVal strDefaultName As String = "")
-        Dim ifc As New InstalledFontCollection()
-        Dim lstFontName As List(Of String) = ifc.Families.Select(Function(ff) ff.Name).ToList()
+        Dim lstFontName As List(Of String)
+        Using ifc As New InstalledFontCollection()
+            lstFontName = ifc.Families.Select(Function(ff) ff.Name).ToList()
+        End Using
 
         cbo.DataSource = lstFontName
         If strDefaultName <> "" AndAlso lstFontName.Contains(strDefaultName) Then

@@ -66,7 +66,10 @@ Public Partial Class clsPatStory_Common_CW_BL
 
         ' The installed font family names are bound as the DataSource, so the combo lists exactly
         ' these names in the collection's order.
-        Dim ltmp As List(Of String) = (From ff In New System.Drawing.Text.InstalledFontCollection().Families Select ff.Name).ToList
+        Dim ltmp As List(Of String)
+        Using ifc As New System.Drawing.Text.InstalledFontCollection()
+            ltmp = (From ff In ifc.Families Select ff.Name).ToList
+        End Using
         cbo.DataSource = ltmp
 
         If strDefaultName <> "" Then
