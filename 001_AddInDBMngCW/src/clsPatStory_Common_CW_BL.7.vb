@@ -47,7 +47,7 @@ Partial Public Class clsPatStory_Common_CW_BL
             ' 文献番号より文献の摘要区分と番号(数値部)を抽出
             If blnExact Then
                 ' 完全一致モードの場合
-                strRegExpPtn = "^\s*\d{6,}\s*$"
+                strRegExpPtn = "^\s*(?<11>\d{6,})\s*$"
             Else
                 ' 完全一致モードでない場合
                 strRegExpPtn = DOC_NO_PATTERN
