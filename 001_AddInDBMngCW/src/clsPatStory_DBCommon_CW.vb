@@ -329,6 +329,7 @@ Partial Public Class clsPatStory_DBCommon_CW
         ' Version compares its parts as integers, so 1.10 is greater than 1.9. Read as a decimal
         ' number it would be 1.1.
         Dim dv As New Version(1, 10)
+        Dim blnRebuilt As Boolean = False
 
         Dim strKey As String
         Dim strWord As String
@@ -754,6 +755,7 @@ Partial Public Class clsPatStory_DBCommon_CW
                     System.IO.File.Copy(fTmp.FileName, strFile, True)
 
                     clsMDBMaint_CW.CompactDatabase(strFile, PARAM_DB_PWD)
+                    blnRebuilt = True
 
                 End If
 
@@ -770,7 +772,7 @@ Partial Public Class clsPatStory_DBCommon_CW
                     '接続
                     Dim strMasterDB As String = "[" & fTmp.FileName & ";pwd=" & PARAM_DB_PWD & "]."
 
-                    objDBLegacy.DBConnect(strFile, PARAM_DB_PWD, True)
+                    objDBLegacy.DBConnect(strFile, PARAM_DB_PWD, False)
 
                     Try
                         objDBLegacy.BeginTransaction()
@@ -829,13 +831,13 @@ Partial Public Class clsPatStory_DBCommon_CW
                         'バージョン設定
                         strSQL.Remove(0, strSQL.Length)
 
-                        ' The file is marked 1.10 here, but the next block tests dvCurV, read at
-                        ' the start. That block therefore still runs for this file.
+                        ' The file is marked 1.7 here, or 1.10 if it was rebuilt from the template.
+                        ' The next block tests dvCurV, read at the start, and runs unless the file was rebuilt.
                         strSQL.Append(" UPDATE M_PARAMS SET")
                         strSQL.Append("  VERSION_MAJOR" _
                                         & " = " & CStr(dv.Major))
                         strSQL.Append(" ,VERSION_MINOR" _
-                                        & " = " & CStr(dv.Minor))
+                                        & " = " & CStr(If(blnRebuilt, dv.Minor, 7)))
 
                         objDBLegacy.ExecuteNonQuery(strSQL.ToString)
 
@@ -855,7 +857,7 @@ Partial Public Class clsPatStory_DBCommon_CW
 
 
             'Ver.1.1.4
-            If dvCurV < New Version(1, 10) Then
+            If dvCurV < New Version(1, 10) AndAlso Not blnRebuilt Then
 
                 ' The first connection is read-only, so it is reopened writable for the schema
                 ' changes.
