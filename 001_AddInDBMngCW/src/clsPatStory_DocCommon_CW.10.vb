@@ -36,9 +36,10 @@ Partial Public Class clsPatStory_DocCommon_CW
             hashNames = clsPatStory_DocCommon_CW.DocNameHash(blnIsTokkyo)
 
             '長さを取得
-            If m_strIPC = "" Then
+            If m_strIPC = "" AndAlso m_strSpecialNote = "" Then
                 ' Every heading is padded with full-width spaces to iTextLen characters, then one
-                ' more as a separator. With IPC present, "文件名" gets 6 - 3 = 3 spaces plus 1.
+                ' more as a separator. With IPC or a special note present, "文件名" gets 6 - 3 = 3
+                ' spaces plus 1.
                 iTextLen = Len("整理号")
             Else
                 iTextLen = Len("国际专利分类")
@@ -148,7 +149,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                             iTextLen = Len("地址或住址的原文记载")
                         Else
                             If "" & dr.Item("APPLICANT_FAX") <> "" Then
-                                iTextLen = Len("传真号")
+                                iTextLen = Len("地址或住址")
                             Else
                                 iTextLen = Len("地址或住址")
                             End If
@@ -227,7 +228,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                     ' 住所 or 居所
                     '-----------------------------------------------------------------------------------------------
                     If "" & dr.Item("AGENT_FAX") <> "" Then
-                        iTextLen = Len("传真号")
+                        iTextLen = Len("地址或住址")
                     Else
                         iTextLen = Len("地址或住址")
                     End If
@@ -299,12 +300,12 @@ Partial Public Class clsPatStory_DocCommon_CW
                     dr = m_dtPriority_Paris.Rows(i)
 
                     ' 国名
-                    If ("" & dr.Item("APPLICATION_NO_OFFER")) <> "" Then
+                    If ("" & dr.Item("OFFER_CERTIFICATE")) <> "" Then
                         ' The width follows the longest optional label this row will print, so the
                         ' values of each priority row align among themselves.
-                        iTextLen = Len("提供国（机关）的申请号")
-                    ElseIf ("" & dr.Item("OFFER_CERTIFICATE")) <> "" Then
                         iTextLen = Len("优先权证明文件提供国（机关)")
+                    ElseIf ("" & dr.Item("APPLICATION_NO_OFFER")) <> "" Then
+                        iTextLen = Len("提供国（机关）的申请号")
                     Else
                         iTextLen = Len("申请号")
                     End If
