@@ -325,6 +325,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                 End If
               Next
 
+              drRow("IS_PCT") = clsUtil_CW.ConvBlnToStr(blnPriorityInternational)
               m_dtPriority.Rows.Add(drRow)
               m_dtPriority.AcceptChanges()
             End If
@@ -607,8 +608,7 @@ Partial Public Class clsPatStory_DocCommon_CW
           End If
         Next
 
-        ' Priority rows share the Paris priority label in their warnings.
-        strTitle = hsTmp("PRIORITY_PARIS")
+        strTitle = hsTmp("PRIORITY")
         '優先権主張
         For k As Integer = 0 To m_dtPriority.Rows.Count - 1
 
