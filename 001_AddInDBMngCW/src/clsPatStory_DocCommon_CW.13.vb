@@ -480,7 +480,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                 ' dropped.
                 If Not pd.ID = "FIGURE" Then
                     '20170216 addedTask #39 clsPatStory_DocCommon_CW.SpecificationData.GetSpecificationItemData()に図面の符号の説明以外のすべての項目に関して図面の進化をチェック
-                    mc = Regex.Match("" & strText, "【图[\d一二三四五六七八九十]+[A-Za-zＡ-Ｚａ-ｚ\d\.\(（\)）\-‐－―ーｰ]*}}")
+                    mc = Regex.Match("" & strText, "【图[\d一二三四五六七八九十]+[A-Za-zＡ-Ｚａ-ｚ\d\.\(（\)）\-‐－―ーｰ]*】")
                     If mc.Success Then
                         '図面文字列以降は削除する
                         strText = Left(strText, mc.Index)
