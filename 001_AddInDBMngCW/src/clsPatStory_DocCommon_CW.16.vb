@@ -117,8 +117,8 @@ Partial Public Class clsPatStory_DocCommon_CW
 
                 ''いずれの符号と名称のペアと一致するか？をforで順番に回す
                 numMatchCol = Regex.Matches("" & strSignText, strEachSignAndNamePair)
-                ' kk + 1 is the line number shown in messages. It advances only at the bottom of
-                ' the loop body.
+                ' kk + 1 is the line number shown in messages. It advances at the bottom of the
+                ' loop body, and before a pair with a bad name is skipped.
                 kk = 0
                 For Each matchXXX In numMatchCol
                     ' blnStop covers the whole pair. Once it is set, no further error entry is
@@ -182,6 +182,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                         ' missing separator, and the pair is skipped.
                         If Regex.IsMatch("" & strSignName, "^([^\p{IsHiragana}\p{IsKatakana}\p{IsCJKUnifiedIdeographs}A-Za-zＡ-Ｚａ-ｚ]|・)+") Then
                             m_lstSignData.Add(New SignData(kk + 1, True, clsUtil_CW.GetStringFormat("（{0}行目）符号和说明之间用空格分开。", CStr(kk + 1)), sgntmp))
+                            kk += 1
                             Continue For
                         End If
 
@@ -380,6 +381,11 @@ Partial Public Class clsPatStory_DocCommon_CW
 
                                             Dim abvn As Integer = Asc(Right(rangeSectionSign(0), 1))
                                             Dim abvnx As Integer = Asc(Right(rangeSectionSign(1), 1))
+
+                                            If abvnx < abvn Then
+                                                blnStop = True
+                                                m_lstSignData.Add(New SignData(kk + 1, True, clsUtil_CW.GetStringFormat("（{0}行目）符号的范围（～的部分）的设定不正确。", CStr(kk + 1)), sgntmp))
+                                            End If
 
                                             For inti = abvn To abvnx
                                                 m_lstSignData.Add(New SignData(kk + 1, False, rncPrev & Chr(inti).ToString(), strSignName))
@@ -654,7 +660,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                 lst.Add(m_strCheckFileName_Application)
                 lst.Add(m_strCheckFileName_Figure)
 
-                lst = lst.Where(Function(fn) Not m_lstWarn.Exists(Function(warn) warn.FileName = fn)).Distinct().ToList()
+                lst = lst.Where(Function(fn) fn <> "" AndAlso Not m_lstWarn.Exists(Function(warn) warn.FileName = fn)).Distinct().ToList()
 
                 If lst.Count = 0 Then
                     Return ""
