@@ -15,7 +15,7 @@ Partial Public Class clsPatStory_DocCommon_CW
         For Each kvp As KeyValuePair(Of String, String) In lst
             strText = Replace(strText, "第" & kvp.Key, "第" & kvp.Value)
         Next
-        Return strOld
+        Return strText
     End Function
     Private Shared Function ConvArabicNoToCChar(ByVal strText As String) As String
         Dim strOld As String
@@ -25,7 +25,7 @@ Partial Public Class clsPatStory_DocCommon_CW
         For Each kvp As KeyValuePair(Of String, String) In lst
             strText = Replace(strText, "第" & kvp.Value, "第" & kvp.Key, 1, -1, CompareMethod.Text)
         Next
-        Return strOld
+        Return strText
     End Function
     Private Shared Function GetArabicCCharPair() As List(Of KeyValuePair(Of String, String))
         Dim lst As New List(Of KeyValuePair(Of String, String))
@@ -307,10 +307,13 @@ Partial Public Class clsPatStory_DocCommon_CW
                 imgFormat = Drawing.Imaging.ImageFormat.Bmp
         End Select
         bm = New Bitmap(f.FileName)
-        bm.Save(strFilePath, imgFormat)
-        ' A Bitmap built from a file keeps that file locked until it is disposed, so it is
-        ' disposed right after saving.
-        bm.Dispose()
+        Try
+            bm.Save(strFilePath, imgFormat)
+        Finally
+            ' A Bitmap built from a file keeps that file locked until it is disposed, so it is
+            ' disposed right after saving.
+            bm.Dispose()
+        End Try
         If blnExecPaint = True Then
             psi = New ProcessStartInfo("MsPaint.exe")
             psi.WindowStyle = ProcessWindowStyle.Normal
