@@ -45,7 +45,7 @@ Partial Public Class clsPatStory_DocCommon_CW
 
                 For Each ClaimWord As clsPatStory_Common_CW_BL.WordCountInfo In lstClaimWordSorted
                     Dim strMainWord As String = ClaimWord.Word
-                    Dim strFindPredWord As String = "^" & strMainWord & "$"
+                    Dim strFindPredWord As String = "^" & Regex.Escape(strMainWord) & "$"
 
                     ' With duplicate claim words only the first result entry is found and updated.
                     ' The later one stays at zero because its references are already removed.
@@ -60,7 +60,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                         If blnIsNumUnit Then
                             strLastWord = strFindPredWord
                         Else
-                            strLastWord = strMainWord
+                            strLastWord = Regex.Escape(strMainWord)
                         End If
 
                         Dim Count As Integer _
@@ -267,7 +267,7 @@ Partial Public Class clsPatStory_DocCommon_CW
         ' Cleared first so an Ok result always leaves an empty message.
         strMsg = ""
         ' 先頭の「（」を許可するためすり替え
-        Dim m As Match = Regex.Match(strNo & "", "^[\(（]*(?<GRP>[\d\-‐―－A-Za-zＡ-Ｚａ-ｚα-ω]+?)[\)）]")
+        Dim m As Match = Regex.Match(strNo & "", "^[\(（]*(?<GRP>[\d\-‐―－ーｰ\.A-Za-zＡ-Ｚａ-ｚα-ω]+?)[\)）]")
         If m.Success Then
             strNo = m.Groups!GRP.Value
         End If
