@@ -26,7 +26,7 @@ Partial Public Class clsPatStory_DocCommon_CW
         strNewChar = ""
         ' Builds the pattern pairwise: letters of a name get \s* between them, and each name end
         ' gets [：:]* before the "|". For names "AB" and "C", the joined "AB|C" becomes
-        ' "A\s*B[：:]*|C[：:]*". A joined string of one character skips the loop and yields "".
+        ' "A\s*B[：:]*|C[：:]*". A joined string of one character skips the loop and is handled after it.
         For i = 1 To (Len(strword) - 1) Step 1
             strChar = Mid(strword, i, 1)
             strChar2 = Mid(strword, i + 1, 1)
@@ -42,6 +42,9 @@ Partial Public Class clsPatStory_DocCommon_CW
                 strNewChar = strNewChar + strChar2 + "[：:]*"
             End If
         Next
+        If Len(strword) = 1 Then
+            strNewChar = strword + "[：:]*"
+        End If
         strKeyWordPattern = strNewChar
 
         Return strKeyWordPattern
@@ -65,10 +68,10 @@ Partial Public Class clsPatStory_DocCommon_CW
                 Dim strCheckItemID As String
                 strCheckText = itmCheck.Text
                 strCheckItemID = itmCheck.ID
-                ' Here the No is appended with no separator, unlike the tab used inside the
+                ' Here the No is appended with a tab, as inside the
                 ' recursive overload.
                 If itmCheck.No <> "" Then
-                    strCheckItemID = strCheckItemID & itmCheck.No
+                    strCheckItemID = strCheckItemID & vbTab & itmCheck.No
                 End If
 
                 Dim strUnMatchCharDsp As String
@@ -297,7 +300,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                                                  clsUtil_CW.GetStringFormat("""{0}""被输入为多数。", strItemNameCheck), strName, Nothing, False)
                                 End If
                             End If
-                        Else
+                        End If
                             'DATA_ALIGNが2の場合
                             If intDataAlign = 2 Then
                                 'MULTILINEが2で改行が含まれていた場合
@@ -334,7 +337,6 @@ Partial Public Class clsPatStory_DocCommon_CW
 
                             '子要素作成（再帰処理）
                             lstReturn.AddRange(GetItemData(itmChild, dtc, lstNGWords))
-                        End If
 
                         '括弧閉じのテストエラー
                         '子項目で既にテスト済みの場合は対象外（ネストしている箇所は1度だけエラー表示）
