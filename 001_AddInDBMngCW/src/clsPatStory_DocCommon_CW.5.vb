@@ -40,6 +40,7 @@ Partial Public Class clsPatStory_DocCommon_CW
         Dim m As Match
         Dim rc As Integer
         Dim Myseirino As String = ""
+        Dim lstSeirino As New List(Of String)
         Dim UntitleText As String
 
         If strDocID = "APPLICATION" AndAlso strParentID = "DOC_APPLICATION" Then
@@ -61,6 +62,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                     If m.Index > rc Then
                         isPATENTFLG = True
                         Myseirino = m.Value
+                        lstSeirino.Insert(0, m.Value)
                         strText = Left(strText, m.Index) _
                         & "＠＃＆＠＃＆ESCAPE_{0}＆＠＃＠＃" _
                         & Mid(strText, m.Index + m.Length + 1)
@@ -77,6 +79,7 @@ Partial Public Class clsPatStory_DocCommon_CW
         If drItem.Length = 0 Then
             ' With no matching item rows under this parent there is nothing to tag, warn about or
             ' recurse into.
+            RestoreSeirino(strText, lstSeirino)
             Exit Sub
         End If
         Dim ItemsWhere As String = " IN ("
@@ -186,7 +189,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                         Next item
                     End If
                 End If
-                If preResultStr <> "" Then
+                If preIdx > 0 Then
                     preResultStr = preResultStr & DOC_ITEM_DELIMITER
                 End If
                 preResultStr = preResultStr & preCell
@@ -232,6 +235,15 @@ Partial Public Class clsPatStory_DocCommon_CW
             End If
         Next
 
+        RestoreSeirino(strText, lstSeirino)
+
+    End Sub
+
+    ''' <summary>Puts the hidden reference-number texts back, in text order.</summary>
+    Private Shared Sub RestoreSeirino(ByRef strText As String, ByVal lstSeirino As List(Of String))
+        For Each strSeirino As String In lstSeirino
+            strText = Replace(strText, "＠＃＆＠＃＆ESCAPE_{0}＆＠＃＠＃", strSeirino, 1, 1)
+        Next
     End Sub
 
     ''' <summary>
@@ -492,9 +504,9 @@ Partial Public Class clsPatStory_DocCommon_CW
             End If
 
             ' Matches were taken from the unchanged copy strTxt, so each later match index is
-            ' moved right by the growth of earlier insertions; this adds the tag length minus the
-            ' matched length.
-            lngEscapeLen = lngEscapeLen + (strSeparateTag.Length - lngCurStartPos)
+            ' moved right by the growth of earlier insertions; this adds the tag length and the
+            ' re-inserted boundary length minus the matched length.
+            lngEscapeLen = lngEscapeLen + (strSeparateTag.Length + m.Groups(1).Value.Length - lngCurStartPos)
 
         Next
 

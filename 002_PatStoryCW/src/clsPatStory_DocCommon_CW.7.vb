@@ -13,6 +13,7 @@ Partial Public Class clsPatStory_DocCommon_CW
 
         Dim lstKeyWord As New List(Of String)
         Dim lstItemID As New List(Of String)
+        Dim lstSeirino As New List(Of String)
 
         If strDocID = "APPLICATION" Then
 
@@ -42,6 +43,7 @@ Partial Public Class clsPatStory_DocCommon_CW
 
                     For Each m2 As Match In ms
                         If m2.Index > posFrom Then
+                            lstSeirino.Insert(0, m2.Value)
                             ' Mid is 1-based, hence the +1 to resume right after the match.
                             strText = Left(strText, m2.Index) _
                                       & "＠＃＆＠＃＆ESCAPE_{0}＆＠＃＠＃" _
@@ -58,6 +60,7 @@ Partial Public Class clsPatStory_DocCommon_CW
 
         '指定のドキュメントに指定された親を持つキーワードが存在しない場合は処理を中止
         If drsKeyWord.Length = 0 Then
+            RestoreSeirino(strText, lstSeirino)
             Exit Sub
         End If
 
@@ -246,6 +249,15 @@ Partial Public Class clsPatStory_DocCommon_CW
 
         Next
 
+        RestoreSeirino(strText, lstSeirino)
+
+    End Sub
+
+    ''' <summary>Puts the hidden reference-number texts back, in text order.</summary>
+    Private Shared Sub RestoreSeirino(ByRef strText As String, ByVal lstSeirino As List(Of String))
+        For Each strSeirino As String In lstSeirino
+            strText = Replace(strText, "＠＃＆＠＃＆ESCAPE_{0}＆＠＃＠＃", strSeirino, 1, 1)
+        Next
     End Sub
 
     Private Shared Sub SetItemDelimiter_Sub(ByRef strText As String, strDocID As String, strParentID As String, dtc As DataCheck,
@@ -386,7 +398,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                 Exit For
             End If
 
-            lngPoint = lngPoint + (strDelimiter.Length - lngLen)
+            lngPoint = lngPoint + (strDelimiter.Length + m3.Groups(1).Value.Length - lngLen)
         Next
 
         ' This is "" when no keyword row matched, and the markers were still inserted with an
