@@ -265,6 +265,10 @@ Partial Public Class clsPatStory_DocCommon_CW
                         Catch ex As Exception
                             Throw New FileNotAvailableException(
                                             clsUtil_CW.GetStringFormat("文件格式不正确。" & vbCrLf & "（{0}）", {strFile}))
+                        Finally
+                            If m_blnReadOnly Then
+                                File.Delete(strWorkFile)
+                            End If
                         End Try
                         ' Set only after the file was read without error.
                         m_strPSFileName = strFile
