@@ -102,8 +102,10 @@ Public Class dlgExMsgBox_CW
             Me.DialogResult = CType(CInt(CType(sender, Button).Tag), DialogResult)
 
             ' Written on every button click, so an unchecked box clears an earlier suppression.
+            ' Only a Yes or OK click is remembered, because that is the answer a suppressed message returns.
             ' Closing with the title-bar button skips this save.
-            modAddInDBMng_StartUpCW.m_htParaUser(m_strKey) = clsUtil_CW.ConvBlnToStr(chkRejectMsg.Checked)
+            modAddInDBMng_StartUpCW.m_htParaUser(m_strKey) = clsUtil_CW.ConvBlnToStr(chkRejectMsg.Checked AndAlso _
+                (Me.DialogResult = DialogResult.Yes OrElse Me.DialogResult = DialogResult.OK))
             Call clsUtil_CW.SaveAppUserPara(modAddInDBMng_StartUpCW.m_htParaUser)
 
             Me.Close()

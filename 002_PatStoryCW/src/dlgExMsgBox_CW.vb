@@ -54,8 +54,10 @@ Public Class dlgExMsgBox_CW
             Me.DialogResult = CType(CType(sender, Button).Tag, Integer)
 
             ' The checkbox is saved on every button, Cancel included, so clearing it makes the
-            ' message show again.
-            m_htParaUser.Item(m_strKey) = clsUtil_CW.ConvBlnToStr(chkRejectMsg.Checked)
+            ' message show again. Only a Yes or OK click is remembered, because that is the answer a
+            ' suppressed message returns.
+            m_htParaUser.Item(m_strKey) = clsUtil_CW.ConvBlnToStr(chkRejectMsg.Checked AndAlso _
+                (Me.DialogResult = Windows.Forms.DialogResult.Yes OrElse Me.DialogResult = Windows.Forms.DialogResult.OK))
             clsUtil_CW.SaveAppUserPara(m_htParaUser)
 
             Me.Close()
