@@ -354,7 +354,7 @@ Public Class dlgImportSpecDataFile_CW
                                             '行頭にある段落番号をDBデータにする。 
 
                                             '段落番号を数値(半角)として取得する
-                                            Dim m As Match = Regex.Match("" & lstText(i), Regex.Escape("【") & "(\d+)" & Regex.Escape("】"))
+                                            Dim m As Match = Regex.Match("" & lstText(i), "^\s*" & Regex.Escape("【") & "(\d+)" & Regex.Escape("】"))
                                             If m.Success Then
                                                 Dim strIntNo As String = clsUtil_CW.ConvNarrowChar("" & m.Groups(1).Value)
                                                 If Integer.TryParse(strIntNo, intNo) = False Then
@@ -363,7 +363,7 @@ Public Class dlgImportSpecDataFile_CW
                                             End If
 
                                             '行頭にある段落番号を除く
-                                            lstText(i) = Regex.Replace("" & lstText(i), Regex.Escape("【") & "\d+" & Regex.Escape("】") & "\n*", "")
+                                            lstText(i) = Regex.Replace("" & lstText(i), "^\s*" & Regex.Escape("【") & "\d+" & Regex.Escape("】") & "\n*", "")
                                         End If
 
                                         ' A row that is only a bracketed heading, such as "【...】",
@@ -430,6 +430,7 @@ Public Class dlgImportSpecDataFile_CW
 
                         ' A database or image failure ends the whole batch through the outer
                         ' handler. Only read failures are counted and skipped.
+                        objDocData.Dispose() '実行一時フォルダを削除
                         Throw ex
                     Finally
                         ' This always deletes the backup. After a commit the old images are
@@ -497,7 +498,7 @@ Public Class dlgImportSpecDataFile_CW
             clsLog_CW.WriteLog("dlgImportSpecDataFile_CW.ImportSpecDataFile", clsLog_CW.ERR_LEVEL.ERR, ex.ToString)
 
             Me.m_strMsg = "因错误而中断处理。"
-            Me.Invoke(docDelegate)
+            Me.BeginInvoke(docDelegate)
         Finally
             'DBの接続を切断
             If Not objDB Is Nothing Then
