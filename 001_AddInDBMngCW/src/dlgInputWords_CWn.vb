@@ -30,6 +30,7 @@ Public Class dlgInputWords_CWn
 
         ' 初期値の設定
         m_strWords = strWords
+        Me.txtWords.Text = m_strWords
 
         ' The designer texts hold a "{0}" placeholder for these values.
         Me.Text = clsUtil_CW.GetStringFormat(Me.Text, strTitle)
