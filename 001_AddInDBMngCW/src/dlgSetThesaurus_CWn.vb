@@ -212,7 +212,8 @@ Public Class dlgSetThesaurus_CWn
 
     Private Sub dgvRef_CellMouseDown(sender As System.Object, e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles dgvRef.CellMouseDown
         Try
-            m_poiMouseDown = e.Location
+            Dim rcCell As Rectangle = dgvRef.GetCellDisplayRectangle(e.ColumnIndex, e.RowIndex, False)
+            m_poiMouseDown = New Point(rcCell.X + e.X, rcCell.Y + e.Y)
         Catch ex As Exception
             Call clsLog_CW.WriteLog(Me.Name & "::dlgSetThesaurus.dgvRef_MouseDown", _
                                     clsLog_CW.ERR_LEVEL.ERR, ex.ToString())
@@ -447,9 +448,18 @@ Public Class dlgSetThesaurus_CWn
                 lstRefWord = Me.m_lstRefWord
 
             Else
-                ' The key is escaped, so regex characters in it match literally. This is a
-                ' case-sensitive substring test.
-                lstRefWord = Me.m_lstRefWord.FindAll(Function(x As String) System.Text.RegularExpressions.Regex.IsMatch("" & x, System.Text.RegularExpressions.Regex.Escape(strWord)))
+                ' The key is escaped, so regex characters in it match literally. Each test is
+                ' case-sensitive and follows the method chosen in the combo box.
+                Select Case CType(Me.cboMethod.SelectedValue, THESAURUS_SEARCH_TYPE)
+                    Case THESAURUS_SEARCH_TYPE.Exact
+                        lstRefWord = Me.m_lstRefWord.FindAll(Function(x As String) String.Equals("" & x, strWord, StringComparison.Ordinal))
+                    Case THESAURUS_SEARCH_TYPE.First
+                        lstRefWord = Me.m_lstRefWord.FindAll(Function(x As String) ("" & x).StartsWith(strWord, StringComparison.Ordinal))
+                    Case THESAURUS_SEARCH_TYPE.Last
+                        lstRefWord = Me.m_lstRefWord.FindAll(Function(x As String) ("" & x).EndsWith(strWord, StringComparison.Ordinal))
+                    Case Else
+                        lstRefWord = Me.m_lstRefWord.FindAll(Function(x As String) System.Text.RegularExpressions.Regex.IsMatch("" & x, System.Text.RegularExpressions.Regex.Escape(strWord)))
+                End Select
 
             End If
 
