@@ -27,6 +27,9 @@ Public Class frmWait_CW
 
         Dim x As Integer
 
+        Me.lblMsg.AutoSize = True
+        Me.lblSubMsg.AutoSize = True
+
         x = Me.lblMsg.Width
 
         Dim x2 As Integer = Me.lblSubMsg.Width
