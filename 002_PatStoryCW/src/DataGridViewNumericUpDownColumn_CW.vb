@@ -163,8 +163,7 @@ Class NumericUpDownCellEditingControl
        Implements IDataGridViewEditingControl.EditingControlWantsInputKey
         '指定されたキーがコントロールに必要な入力キーかどうかを返す
         Select Case key And Keys.KeyCode
-        Case Keys.Left, Keys.Up, Keys.Down
-        Case Keys.Right
+        Case Keys.Left, Keys.Up, Keys.Down, Keys.Right
         Return True
         Case Else
         Return False
