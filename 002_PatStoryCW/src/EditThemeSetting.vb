@@ -322,10 +322,10 @@ Public Class EditThemeSetting
             Me.FileName = strXML
         End If
 
-        Dim new_theme_setting As New EditThemeSetting(strXML, 0)
+        Dim new_theme_setting As New EditThemeSetting(Me.FileName, 0)
 
         '互換性に問題があったばあい
-        Dim version_before_overwrite = new_theme_setting.Version
+        Dim version_before_overwrite = new_theme_setting.FileVersion
         If version_before_overwrite IsNot Nothing AndAlso version_before_overwrite > Me.Version Then
             Return "无法覆盖新版本的配置文件。" & vbNewLine & "请用别的名字保存，或者将插件更新到最新版本。"
         End If
