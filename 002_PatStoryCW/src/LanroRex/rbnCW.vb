@@ -676,6 +676,7 @@ Partial Public Class rbnCW
 
 
     Private Sub Btn_ItemGet_Click(sender As Object, e As RibbonControlEventArgs) Handles Btn_ItemGet.Click
+        Try
 
         Dim TI As ThisAddIn_CW = Globals.ThisAddIn_CW
 
@@ -716,6 +717,9 @@ Partial Public Class rbnCW
             MessageBox.Show("現在：" + stItem)
         End If
 
+        Catch ex As Exception
+            clsPatStory_Msg_CW.ShowErr(Me.Parent, "rbnCW.Btn_ItemGet_Click", ex)
+        End Try
     End Sub
 
 #Region "クラス"
