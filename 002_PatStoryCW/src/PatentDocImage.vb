@@ -274,11 +274,11 @@ Partial Public Class clsPatStory_Common_CW_BL
                             If intImageGroupInner > 0 AndAlso intImageGroupInner + sizTip.Width > intImageWidth Then
                                 intImageGroupInner = 0
                                 intImageGroupOuter += intRowHeigth
-                                ' intSignOffset already holds the old row's bottom, so adding this
-                                ' tip's height gives the new row's bottom. Example: height 20 from
+                                ' intSignOffset is measured again from the new row's top, so it
+                                ' holds the new row's bottom. Example: height 20 from
                                 ' outer 100 gives 120; after the wrap outer is 120 and the offset
                                 ' 140.
-                                intSignOffset += intSignHeigth
+                                intSignOffset = Math.Max(intSignOffset, intImageGroupOuter + intSignHeigth)
                                 intRowHeigth = 0
                             End If
                             '符号の高さの最大値を保持
@@ -331,13 +331,14 @@ Partial Public Class clsPatStory_Common_CW_BL
                     End If
                     ' Stacked side tips running below the image need bottom margin for the
                     ' overflow.
-                    If intSignOffset > intImageHeigth Then m_intBottomMargin = intSignOffset - intImageHeigth
+                    If intSignOffset - intImageTop > intImageHeigth Then m_intBottomMargin = intSignOffset - intImageTop - intImageHeigth
             End Select
             If m_intTopMargin < 0 Then m_intTopMargin = 0
             If m_intBottomMargin < 0 Then m_intBottomMargin = 0
             If m_intLeftMargin < 0 Then m_intLeftMargin = 0
             If m_intRightMargin < 0 Then m_intRightMargin = 0
             m_reg = reg
+            fntSign.Dispose()
         End Sub
         '図において、符号の存在範囲以外の白い領域のPICTURE内でのマージン
         Public Function GetInnerImageMargin(reg As TIP_SORT_REGION) As Integer
@@ -607,7 +608,7 @@ Partial Public Class clsPatStory_Common_CW_BL
         End Sub
         Private Sub KeepHistory()
             '保持最大数より多く時は、削除する
-            For i As Integer = m_lstKeyWords.Count - 1 To KEEP_MAX_COUNT - 1 Step -1
+            For i As Integer = m_lstKeyWords.Count - 1 To KEEP_MAX_COUNT Step -1
                 m_lstKeyWords.RemoveAt(i)
             Next
         End Sub
