@@ -287,7 +287,7 @@ Partial Public Class WBEditor_CW
                             ' HilightOutOfTargetArea colours every hit.
                             isSearchInner = swi.HilightOutOfTargetArea OrElse isInTargetArea
                         End If
-                        If isSearchInner = True AndAlso listRange.Exists(Function(fr) fr Is objLook) = False Then
+                        If isSearchInner = True AndAlso listRange.Exists(Function(fr) CBool(fr.isEqual(objLook))) = False Then
                             Dim clrWordPartColor As clsPatStory_DocCommon_CW.SequentialWordColors = swi.WordPartColors
                             ' When the hit is the sequential text, its parts are coloured in order
                             ' from its start, each search resuming after the previous part. The
