@@ -259,8 +259,9 @@ Partial Public Class WBEditor_CW
             ' Paragraph tags are stripped so the HTML joins the current item's last paragraph.
             Dim strAddHTML As String = Regex.Replace("" & strHtml, "</?p(\s+[^>]*)?>", "", RegexOptions.IgnoreCase)
             If blnAddAsNewParagraph Then
-                ' For a new paragraph, the unstripped strHtml is wrapped instead.
-                strAddHTML = "<p>" & strHtml & "</p>"
+                ' For a new paragraph, HTML that holds its own paragraphs is added as it is; other
+                ' HTML is wrapped in a paragraph.
+                strAddHTML = If(strAddHTML <> strHtml, strHtml, "<p>" & strHtml & "</p>")
             End If
             strHomeText = strHomeText & strAddHTML
             ' The item is deleted and re-pasted with the added HTML appended, then the caret moves
@@ -292,8 +293,8 @@ Partial Public Class WBEditor_CW
                 RaiseEvent EditorOperated(Me, New System.EventArgs())
             End If
         Finally
-            ' Mouse events are always restored with False, whatever mode was active on entry.
-            SetAttrSpanMouseEvent(False)
+            ' Mouse events are restored according to the mode captured on entry.
+            SetAttrSpanMouseEvent(blnIsEditionMode)
         End Try
 
     End Sub
