@@ -74,7 +74,7 @@ Partial Public Class WBEditor_CW
                 While True
                     Dim strOuterHTML As String = ""
                     strOuterHTML = pr.OuterHtml
-                    If Regex.IsMatch("" & strOuterHTML, "\s*<p(\s+[^>]*)?>", RegexOptions.IgnoreCase) Then
+                    If Regex.IsMatch("" & strOuterHTML, "^\s*<p(\s+[^>]*)?>", RegexOptions.IgnoreCase) Then
                         blnIsBlock = True
                         Exit While
                     End If
@@ -92,6 +92,9 @@ Partial Public Class WBEditor_CW
                         Exit While
                     End If
                     pr = pr.parentElement
+                    If pr Is Nothing Then
+                        Exit While
+                    End If
                 End While
                 If blnIsBlock Then
                     objTR.pasteHTML(strEnc)

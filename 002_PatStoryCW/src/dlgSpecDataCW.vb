@@ -600,13 +600,13 @@ Public Class dlgSpecDataCW
                 Dim blnIsAddAtr As Boolean = False
                 Dim parent As Object = rct.parentElement
                 Dim intCounter As Integer = 0
-                ' Walks up from the match to decide what to do. An element whose HTML shows a
-                ' paragraph tag means wrap it. An anchor means it is already linked, so leave it.
-                ' Climbing more than 10 levels gives up without wrapping.
+                ' Walks up from the match to decide what to do. A paragraph element means wrap
+                ' it. An anchor means it is already linked, so leave it. Climbing more than 10
+                ' levels, or past the root, gives up without wrapping.
                 While True
                     Dim strOuterHtml As String = parent.OuterHtml
                     ' 直接命中段落，则放在段落里
-                    If Regex.IsMatch("" & strOuterHtml, "\s*<p(\s+[^>]*)?>", RegexOptions.IgnoreCase) Then
+                    If Regex.IsMatch("" & strOuterHtml, "^\s*<p(\s+[^>]*)?>", RegexOptions.IgnoreCase) Then
                         blnIsAddAtr = True
                         Exit While
                     End If
@@ -623,6 +623,9 @@ Public Class dlgSpecDataCW
 
                     ' 到父级继续搜索
                     parent = parent.parentElement
+                    If parent Is Nothing Then
+                        Exit While
+                    End If
                 End While
 
                 ' 直接命中段落，则放在段落里
