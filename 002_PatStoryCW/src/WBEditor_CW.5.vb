@@ -101,7 +101,7 @@ Partial Public Class WBEditor_CW
         Dim selTextE As String = "" & rngE.text
 
         '終了位置が前に戻っていれば始点も終点も　【 を含まないことがある
-        Ret = Ret AndAlso Regex.IsMatch("" & selTextS, "^[^【]*】") = False
+        Ret = Ret AndAlso Regex.IsMatch("" & selTextE, "^[^【]*】") = False
 
         Dim allText As String = selTextS & selText & selTextE
 
