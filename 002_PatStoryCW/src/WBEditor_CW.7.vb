@@ -89,8 +89,8 @@ Partial Public Class WBEditor_CW
                 Dim strTargetWide As String = strTarget
 
                 If Not blnMatchWideNarrow Then
-                    strRangeText = strRangeText
-                    strTargetWide = strTargetWide
+                    strRangeText = StrConv("" & strRangeText, VbStrConv.Wide, clsUtil_CW.LCID_JP)
+                    strTargetWide = StrConv("" & strTargetWide, VbStrConv.Wide, clsUtil_CW.LCID_JP)
                 End If
 
                 If blnMatchCase Then
@@ -112,9 +112,9 @@ Partial Public Class WBEditor_CW
 
     Private Sub DeleteSpanTagExceptForAttr(ByVal heParent As HtmlElement)
         ' 文字列属性のAttr class以外の既存のSPANタグは全てクリアする
-        For Each heTarget As HtmlElement In heParent.GetElementsByTagName("SPAN")
+        For Each heTarget As HtmlElement In heParent.Children
             DeleteSpanTagExceptForAttr(heTarget)
-            If heTarget.GetAttribute("className") <> ATTRIBUTED_CLASS_NAME Then
+            If UCase("" & heTarget.TagName) = "SPAN" AndAlso heTarget.GetAttribute("className") <> ATTRIBUTED_CLASS_NAME Then
                 ' Replacing the outer HTML with the inner HTML drops the span tag but keeps its
                 ' content.
                 heTarget.OuterHtml = heTarget.InnerHtml

@@ -916,6 +916,12 @@ Namespace Global.System.Windows.Forms
             End Set
         End Property
 
+        Public ReadOnly Property Children As HtmlElementCollection
+            Get
+                Return New HtmlElementCollection(m_lstChild.Where(Function(elm) Not elm.IsText).ToList())
+            End Get
+        End Property
+
         Public Function GetElementsByTagName(tagName As String) As HtmlElementCollection
             Dim lst As New List(Of HtmlElement)
             CollectTag(LCase(tagName), lst)
