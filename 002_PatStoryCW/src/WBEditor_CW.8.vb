@@ -244,9 +244,9 @@ Partial Public Class WBEditor_CW
         End Property
         Public ReadOnly Property ExistHilightWord As Boolean
             Get
-                ' Needs the colour array to be set. It stays Nothing after the
-                ' SequentialWordColors constructor.
-                Return m_aHilightWordColors.Length > 0
+                ' The colour array stays Nothing after the SequentialWordColors constructor,
+                ' which counts as no hilight word.
+                Return m_aHilightWordColors IsNot Nothing AndAlso m_aHilightWordColors.Length > 0
             End Get
         End Property
         Public ReadOnly Property KeepCurrentHilight As Boolean
