@@ -59,7 +59,7 @@ Public Class clsAILink
             data.Headers.ContentType = New MediaTypeHeaderValue("application/json")
 
             ' Send request and receive response
-            Dim client As New HttpClient()
+            Using client As New HttpClient()
             Using response = client.PostAsync(url, data).Result
                 If response.IsSuccessStatusCode Then
                     Dim responseData = response.Content.ReadAsStringAsync().Result
@@ -79,6 +79,7 @@ Public Class clsAILink
                 ' Reached both for a non-success HTTP status and for a status other than 0.
                 PostText = ERR_AI & "01" + vbCrLf + "Fail to request noun phrase extractor sevrer."
                 Exit Function
+            End Using
             End Using
         Catch ex As Exception
             Console.WriteLine(ex.Message)
@@ -358,7 +359,8 @@ Public Class clsAILink
             Exit Sub
         Else
             '   - インストールドフォルダーを取得
-            strProgramFiles = System.Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles)
+            strProgramFiles = System.Environment.GetEnvironmentVariable("ProgramW6432")
+            If String.IsNullOrEmpty(strProgramFiles) Then strProgramFiles = System.Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles)
             strProgramFilesX86 = System.Environment.GetFolderPath(Environment.SpecialFolder.ProgramFilesX86)
 
             If strProgramFiles <> "" AndAlso m_AI_InsFile.IndexOf(strProgramFiles) > -1 Then
