@@ -990,6 +990,7 @@ Public Class clsDocText_CW
         m_strClaimText = ""
         m_strSummaryText = ""
         m_strFigureText = ""
+        m_strSummaryFigText = ""
         m_strPatentName = ""
         m_strDocumentNo = ""
         m_blnReqEachDocText = blnReqEachDocText
@@ -1002,6 +1003,11 @@ Public Class clsDocText_CW
         m_lstImgTableEtc = New List(Of DocDataImage)
         m_blnExistWordComment = False
         m_blnExistWordTextBox = False
+        m_blnExistApplicationDoc = False
+        m_blnExistSpecificationDoc = False
+        m_blnExistClaimDoc = False
+        m_blnExistSummaryDoc = False
+        m_blnExistFigureDoc = False
         m_fdc = Nothing
 
         m_strWorkPath = ""
@@ -1476,6 +1482,7 @@ Public Class clsDocText_CW
                         strToolExePathScript = strToolExePath
                     End If
                 End If
+                key2.Close()
             Next
 
             If strToolExePathKanji <> "" Then
@@ -1493,6 +1500,7 @@ Public Class clsDocText_CW
                     strToolGSExePath = ""
                 End If
             End If
+            key.Close()
         End If
 
         '----------------------------------------------------------------
@@ -1583,6 +1591,7 @@ Public Class clsDocText_CW
             If IsFormClosed(m_frmWait) = False Then
                 m_frmWait.Close()
             End If
+            m_frmWait = Nothing
         End Try
     End Sub
 
@@ -1853,6 +1862,8 @@ Public Class clsDocText_CW
             For Each mc In mcs
                 strNo = mc.Groups(1).Value
                 If Decimal.TryParse(strNo, dblValue) Then
+                    strSup = ""
+                    strSupEnd = ""
                     If dblValue > 0 Then
                         strSup = "<sup>"
                         strSupEnd = "</sup>"
@@ -1894,8 +1905,8 @@ Public Class clsDocText_CW
                 System.Windows.Forms.Application.DoEvents()
             Loop
 
+            doc = wb.Document
             If m_blnReqImages Then
-                doc = wb.Document
                 GetImageList(doc)
             End If
 
@@ -1974,6 +1985,7 @@ Public Class clsDocText_CW
             If IsFormClosed(m_frmWait) = False Then
                 m_frmWait.Close()
             End If
+            m_frmWait = Nothing
 
         End Try
 
@@ -2215,6 +2227,7 @@ Public Class clsDocText_CW
             If IsFormClosed(m_frmWait) = False Then
                 m_frmWait.Close()
             End If
+            m_frmWait = Nothing
 
         End Try
 
@@ -2284,11 +2297,10 @@ Public Class clsDocText_CW
                       AndAlso Single.TryParse(arr(1), sngY) _
                       AndAlso Single.TryParse(arr(2), sngW) _
                       AndAlso Single.TryParse(arr(3), sngH) Then
-                        ' Values are rounded to whole numbers because a Rectangle is built before
-                        ' the RectangleF is returned. A tag without a valid four-number value
-                        ' gives an empty rectangle, as does a missing tag.
-                        Dim recTemp As Rectangle =
-                            New Rectangle(sngX, sngY, sngW, sngH)
+                        ' A tag without a valid four-number value gives an empty rectangle, as
+                        ' does a missing tag.
+                        Dim recTemp As RectangleF =
+                            New RectangleF(sngX, sngY, sngW, sngH)
                         r = recTemp
                     End If
                 End If
@@ -2541,6 +2553,7 @@ Public Class clsDocText_CW
         Dim aList As HtmlElementCollection = doc.GetElementsByTagName("A")
         For Each a As HtmlElement In aList
             Dim href As String = a.GetAttribute("href")
+            If href = "" Then Continue For
             Dim uriHref As System.Uri = New System.Uri(href)
 
             Dim strImgPath As String = uriHref.LocalPath
@@ -2571,6 +2584,7 @@ Public Class clsDocText_CW
                                 Dim strImgID As String = ""
                                 If dicImgID.ContainsKey(strInnerText) Then
                                     strImgID = dicImgID.Item(strInnerText)
+                                    img1 = m_lstDocImg.Find(Function(x) x.FileID = strImgID)
                                 Else
                                     ' The trailing number of the link text selects the TIFF page,
                                     ' counted from 1: text ending in "2" takes arrFiles(1). A link
@@ -2613,13 +2627,17 @@ Public Class clsDocText_CW
                                 End If
 
                                 If strImgID <> "" AndAlso img1.TempFile IsNot Nothing Then
-                                    m_lstDocImg.Add(img1)
+                                    If Not m_lstDocImg.Contains(img1) Then
+                                        m_lstDocImg.Add(img1)
+                                    End If
                                     a.OuterHtml = Replace(strImageTemplate, "##SOURCE##", img1.LocalFileName)
                                     blnEmbed = True
                                 End If
                             End If
                         Catch ex As Exception
-
+                            WriteLog("clsDocText.GetImageListOnXML",
+                                     ERR_LEVEL.WAR,
+                                     ex.ToString() + vbCrLf + strImgPath)
                         End Try
 
                         If blnEmbed = False Then
