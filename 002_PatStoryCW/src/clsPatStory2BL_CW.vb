@@ -118,7 +118,7 @@ Public Class clsPatStory2BL_CW
                     rng.Underline = dicOldUnderline(rng)
                 End If
 
-                rng.Font.UnderlineColor = CType(rng.Font.ColorIndex, WdColor)
+                rng.Font.UnderlineColor = rng.Font.Color
 
                 lstDel.Add(rng)
 
@@ -1067,7 +1067,7 @@ Public Class clsPatStory2BL_CW
         End Structure
         Public Const CLAIM_PARENT_GRP As String = "PARENT"
         Public Const CLAIM_RANGE_GRP As String = "RANGE"
-        Public Const CLAIM_NO_PTN_SELECT As String = "权利要求\d或"
+        Public Const CLAIM_NO_PTN_SELECT As String = "权利要求\d+或"
 
         Private m_strText As String
         Private m_intClaimNo As Integer
@@ -1163,7 +1163,7 @@ Public Class clsPatStory2BL_CW
             End If
 
             ' 番号のない引用の記載
-            strCatTmp = "(?<RANGE>权利要求)([^\d]+|$)"
+            strCatTmp = "(?<RANGE>权利要求)(?!书?[ 　]*\d)"
             mthRangePart = System.Text.RegularExpressions.Regex.Match("" & strText2, strCatTmp)
             If mthRangePart.Success Then
                 strTmp1 = mthRangePart.Groups(CLAIM_RANGE_GRP).Value
@@ -1250,7 +1250,7 @@ Public Class clsPatStory2BL_CW
                 ' lstParent also holds numbers rejected by AddParentClaimNo.
                 If m_lstParent.Count > 1 Then
                     If strValue = "" Then
-                        ' CLAIM_NO_PTN_SELECT needs exactly one digit between 权利要求 and 或, e.g.
+                        ' CLAIM_NO_PTN_SELECT needs a claim number between 权利要求 and 或, e.g.
                         ' "权利要求1或2". Several parents with neither that form nor a 任一项-style phrase
                         ' give 未择一引用.
                         If Not System.Text.RegularExpressions.Regex.IsMatch("" & strText2, CLAIM_NO_PTN_SELECT) Then
@@ -1628,7 +1628,7 @@ Public Class clsPatStory2BL_CW
 
                 strWord = lst(inti)
 
-                strWord2 = strWord
+                strWord2 = System.Text.RegularExpressions.Regex.Escape(strWord)
 
                 strTextTmp = strPattern1
 
@@ -1649,7 +1649,7 @@ Public Class clsPatStory2BL_CW
                                         "|" &
                                     "第(\d+|[一二三四五六七八九十])的?([,，､、]|以及|或者|或是|或|到|从|和|与)" &
                                         clsUtil_CW.GetWideNarrowPattern(mth2.Groups("NUM").Value, True) &
-                                    ")" & mth2.Groups("WORD").Value &
+                                    ")" & System.Text.RegularExpressions.Regex.Escape(mth2.Groups("WORD").Value) &
                                      "|" & strWord2 & ")"
                 Else
                     strTextTmp = strTextTmp & strWord2

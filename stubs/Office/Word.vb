@@ -144,7 +144,7 @@ Namespace Microsoft.Office.Interop.Word
                 If(f.ColorIndex <> WdColorIndex.wdAuto, IndexColor(f.ColorIndex), Drawing.Color.Empty))).ToArray()
         End Function
 
-        Private Shared Function IndexColor(idx As WdColorIndex) As Drawing.Color
+        Friend Shared Function IndexColor(idx As WdColorIndex) As Drawing.Color
             Dim a As Drawing.Color() = {Drawing.Color.Empty, Drawing.Color.Black, Drawing.Color.Blue, Drawing.Color.Cyan, Drawing.Color.Lime,
                 Drawing.Color.Magenta, Drawing.Color.Red, Drawing.Color.Yellow, Drawing.Color.White, Drawing.Color.Navy, Drawing.Color.Teal,
                 Drawing.Color.Green, Drawing.Color.Purple, Drawing.Color.Maroon, Drawing.Color.Olive, Drawing.Color.Gray, Drawing.Color.Silver}
@@ -1094,6 +1094,16 @@ Namespace Microsoft.Office.Interop.Word
             Set(value As WdColorIndex)
                 SetV(Sub(a) a(0).ColorIndex = value)
             End Set
+        End Property
+
+        Public ReadOnly Property Color As WdColor
+            Get
+                Dim idx As WdColorIndex = ColorIndex
+                If idx = WdColorIndex.wdAuto Then Return WdColor.wdColorAutomatic
+                If idx = WdColorIndex.wdUndefined Then Return WdColor.wdUndefined
+                Dim c As Drawing.Color = Document.IndexColor(idx)
+                Return CType(c.R Or (CInt(c.G) << 8) Or (CInt(c.B) << 16), WdColor)
+            End Get
         End Property
 
         Public Property UnderlineColor As WdColor
