@@ -118,7 +118,7 @@ Partial Public Class clsPatStoryCW_BL
         If blnReverse = True Then
             lst2 = (From s As String
                     In lst
-                    Order By s
+                    Order By StrReverse(s)
                     Select s
                     ).ToList()
         Else
@@ -437,13 +437,13 @@ Partial Public Class clsPatStoryCW_BL
         If strAllSignName <> "" Then
             mc = Regex.Matches("" & strAllText, strAllSignName)
 
-            ' Every occurrence adds its names, so lst holds repeats. GetCutOffWordDic reduces them
-            ' to one key each.
+            ' Each name is added once, however often its texts occur, so GetCutOffWordDic sees
+            ' every name a single time.
             For Each m As Match In mc
                 Dim strWhat_1 As String = m.Value
                 If dicLine.ContainsKey(strWhat_1) Then
                     lstsde = dicLine(strWhat_1)
-                    lst.AddRange(lstsde)
+                    lst.AddRange(lstsde.Except(lst).ToList())
                 End If
             Next
         End If
@@ -479,8 +479,8 @@ Partial Public Class clsPatStoryCW_BL
             For Each pair As KeyValuePair(Of String, String) In lstOrder
                 Dim s2 As String = pair.Value
 
-                Dim str1 As String = s2
-                Dim str2 As String = s1
+                Dim str1 As String = Regex.Escape(s2)
+                Dim str2 As String = Regex.Escape(s1)
 
                 str1 = Escape_minus(str1)
 
