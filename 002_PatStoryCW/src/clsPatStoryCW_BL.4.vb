@@ -150,13 +150,14 @@ Partial Public Class clsPatStoryCW_BL
             If strNo <> "" Then
                 strText = Regex.Replace("" & strText, Regex.Escape(strNo) & "$", "")
             End If
+            strShowText = strText & strNo
 
             ' The bitmap is only a surface to measure on. intMaxWidth must be positive, or the
             ' Bitmap constructor throws.
             Using bmp As New Bitmap(intMaxWidth * 2, 100)
                 ' Each pass drops one more character from the stem. If nothing fits, the last
                 ' attempt (one character + "..." + number) is returned. An empty stem skips the
-                ' loop and returns "".
+                ' loop and returns the number part alone.
                 For intCnt = 0 To strText.Length - 1
                     If intCnt = 0 Then
                         strShowText = strText
@@ -576,7 +577,7 @@ Partial Public Class clsPatStoryCW_BL
         End If
 
         doc = New DocRange(oWin, False)
-        Dim lstClmRng As List(Of ItemRangeInfo) = doc.ClaimNoRangeList
+        Dim lstClmRng As List(Of ItemRangeInfo) = If(doc.ClaimNoRangeList, New List(Of ItemRangeInfo))
         Dim lstSpecItmRng As List(Of ItemRangeInfo) = doc.SpecItemRangeList
 
         Dim objRng As Microsoft.Office.Interop.Word.Range = Nothing
