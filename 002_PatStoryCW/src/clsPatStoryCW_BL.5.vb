@@ -379,14 +379,13 @@ Partial Public Class clsPatStoryCW_BL
                         ''直前先頭
                         wrngLast.Collapse(Word.WdCollapseDirection.wdCollapseStart)
                         ''ドキュメント範囲情報が存在するかの判定
+                        Dim wItemLen As Integer = 0
+                        Dim wNameLen As Integer = 0
                         If wDocItem Is Nothing = False Then
-                            ''wDocItem.ItemRange内容後へ移動
-                            Dim wrng2 As Range = wrngLast.Duplicate
-                            wrng2.Move(Word.WdUnits.wdParagraph)
-                            ''ドキュメント全体へ設定
-                            wDocItem.ItemRange.SetRange(wrng2.Start, wDocItem.ItemRange.End)
-                            ''ドキュメント見出し設定
-                            wDocItem.NameRange.SetRange(wrng2.Start, wDocItem.NameRange.End)
+                            ''wDocItem.ItemRange長さを保持
+                            wItemLen = wDocItem.ItemRange.End - wDocItem.ItemRange.Start
+                            ''ドキュメント見出し長さを保持
+                            wNameLen = wDocItem.NameRange.End - wDocItem.NameRange.Start
                         End If
 
                         wrngLast.Text = strDocTemp
@@ -410,6 +409,11 @@ Partial Public Class clsPatStoryCW_BL
                         Dim wrngEmpty As Range = wrngLast.Duplicate()
                         wrngEmpty.Collapse(Word.WdCollapseDirection.wdCollapseEnd)
                         wrngEmpty.InsertBreak(Word.WdBreakType.wdPageBreak)
+                        If wDocItem Is Nothing = False Then
+                            ''挿入前の長さで範囲を再設定
+                            wDocItem.ItemRange.SetRange(wDocItem.ItemRange.End - wItemLen, wDocItem.ItemRange.End)
+                            wDocItem.NameRange.SetRange(wDocItem.NameRange.End - wNameLen, wDocItem.NameRange.End)
+                        End If
 
                     Else
                         ''直前の文書がある場合
