@@ -464,7 +464,8 @@ Partial Public Class clsPatStoryCW_BL
     Public Shared Sub ReplaceAutoParFmtToText(ByVal oWin As Window)
         Dim doc As Document = oWin.Document
         ' Sequence fields are unlinked so that their current numbers stay as plain text.
-        For Each Field As Field In doc.Fields
+        For intFld As Integer = doc.Fields.Count To 1 Step -1
+            Dim Field As Field = doc.Fields.Item(intFld)
             Dim objRng As Word.Range = Field.Result
             If Field.Type = WdFieldType.wdFieldSequence Then
                 Field.Unlink()

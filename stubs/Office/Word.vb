@@ -1215,6 +1215,11 @@ Namespace Microsoft.Office.Interop.Word
     Public Class Fields
         Implements IEnumerable
         Public ReadOnly Property Count As Integer = 0
+        Default Public ReadOnly Property Item(index As Integer) As Field
+            Get
+                Return New Field() {}(index - 1)
+            End Get
+        End Property
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return New Field() {}.GetEnumerator()
         End Function
