@@ -32,16 +32,17 @@ Partial Public Class clsPatStory_Common_CW_BL
 
     ''' <summary>
     ''' Returns Nothing on any failure: no \pict group, a missing or unparsable goal size, no
-    ''' trailing hex run, or any exception. Only the first \pict group, up to its first closing
-    ''' brace, is used.
+    ''' trailing hex run, or any exception. Only the first \pict group, including any nested
+    ''' groups, is used.
     ''' </summary>
     Public Shared Function ConvRtfToTempImage(ByVal strRtf As String) As clsUtil_CW.TempFile
         Dim strNowImage As String = ""
+        Dim imgBinary As Image = Nothing
         Try
             'ファイルフォーマットは https://msdn.microsoft.com/en-us/library/aa140281%28v=office.10%29.aspx#office2000rtfref_imagedata を参照
 
             'image 部分
-            Dim m As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match("" & strRtf, "\{\\pict([\s\S]+?)\}", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Dim m As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match("" & strRtf, "\{\\pict((?>[^{}]+|\{(?<d>)|\}(?<-d>))*(?(d)(?!)))\}", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             Dim strHex As String
             If m.Success Then
                 strHex = "" & m.Groups(1).Value
@@ -103,7 +104,7 @@ Partial Public Class clsPatStory_Common_CW_BL
             End Using
 
             'Bitmap再生成
-            Dim imgBinary As Image = Image.FromFile(strNowImage)
+            imgBinary = Image.FromFile(strNowImage)
             ' picwgoal and pichgoal are in twips, and 15 twips make one pixel at 96 dpi. For
             ' example, 1500 becomes 100 px. A zero goal makes the Bitmap constructor throw, and
             ' the Catch returns Nothing.
@@ -155,6 +156,14 @@ Partial Public Class clsPatStory_Common_CW_BL
 
         Catch ex As Exception
             Return Nothing
+        Finally
+            If imgBinary IsNot Nothing Then imgBinary.Dispose()
+            If strNowImage <> "" AndAlso System.IO.File.Exists(strNowImage) Then
+                Try
+                    System.IO.File.Delete(strNowImage)
+                Catch
+                End Try
+            End If
         End Try
 
     End Function
@@ -253,10 +262,9 @@ Partial Public Class clsPatStory_Common_CW_BL
                     blnFound = False
                     '左座標
                     For intX As Integer = 0 To bmpA.Width - 1
-                        ' Only rows from intJyoX up to, but not including, intHaX are searched.
-                        ' When both are the same row, this loop finds nothing and the full width
-                        ' is kept.
-                        For intY As Integer = intJyoX To intHaX - 1
+                        ' Only rows from intJyoX up to and including intHaX are searched.
+                        ' When both are the same row, only that row is searched.
+                        For intY As Integer = intJyoX To intHaX
                             intPos = intY * intStride + intX * 3
                             If ExistColorData(bytPix(intPos), bytPix(intPos + 1), bytPix(intPos + 2), 0.95) Then
                                 intHidaY = intX
@@ -270,7 +278,7 @@ Partial Public Class clsPatStory_Common_CW_BL
                         blnFound = False
                         '右座標
                         For intX As Integer = bmpA.Width - 1 To 0 Step -1
-                            For intY As Integer = intJyoX To intHaX - 1
+                            For intY As Integer = intJyoX To intHaX
                                 intPos = intY * intStride + intX * 3
                                 If ExistColorData(bytPix(intPos), bytPix(intPos + 1), bytPix(intPos + 2), 0.95) Then
                                     intMigiY = intX
@@ -551,6 +559,7 @@ Partial Public Class clsPatStory_Common_CW_BL
         System.Runtime.InteropServices.Marshal.Copy(bytOup, 0, ptrOup, intH * intStrideOup)
         bmpOup.UnlockBits(bmdOup)
         bmpOup.Save(ms, Imaging.ImageFormat.Png)
+        bmpOup.Dispose()
         Return ms
     End Function
     Public Shared Function GetLuminance(ByVal bytR As Byte, ByVal bytG As Byte, ByVal bytB As Byte) As Double
