@@ -183,6 +183,14 @@ Partial Public Class clsPatStory_Common_CW_BL
         lstText = Split(
                 Regex.Replace("" & clsUtil_CW.ConvCrLfToLf(strText), "】( |　)*【", "】" & ControlChars.Lf & "【"),
                 ControlChars.Lf)
+        For Each strLine As String In lstText
+            lenNow = clsUtil_CW.LenB(GetTextWithoutTag(strLine))
+            If dicWidthCount.ContainsKey(lenNow) Then
+                dicWidthCount(lenNow) += 1
+            Else
+                dicWidthCount.Add(lenNow, 1)
+            End If
+        Next
         Dim tgtInfo As KeyValuePair(Of Integer, Integer)
         tgtInfo = dicWidthCount.OrderByDescending(Function(p) p.Value).ThenByDescending(Function(p) p.Key).FirstOrDefault
         intAutoLen = tgtInfo.Key
@@ -195,7 +203,7 @@ Partial Public Class clsPatStory_Common_CW_BL
 
         '適度な改行となる行数をカウントし全体に対し過半数存在しないならr無変換
         intCount = dicWidthCount.Where(Function(p) intAutoLen - 1 <= p.Key AndAlso p.Key <= intAutoLen + 3).Select(Function(p) p.Value).Sum
-        If intCount * 2 <= dicWidthCount.Count Then
+        If intCount * 2 <= lstText.Length Then
             Return strText
         End If
 
@@ -268,7 +276,7 @@ Partial Public Class clsPatStory_Common_CW_BL
                         ' a non-indented long line is joined.
                         If Regex.IsMatch("" & strCurrRemTag, "^\s") AndAlso
                            Not Regex.IsMatch("" & strNextRemTag, "^\s") AndAlso
-                           (lenNext >= intAutoLen - 5 OrElse Regex.IsMatch("" & lenNext, "[。｡]\s*$")) Then
+                           (lenNext >= intAutoLen - 5 OrElse Regex.IsMatch("" & strNextRemTag, "[。｡]\s*$")) Then
                             blnNeedNL = False
                         ElseIf Regex.IsMatch("" & strNextRemTag, "^\s") AndAlso
                            Regex.IsMatch("" & strCurrRemTag, "[A-Za-zＡ-Ｚａ-ｚ\d]$") Then
@@ -429,7 +437,7 @@ Partial Public Class clsPatStory_Common_CW_BL
                     strEWord = kari
                 End If
                 If blnConvWide Then
-                    strEWord = strEWord
+                    strEWord = StrConv(strEWord, VbStrConv.Wide, clsUtil_CW.LCID_JP)
                 End If
                 If blnValid Then
                     kari = mtc.Groups("K_CJK").Value
