@@ -243,19 +243,22 @@ Partial Public Class clsPatStory_Common_CW_BL
                     End If
 
                     ' For files older than 4.6 the old initial words are removed and the file is
-                    ' rewritten at once. m_verCurrent is set to 4.7 before saving because
+                    ' rewritten once the 4.7 upgrade below has run. m_verCurrent is set to 4.7 because
                     ' SaveClaimWordsInfo writes m_verCurrent into the VERSION table.
                     If (verTemp < New Version(4, 6)) Then
                         Call RemoveInitWordBeforeVer4_6()
                         m_verCurrent = New Version(4, 7)
-                        Call SaveClaimWordsInfo()
                     End If
 
                     ' This still tests the version read from the file, not m_verCurrent, so a file
-                    ' older than 4.6 passes through both blocks.
+                    ' older than 4.6 passes through both blocks before its save.
                     If (verTemp < New Version(4, 7)) Then
                         Call AddSystemExceptWord()
                         Call DelSystemExceptWord()
+                    End If
+
+                    If (verTemp < New Version(4, 6)) Then
+                        Call SaveClaimWordsInfo()
                     End If
 
                 Else
@@ -423,11 +426,13 @@ Partial Public Class clsPatStory_Common_CW_BL
             pstrWordWord = strSign
             pstrWordWord = Trim(pstrWordWord)
 
-            ' Unlike AddUnit, there is no blank check here, so an empty sign is added as a row.
-            row = m_dtChemSign.NewRow
-            row.Item(KEY_WORD) = Trim(pstrWordWord)
-            m_dtChemSign.Rows.Add(row)
-            m_dtChemSign.AcceptChanges()
+            ' As in AddUnit, blank input is skipped, but duplicates are kept: each call adds a row.
+            If (pstrWordWord <> "") Then
+                row = m_dtChemSign.NewRow
+                row.Item(KEY_WORD) = Trim(pstrWordWord)
+                m_dtChemSign.Rows.Add(row)
+                m_dtChemSign.AcceptChanges()
+            End If
 
             Exit Sub
         End Sub
@@ -653,7 +658,7 @@ Partial Public Class clsPatStory_Common_CW_BL
             If (blnExact = True) Then
                 ' In exact mode the whole input must be the digit run. Otherwise any run of six or
                 ' more digits in the text matches.
-                strPtn = "^\s*\d{6,}\s*$"
+                strPtn = "^\s*()()()()()()()()()()(\d{6,})\s*$"
             Else
                 strPtn = DOC_NO_PATTERN
             End If
