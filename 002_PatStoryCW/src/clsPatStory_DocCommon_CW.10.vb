@@ -254,6 +254,9 @@ Partial Public Class clsPatStory_DocCommon_CW
                         Throw New clsPatStory_Exception_CW.FileNotAvailableException(clsUtil_CW.GetStringFormat("对文件的访问被拒绝。" & vbCrLf & "（{0}）", strFile))
                     Catch e As Exception
                         Throw New clsPatStory_Exception_CW.FileNotAvailableException(clsUtil_CW.GetStringFormat("文件格式不正确。" & vbCrLf & "（{0}）", strFile))
+                    Finally
+                        ' 一時ファイルを削除する
+                        If m_blnReadOnly AndAlso File.Exists(strTarget) Then File.Delete(strTarget)
                     End Try
 
                     ' PSFファイル名を保持
