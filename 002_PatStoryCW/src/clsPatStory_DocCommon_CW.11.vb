@@ -41,7 +41,7 @@ Partial Public Class clsPatStory_DocCommon_CW
             strText = clsUtil_CW.ConvCrLfToLf(strBody)
             If Regex.IsMatch("" & strText, "<br(\s+[^>]*)?/?>", RegexOptions.IgnoreCase) = True Then
                 strText = Replace(strText, vbLf, "")
-                strText = Regex.Replace("" & strBody, "<br(\s+[^>]*)?/?>", vbLf, RegexOptions.IgnoreCase)
+                strText = Regex.Replace("" & strText, "<br(\s+[^>]*)?/?>", vbLf, RegexOptions.IgnoreCase)
             End If
             ' Runs of CR collapse to one, so blank lines never yield empty paragraphs from the
             ' split.
