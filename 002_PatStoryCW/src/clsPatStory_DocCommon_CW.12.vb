@@ -673,6 +673,9 @@ Partial Public Class clsPatStory_DocCommon_CW
 
             strBuf = "摘要" & vbLf
 
+            If strSubjectBuf <> "" Then strBuf = strBuf & strSubjectBuf & vbLf
+            If strFormularBuf <> "" Then strBuf = strBuf & strFormularBuf & vbLf
+
             ' A figure number of 0 prints "无". Otherwise it prints the number, so 3 gives "图3".
             If intFigure = 0 Then
                 strTmp = "无"
