@@ -32,7 +32,7 @@ Partial Public Class clsPatStory_DocCommon_CW
             ' The width for the header block comes from the longest label that will be printed.
             ' With an IPC entry, 国际专利分类 (6 characters) sets it, so 【文件名】 gets 6 - 3 = 3 pads plus
             ' the separator.
-            If m_strIPC = "" Then
+            If m_strIPC = "" AndAlso m_strSpecialNote = "" Then
                 strLen = Len("整理号")
             Else
                 strLen = Len("国际专利分类")
@@ -125,7 +125,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                         ElseIf temp = "" AndAlso "" & drDoc("APPLICANT_ADDRESS_FOREIGN") <> "" Then
                             strLen = Len("地址或住址的原文记载")
                         ElseIf "" & drDoc("APPLICANT_FAX") <> "" Then
-                            strLen = Len("传真号")
+                            strLen = Len("地址或住址")
                         Else
                             strLen = Len("地址或住址")
                         End If
@@ -184,7 +184,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                     '識別番号
                     temp = "" & drDoc("DISC_NO")
                     If "" & drDoc("AGENT_FAX") <> "" Then
-                        strLen = Len("传真号")
+                        strLen = Len("地址或住址")
                     Else
                         strLen = Len("地址或住址")
                     End If
@@ -233,10 +233,10 @@ Partial Public Class clsPatStory_DocCommon_CW
 
                     ' Each Paris priority row sets its own width from the longest optional label
                     ' it will print.
-                    If "" & drDoc("APPLICATION_NO_OFFER") <> "" Then
-                        strLen = Len("提供国（机关）的申请号")
-                    ElseIf "" & drDoc("OFFER_CERTIFICATE") <> "" Then
+                    If "" & drDoc("OFFER_CERTIFICATE") <> "" Then
                         strLen = Len("优先权证明文件提供国（机关)")
+                    ElseIf "" & drDoc("APPLICATION_NO_OFFER") <> "" Then
+                        strLen = Len("提供国（机关）的申请号")
                     Else
                         strLen = Len("申请号")
                     End If
