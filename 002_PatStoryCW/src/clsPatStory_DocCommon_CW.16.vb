@@ -42,7 +42,7 @@ Partial Public Class clsPatStory_DocCommon_CW
             Dim ilsApp As List(Of PatStoryCW.clsPatStory_DocCommon_CW.PSItemData) = GetItemData("APPLICATION", "DOC_APPLICATION", strTitleAlter, strText,
                                                                                       m_dtc, Nothing)
             If blnExistFigure AndAlso Not ilsApp.Exists(Function(x As PSItemData) x.ID = "DOC_LIST") Then
-                If blnChkDoc AndAlso m_dtc.WarnList.Exists(
+                If blnChkDoc AndAlso Not m_dtc.WarnList.Exists(
                                                               Function(x As PatStoryCW.clsPatStory_DocCommon_CW.DataCheckWarn)
                                                                   Return x.ItemID = "DOC_LIST"
                                                               End Function) Then
@@ -220,6 +220,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                                             strColName = "SEIRI_NO"
                                         Case "INTERNATIONAL_APPLICATION_NO"
                                             blnPCT = True
+                                            dr2("IS_PCT") = ConvBlnToStr(blnPCT)
                                             strColName = "APPLICATION_NO"
                                         Case "APPLICATION_DATE"
                                             ' The application date can carry a trailing "提出的" plus
@@ -548,7 +549,7 @@ Partial Public Class clsPatStory_DocCommon_CW
 #End Region
 
 #Region "優先権"
-                itemError = htDocItem("PRIORITY_PARIS")
+                itemError = htDocItem("PRIORITY")
                 For i As Integer = 0 To m_dtPriority.Rows.Count - 1
                     Dim dr As DataRow = m_dtPriority.Rows(i)
                     Dim strAppNo As String = Trim("" & dr.Item("APPLICATION_NO"))
