@@ -398,7 +398,7 @@ Partial Public Class clsPatStory_DocCommon_CW
 				'図の見出し以降を除去
 				If item.ID <> "FIGURE" Then
 					Dim m As Match
-					m = Regex.Match("" & strText1, "【图[\d一二三四五六七八九十]+[A-Za-zＡ-Ｚａ-ｚ\d\.\(（\)）\-‐－―ーｰ]*}}")
+					m = Regex.Match("" & strText1, "【图[\d一二三四五六七八九十]+[A-Za-zＡ-Ｚａ-ｚ\d\.\(（\)）\-‐－―ーｰ]*】")
 					If m.Success Then
 						strText1 = Left(strText1, m.Index)
 					End If
