@@ -858,6 +858,7 @@ Partial Public Class clsPatStory_DocCommon_CW
             End Get
             Set(value As clsUtil_CW.TempFile)
                 m_tmpOrgFile = value
+                m_sizImage = Size.Empty
                 ' Assigning a file rebuilds the display image only when m_blnConvImageFormat is
                 ' set. Otherwise the display and working images are left as they were.
                 If Me.m_blnConvImageFormat Then
@@ -903,6 +904,7 @@ Partial Public Class clsPatStory_DocCommon_CW
 
                 Try
                     Using bmp As New Bitmap(Me.m_tmpOrgFile.FileName)
+                        DisposeTempFile(Me.m_tmpDispFile)
                         Me.m_tmpDispFile = New clsUtil_CW.TempFile("", False)
 
                         ' Auto is settled here as Binary or GrayScale and stored. Later calls use
@@ -937,6 +939,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                                     ' The converted image is kept in m_tmpCurImg as the image
                                     ' before display, and is also drawn onto the display canvas.
                                     Using msTmp As MemoryStream = GetImageStream(bmp)
+                                        DisposeTempFile(Me.m_tmpCurImg)
                                         Me.m_tmpCurImg = clsPatStory_Common_CW_BL.SaveTempImage(msTmp)
                                         Using bmpTmp As New Bitmap(msTmp)
                                             g.DrawImage(bmpTmp, 0, 0, bmp.Width, bmp.Height)
@@ -950,6 +953,9 @@ Partial Public Class clsPatStory_DocCommon_CW
 
                     End Using
                 Catch ex As Exception
+                    DisposeTempFile(Me.m_tmpOrgFile)
+                    DisposeTempFile(Me.m_tmpDispFile)
+                    DisposeTempFile(Me.m_tmpCurImg)
                     Me.m_tmpOrgFile = Nothing
                     Me.m_tmpDispFile = Nothing
                     Me.m_tmpCurImg = Nothing
