@@ -413,7 +413,7 @@ Partial Public Class clsPatStory_DocCommon_CW
             If docImg Is Nothing Then
                 Return True
             ElseIf m_img Is Nothing Then
-                Return docImg.Image Is Nothing
+                Return docImg.Image Is Nothing = False
             Else
                 Return m_img.IsModified(docImg.Image)
             End If
