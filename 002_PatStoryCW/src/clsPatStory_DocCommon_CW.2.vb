@@ -61,6 +61,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                 strMatchingParenStop &= strMark
             End If
         Next
+        If strMatchingParenStop <> "" Then strMatchingParenStop = "(" & strMatchingParenStop & ")"
 
         strTmp = Replace(strTmp, " ", "", , , CompareMethod.Text)
         ' The middle dot becomes a full-width space, which no character class in the pattern
