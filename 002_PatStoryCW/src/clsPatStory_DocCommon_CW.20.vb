@@ -164,6 +164,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                                                        clsUtil_CW.GetStringFormat("（{0}行目）符号和说明之间用空格分开。",
                                                                        CStr(intLoopCnt + 1)),
                                                        strSignName_Org))
+                        intLoopCnt = intLoopCnt + 1
                         Continue For
                     End If
 
@@ -420,6 +421,16 @@ Partial Public Class clsPatStory_DocCommon_CW
                                         Dim strNewFrom As String = Left(aryStr2(0), Len(aryStr2(0)) - 1)
                                         Dim asciF As Integer
                                         Dim asciMax As Integer = Asc(Right(aryStr2(1), 1))
+
+                                        If asciMax < Asc(Right(aryStr2(0), 1)) Then
+                                            blnError = True
+
+                                            m_lstSignData.Add(New SignData(intLoopCnt + 1,
+                                                                           True,
+                                                                           clsUtil_CW.GetStringFormat("（{0}行目）符号的范围（～的部分）的设定不正确。",
+                                                                                           CStr(intLoopCnt + 1)),
+                                                                           strSignName_Org))
+                                        End If
 
                                         For asciF = Asc(Right(aryStr2(0), 1)) To asciMax
                                             m_lstSignData.Add(New SignData(intLoopCnt + 1,
