@@ -174,13 +174,12 @@ Partial Public Class clsPatStory_DocCommon_CW
             End If
 
             lstReplace.AddRange(lstW)
-            ' Candidates are used as regular-expression patterns here and in the next check,
-            ' unescaped, so a term holding pattern characters is read as a pattern. Sorting
+            ' Candidates are matched as literal text here and in the next check. Sorting
             ' longest first lets a long term claim its text before a shorter term contained in it.
-            lstReplace = (From w In lstReplace Where System.Text.RegularExpressions.Regex.IsMatch("" & strBufText, w) Order By CInt(Len(w)) Descending).Distinct.ToList
+            lstReplace = (From w In lstReplace Where System.Text.RegularExpressions.Regex.IsMatch("" & strBufText, System.Text.RegularExpressions.Regex.Escape(w)) Order By CInt(Len(w)) Descending).Distinct.ToList
 
             For Each strWord In lstReplace
-                If System.Text.RegularExpressions.Regex.IsMatch("" & strReplace, strWord) Then
+                If System.Text.RegularExpressions.Regex.IsMatch("" & strReplace, System.Text.RegularExpressions.Regex.Escape(strWord)) Then
 
                     Dim strFindWord As String
                     Dim strFindSign As String
@@ -279,9 +278,9 @@ Partial Public Class clsPatStory_DocCommon_CW
                     ' backwards, strResult here is the earliest occurrence.
                     If typ = WORD_TYPE.AllWord OrElse (typ = WORD_TYPE.WithAboveWordOnly AndAlso strResult.Length > 0) Then
 
-                        ' strResult is used as a pattern, so every further occurrence of it is
+                        ' strResult is matched literally, so every further occurrence of it is
                         ' removed from strReplace.
-                        strReplace = System.Text.RegularExpressions.Regex.Replace("" & strReplace, strResult, vbLf)
+                        strReplace = System.Text.RegularExpressions.Regex.Replace("" & strReplace, System.Text.RegularExpressions.Regex.Escape(strResult), vbLf)
 
                         ' Unlike sign mode, lookup is by word alone, so each term gets one entry
                         ' whatever its sign.
