@@ -302,7 +302,7 @@ Partial Public Class clsPatStory_DocCommon_CW
             imfFormat = ImageFormat.Gif
         ElseIf strExt = ".png" Then
             imfFormat = ImageFormat.Png
-        ElseIf strExt = ".jpg" Then
+        ElseIf strExt = ".jpg" OrElse strExt = ".jpeg" Then
             imfFormat = ImageFormat.Jpeg
         Else
             imfFormat = ImageFormat.Bmp
@@ -310,8 +310,11 @@ Partial Public Class clsPatStory_DocCommon_CW
         ' The bitmap is read from the temporary file and released right after saving, before Paint
         ' opens the saved copy.
         orgBmp = New Bitmap(tf.FileName)
-        orgBmp.Save(strFileName, imfFormat)
-        orgBmp.Dispose()
+        Try
+            orgBmp.Save(strFileName, imfFormat)
+        Finally
+            orgBmp.Dispose()
+        End Try
 
         'ペイントで開く処理
         If blnExecPaint Then
