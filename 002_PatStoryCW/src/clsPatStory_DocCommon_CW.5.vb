@@ -84,19 +84,18 @@ Partial Public Class clsPatStory_DocCommon_CW
                 lstTgt.AddRange(lstRef)
                 For Each wc As clsPatStory_Common_CW_BL.WordCountInfo In lstWord
                     Dim strClmWord As String = wc.Word
-                    Dim strClmRgx As String = "^" & strClmWord & "$"
-                    ' Each result entry's Word is used as a regex against the claim word, so the
-                    ' slot overwritten below is the first entry that matches, which may not be
-                    ' wc's own entry.
-                    Dim idf As Integer = lstRslt.FindIndex(Function(f) Regex.IsMatch(strClmWord, f.Word))
+                    Dim strClmRgx As String = "^" & Regex.Escape(strClmWord) & "$"
+                    ' The slot overwritten below is wc's own entry, found by equal Word.
+                    Dim idf As Integer = lstRslt.FindIndex(Function(f) f.Word = strClmWord)
                     If idf >= 0 Then
-                        ' With blnIsNumUnit the claim word wrapped in ^ and $ is the text tested.
+                        ' With blnIsNumUnit the reference word is tested against the claim word
+                        ' wrapped in ^ and $, so it must match the whole claim word.
                         ' Otherwise the bare claim word is tested, so any reference word found
                         ' inside it counts. Counts of all matching reference entries are summed.
-                        Dim lstCnt As Integer = lstTgt.Where(Function(f) Regex.IsMatch(If(blnIsNumUnit, strClmRgx, strClmWord), f.Word)).Select(Function(s) s.Count).Sum()
+                        Dim lstCnt As Integer = lstTgt.Where(Function(f) If(blnIsNumUnit, Regex.IsMatch(f.Word, strClmRgx), Regex.IsMatch(strClmWord, Regex.Escape(f.Word)))).Select(Function(s) s.Count).Sum()
                         If lstCnt > 0 Then
                             'カウントがいた場合は使用済みとする
-                            Dim lstRmv As List(Of clsPatStory_Common_CW_BL.WordCountInfo) = lstTgt.FindAll(Function(f) Regex.IsMatch(If(blnIsNumUnit, strClmRgx, strClmWord), f.Word))
+                            Dim lstRmv As List(Of clsPatStory_Common_CW_BL.WordCountInfo) = lstTgt.FindAll(Function(f) If(blnIsNumUnit, Regex.IsMatch(f.Word, strClmRgx), Regex.IsMatch(strClmWord, Regex.Escape(f.Word))))
                             For Each wd As clsPatStory_Common_CW_BL.WordCountInfo In lstRmv
                                 lstTgt.Remove(wd)
                             Next
@@ -268,7 +267,7 @@ Partial Public Class clsPatStory_DocCommon_CW
         ' A number in leading brackets is reduced to the text before the first closing bracket,
         ' e.g. "（3A）" gives "3A". strNo is ByRef, so the caller sees this even when an error is
         ' returned.
-        Dim m As Match = Regex.Match("" & strNo, "^[\(（]*(?<GRP>[\d\-‐―－A-Za-zＡ-Ｚａ-ｚα-ω]+?)[\)）]")
+        Dim m As Match = Regex.Match("" & strNo, "^[\(（]*(?<GRP>[\d\-‐―－ーｰ\.A-Za-zＡ-Ｚａ-ｚα-ω]+?)[\)）]")
         If m.Success Then
             strNo = m.Groups("GRP").Value
         End If
