@@ -27,8 +27,8 @@ Partial Public Class clsPatStory_DocCommon_CW
         Dim strNextChar As String = ""
         Dim strNewWords As String = ""
         ' Each step looks at a character and the one after it. A "|" is written only as the next
-        ' character of the word before it, so a current "|" adds nothing. If the joined text is
-        ' shorter than two characters the loop does not run and the result is empty.
+        ' character of the word before it, so a current "|" adds nothing. A joined text of one
+        ' character skips the loop and is handled after it.
         For i As Integer = 1 To Len(strPattern) - 1
             strCurChar = Mid(strPattern, i, 1)
             strNextChar = Mid(strPattern, i + 1, 1)
@@ -46,6 +46,9 @@ Partial Public Class clsPatStory_DocCommon_CW
                 strNewWords = strNewWords & strNextChar & "[：:]*"
             End If
         Next
+        If Len(strPattern) = 1 Then
+            strNewWords = strPattern & "[：:]*"
+        End If
 
         strPattern = strNewWords 'パターンを再定義して返す.
 
@@ -72,7 +75,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                 ' Appending the item number lets a warning point at one numbered item, for example
                 ' one claim rather than all claims.
                 If itmData.No <> "" Then
-                    strItemID = strItemID & itmData.No
+                    strItemID = strItemID & vbTab & itmData.No
                 End If
 
                 Dim strUnMatchChars As String = ""
@@ -259,7 +262,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                                                     clsUtil_CW.GetStringFormat("""{0}""被输入为多数。", strChildItemText), strChildName, Nothing, False)
                                     End If
                                 End If
-                            Else
+                            End If
                                 If intDataAlign = 2 Then
                                     '複数行チェック.
                                     If intMultiLine = 2 Then
@@ -293,7 +296,6 @@ Partial Public Class clsPatStory_DocCommon_CW
                                 lstItemData.Add(itmData)
 
                                 lstItemData.AddRange(GetItemData(itmData, dtc, lstNGWords))
-                            End If
 
                             ' The bracket warning is raised on this item only while
                             ' ExistWrongBracketInChild is False.
