@@ -1247,6 +1247,7 @@ Public Class clsUtil_CW
         End Select
 
         g.Dispose()
+        p.Dispose()
 
         Return img
     End Function
@@ -1747,7 +1748,7 @@ Public Class clsUtil_CW
         If blnKeepSuffix Then strRet = Regex.Replace("" & strRet & "", "<(/?su[pb])(\s+[^>]*)?/?>", "{[{$1}]}", RegexOptions.IgnoreCase)
 
         ' 250mgのようなもの（10>=,<5 mgのようなもの） を残しつつHTMLのタグだけ削除する
-        strRet = Regex.Replace("" & strRet & "", "</?[A-Za-z][A-Za-z0-9]*(\s[^>]*)*/?>", "")
+        strRet = Regex.Replace("" & strRet & "", "</?[A-Za-z][A-Za-z0-9]*(\s[^>]*)?/?>", "")
 
         If blnKeepSuffix Then
             strRet = Replace(strRet, "{[{", "<")
@@ -1811,7 +1812,7 @@ Public Class clsUtil_CW
 
         ' Takes the first "name=" match, with no spaces around "=". The result is HTML-decoded, so
         ' &amp; gives &.
-        Dim mat As Match = Regex.Match("" & strTag & "", Regex.Escape(strAttrName) & "=([^>]+)", RegexOptions.IgnoreCase)
+        Dim mat As Match = Regex.Match("" & strTag & "", "(?<![\w\-:.])" & Regex.Escape(strAttrName) & "=([^>]+)", RegexOptions.IgnoreCase)
         ' 属性の値
         If mat.Success Then
             Dim strVal As String = mat.Groups(1).Value
