@@ -11,6 +11,7 @@ Public Class ctrClaimPaste_CW
     Private m_cp As CustomTaskPane = Nothing
     Private m_drg As clsPatStoryCW_BL.DocRange = Nothing
     Private m_lstClaimNo As List(Of Integer)
+    Private m_doc As Microsoft.Office.Tools.Word.Document = Nothing
 
     Public Sub New(ByVal oWin As Word.Window, ByVal drg As clsPatStoryCW_BL.DocRange, ByVal lstClaimNo As List(Of Integer))
         InitializeComponent()
@@ -34,6 +35,7 @@ Public Class ctrClaimPaste_CW
             Dim doc As Microsoft.Office.Tools.Word.Document = Globals.Factory.GetVstoObject(m_oWin.Document)
             ' Closing the document also removes the pane.
             AddHandler doc.Shutdown, AddressOf doc_Shutdown
+            m_doc = doc
             COL_NO.HeaderText = "独立权利要求"
             COL_MOD_DEPEND.HeaderText = "对象"
 
@@ -49,7 +51,7 @@ Public Class ctrClaimPaste_CW
         End Try
     End Sub
 
-    Private Sub doc_Shutdown()
+    Private Sub doc_Shutdown(sender As Object, e As EventArgs)
         Try
             Call CloseCtrl()
         Catch ex As Exception
@@ -62,6 +64,10 @@ Public Class ctrClaimPaste_CW
     End Sub
 
     Private Sub CloseCtrl()
+        If m_doc IsNot Nothing Then
+            RemoveHandler m_doc.Shutdown, AddressOf doc_Shutdown
+            m_doc = Nothing
+        End If
         Globals.ThisAddIn_CW.CustomTaskPanes.Remove(m_cp)
     End Sub
 

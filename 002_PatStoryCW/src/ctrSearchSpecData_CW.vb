@@ -44,6 +44,7 @@ Partial Public Class ctrSearchSpecData_CW
 
     Private m_wWin As clsPatStoryCW_BL.WordWindow = Nothing
     Private m_rbn As rbnCW
+    Private m_doc As Microsoft.Office.Tools.Word.Document = Nothing
     Public Class SentenceFigInfo
         Private m_intHeaderID As Integer
         Private m_strItemID As String
@@ -829,6 +830,7 @@ Partial Public Class ctrSearchSpecData_CW
             vstoDoc = Globals.Factory.GetVstoObject(oDoc)
             ' The pane is removed when the document shuts down.
             AddHandler vstoDoc.Shutdown, AddressOf doc_Shutdown
+            m_doc = vstoDoc
 
             tip.SetToolTip(cmdSearch, TIP_SEARCH_SPEC)
             tip.SetToolTip(cmdImportSpecData, TIP_IMPORT_SPEC_DATA)
@@ -1226,7 +1228,7 @@ Partial Public Class ctrSearchSpecData_CW
         Return (From n In astrImageNo Select New dlgSpecImageDataCW.IMAGE_INFO(intHeaderID, n)).ToArray
     End Function
 
-    Private Sub doc_Shutdown()
+    Private Sub doc_Shutdown(sender As Object, e As EventArgs)
         Try
             Globals.ThisAddIn_CW.CustomTaskPanes.Remove(m_cp)
         Catch ex As Exception
@@ -1238,6 +1240,10 @@ Partial Public Class ctrSearchSpecData_CW
         CloseCtrl()
     End Sub
     Private Sub CloseCtrl()
+        If m_doc IsNot Nothing Then
+            RemoveHandler m_doc.Shutdown, AddressOf doc_Shutdown
+            m_doc = Nothing
+        End If
         Globals.ThisAddIn_CW.CustomTaskPanes.Remove(m_cp)
     End Sub
 
