@@ -93,7 +93,11 @@ Public Class ctrInsImageThumbNail_CW
                 ' A copy is needed because bmpOrg is disposed when the Using block ends.
                 bmpImage = bmpOrg.Clone
             End If
+            Dim imgOld As Image = picImage.Image
             picImage.Image = bmpImage
+            If imgOld IsNot Nothing Then
+                imgOld.Dispose()
+            End If
         End Using
     End Sub
     Public Sub SetFocusImageNo()
