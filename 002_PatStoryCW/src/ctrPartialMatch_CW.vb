@@ -34,6 +34,10 @@ Public Class ctrPartialMatch_CW
 
     End Sub
 
+    Private Sub ctrPartialMatch_CW_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        RemoveHandler Application.Idle, AddressOf App_Idle
+    End Sub
+
 
     Private Sub chkPartialMatch_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkPartialMatch.CheckedChanged
 
@@ -91,10 +95,10 @@ Public Class ctrPartialMatch_CW
 
             End If
 
+            AddHandler Application.Idle, AddressOf App_Idle
             clsUtil_CW.SaveAppUserPara(modPatStoryCW.m_htParaUser)
 
 
-            AddHandler Application.Idle, AddressOf App_Idle
             blnRet = clsUtil_CW.ConvStrToBln(modPatStoryCW.m_htParaUser.Item("REQ_UNMATCH_WORD_LENGTH"))
             ' A missing or unparsable value leaves 0.
             Integer.TryParse("" & modPatStoryCW.m_htParaUser.Item("ALLOW_UNMATCH_TOP_WORD_LENGTH"), intTopRet)
