@@ -420,9 +420,9 @@ Partial Public Class ctrRefWords_CW
 
                     'セルは結合しているか
                     If cell.MergeCells = True Then
+                        objRngS = cell.MergeArea
                         '最初に検索の場合
-                        If rngAdd = "" Then
-                            objRngS = cell.MergeArea
+                        If rngAdd <> objRngS.Address(False, False) Then
                             rngAdd = objRngS.Address(False, False)
                             objRngN = ExcelSheet.Range(rngAdd)
                             cellsSign = objRngN.Cells
@@ -434,7 +434,7 @@ Partial Public Class ctrRefWords_CW
 
                                 Dim cellSign As Object = Nothing
 
-                                cellSign = objRngS.Offset(iSign, 0)
+                                cellSign = cellsSign.Item(iSign + 1)
 
                                 Dim cell_value As String = cellSign.Value
 
@@ -475,13 +475,13 @@ Partial Public Class ctrRefWords_CW
 
 
                     ' Stop at the second empty row in a row; continuation rows of a merged area
-                    ' also count as empty here.
+                    ' keep the count of the row before them.
                     If cntWord_pre = 0 AndAlso cntWord = 0 Then
                         Exit For
                     End If
 
                     excel_y = excel_y + 1
-                    cntWord_pre = cntWord
+                    If cntWord > 0 OrElse rngAdd = "" Then cntWord_pre = cntWord
 
                 Next
             End If

@@ -1,7 +1,7 @@
 ' Stand-in for Excel's automation object model, which can't be had here: the members that the
 ' add-in calls late bound after CreateObject("Excel.Application") (ctrRefWords_CW.Read_excel):
 ' Application.Visible/Workbooks/Quit, Workbooks.Open, Workbook.ActiveSheet/Close,
-' Worksheet.UsedRange/Cells/Range, Range.Address/Value/MergeCells/MergeArea/Cells/Count/Offset.
+' Worksheet.UsedRange/Cells/Range, Range.Address/Value/MergeCells/MergeArea/Cells/Count/Item/Offset.
 ' Open reads the whole workbook (.xls or .xlsx) with ExcelDataReader; nothing is written back.
 Imports System.IO
 Imports System.IO.Compression
@@ -178,6 +178,16 @@ Public Class Range
     Public ReadOnly Property Cells As Range
         Get
             Return Me
+        End Get
+    End Property
+
+    ''' <summary>範囲内の Index 番目のセル（1 始まり、左から右・上から下の順）。</summary>
+    Public ReadOnly Property Item(Index As Integer) As Range
+        Get
+            Dim intCols As Integer = m_intC2 - m_intC1 + 1
+            Dim intRow As Integer = m_intR1 + (Index - 1) \ intCols
+            Dim intCol As Integer = m_intC1 + (Index - 1) Mod intCols
+            Return New Range(m_ws, intRow, intCol, intRow, intCol)
         End Get
     End Property
 
