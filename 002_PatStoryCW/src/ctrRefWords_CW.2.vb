@@ -328,10 +328,10 @@ Partial Public Class ctrRefWords_CW
 
 
         indexFilter = m_lstALLName_Filter.FindIndex( _
-                New Predicate(Of SignPair)(Function(y As SignPair) y.m_strSign = strSign AndAlso y.m_strName = strWord))
+                New Predicate(Of SignPair)(Function(y As SignPair) y.m_strSign = strSearchSign AndAlso y.m_strName = strSearchWord))
 
 
-        ' When no filter entry holds the new pair, the filter list is left as it is. A matching
+        ' When no filter entry holds the old pair, the filter list is left as it is. A matching
         ' entry gets its check flag set.
         If indexFilter = -1 Then
 
