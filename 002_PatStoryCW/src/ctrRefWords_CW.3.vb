@@ -380,6 +380,7 @@ Partial Public Class ctrRefWords_CW
     ''' <param name="intRow">指定された行</param>
     ''' <remarks></remarks>
     Private Sub HilightWord(ByVal intRow As Integer)
+        Try
 
         Dim objCell As DataGridViewCell = Me.dgvWord.Item(Me.COL_HILIGHT.Index, intRow)
 
@@ -592,6 +593,9 @@ Partial Public Class ctrRefWords_CW
             End Try
 
         End If
+        Catch ex As Exception
+            clsPatStory_Msg_CW.ShowErr("ctrRefWords_CW.HilightWord", ex)
+        End Try
 
     End Sub
 
