@@ -535,7 +535,6 @@ Partial Public Class ctrRefWords_CW
             If blnIsHighLightRow Then
                 Dim strKey As String = strName & strSign
                 clsPatStory2BL_CW.subDelHighlight(m_dicOldHighlight, strKey)
-                Exit Sub
             End If
             Dim kakomi = New KeyValuePair(Of String, String)(strSign, strName)
             ' KeyValuePair equality compares both sign and name, and List.Remove drops only the
