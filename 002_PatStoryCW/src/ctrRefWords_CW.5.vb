@@ -171,6 +171,8 @@ Partial Public Class ctrRefWords_CW
                 Dim strSignNow As String = ""
                 For i As Integer = 0 To oFormSign.OriginalSignNameList.Count - 1
                     Dim strSS As String = oFormSign.OriginalSignNameList(i)
+                    strNameNow = ""
+                    strSignNow = ""
                     If strSS = oFormSign.Name & oFormSign.Sign Then
                         strNameNow = oFormSign.Name
                         strSignNow = oFormSign.Sign
@@ -293,7 +295,7 @@ Partial Public Class ctrRefWords_CW
 
                     Dim strFindName As String = ""
                     Dim lstSameName As List(Of String) = (From abc As String In lstName_Grid
-                                                          Where strKeyNameNow = abc
+                                                          Where strKeyNameNow.Contains(abc)
                                                           Distinct).ToList
 
                     If lstSameName.Count > 0 Then
