@@ -318,6 +318,17 @@ Partial Public Class ctrRefWords_CW
                 For j As Integer = 0 To lstHilight.Count - 1
                     dgvWord.Rows.RemoveAt(lstHilight(j))
                 Next
+            Else
+                For Each dgvRow As DataGridViewRow In dgvWord.Rows
+                    If dgvRow.IsNewRow = False Then
+                        Dim strSign As String = "" & dgvWord.Item(COL_SIGN.Index, dgvRow.Index).Value
+                        Dim strName As String = "" & dgvWord.Item(COL_NAME.Index, dgvRow.Index).Value
+                        Dim intIdx_dgv As Integer = m_lstSignNamePair.FindIndex(Function(anno) anno.Key = strSign AndAlso anno.Value = strName)
+                        If intIdx_dgv = -1 Then
+                            m_lstSignNamePair.Add(New KeyValuePair(Of String, String)(strSign, strName))
+                        End If
+                    End If
+                Next
             End If
 
         Else
