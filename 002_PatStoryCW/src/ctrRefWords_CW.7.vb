@@ -58,7 +58,6 @@ Partial Public Class ctrRefWords_CW
         Else
             '表示切り替え　全角化
             Dim lstAdd = m_lstALLName_Filter.FindAll(AddressOf IsRestorePair).ToList
-            If lstAdd.Count > 0 Then
                 For Each row As DataGridViewRow In dgvWord.Rows
                     If row.IsNewRow Then Continue For
                     Dim strSign As String = "" & dgvWord(COL_SIGN.Index, row.Index).Value
@@ -72,7 +71,6 @@ Partial Public Class ctrRefWords_CW
                     End If
                     m_lstSignNamePair.Add(New KeyValuePair(Of String, String)(strSign, strName))
                 Next
-            End If
             If lstAdd.Count > 0 Then
                 For Each ptn As SignPair In lstAdd
                     With dgvWord.Rows
