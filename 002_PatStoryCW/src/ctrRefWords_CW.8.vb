@@ -322,7 +322,7 @@ Partial Public Class ctrRefWords_CW
                 ' than one character. Longer signs come first in the alternation, so at one
                 ' position the longest sign is tried first. The candidate puts the name first,
                 ' with the whole match length.
-                Dim rexWord3 As String = "" & Microsoft.VisualBasic.Join((From SignKeyValue As KeyValuePair(Of String, String) In (From SignKeyValue As KeyValuePair(Of String, String) In lstSignNamePair_Tgt Where SignKeyValue.Key.Length > 1 Order By SignKeyValue.Key.Length Descending) Select SignKeyValue.Key & SignKeyValue.Value).Distinct.ToArray, "|")
+                Dim rexWord3 As String = "" & Microsoft.VisualBasic.Join((From SignKeyValue As KeyValuePair(Of String, String) In (From SignKeyValue As KeyValuePair(Of String, String) In lstSignNamePair_Tgt Where SignKeyValue.Key.Length > 1 Order By SignKeyValue.Key.Length Descending) Select Regex.Escape(SignKeyValue.Key & SignKeyValue.Value)).Distinct.ToArray, "|")
                 If rexWord3 <> "" Then
                     rexWord3 = "(" & rexWord3 & ")"
                     For Each mt3 As Match In Regex.Matches("" & strWord, rexWord3)
@@ -507,6 +507,7 @@ Partial Public Class ctrRefWords_CW
                     ' sign length as the match length.
                     Dim ldivKV_w3 As List(Of KeyValuePair(Of String, String)) = m_lstSignNamePair.FindAll(Function(keyvalue) strTgtPart.EndsWith(keyvalue.Key))
                     For Each KV As KeyValuePair(Of String, String) In ldivKV_w3
+                        If lstPartWords.Contains(New KeyValuePair(Of String, Integer)(KV.Value & KV.Key, KV.Key.Length)) Then Continue For
                         lstPartWords.Add(New KeyValuePair(Of String, Integer)(KV.Value & KV.Key, KV.Key.Length))
                     Next
 
@@ -588,6 +589,11 @@ Partial Public Class ctrRefWords_CW
 
         Catch ex As Exception
             clsLog_CW.WriteLog("ctrRefWords_CW.ShowCDList", clsLog_CW.ERR_LEVEL.ERR, ex.ToString)
+            m_blnEnterEditing = False
+            InterceptKeys.AllHook = False
+            AddHandler InterceptKeys.EnterKeyPressed, AddressOf app_EnterKeyPressed
+            AddHandler InterceptKeys.OtherKeyPressed, AddressOf app_OtherKeyPressed
+            AddHandler m_doc.SelectionChange, AddressOf doc_SelectionChange
         End Try
     End Sub
 
