@@ -100,9 +100,8 @@ Partial Public Class ctrRefWords_CW
             ' if any duplicate has it True.
             Dim index As Integer = lstResult.FindIndex(Function(val) val.m_strName = strName)
             If index < 0 Then
-                ' The Key attribute is not carried over, so every loaded pair starts with an empty
-                ' sign.
-                lstResult.Add(New SignPair("", strName, bolChk))
+                ' The Key attribute is carried over as the sign of the loaded pair.
+                lstResult.Add(New SignPair(strKey, strName, bolChk))
             Else
                 If lstResult(index).m_blnChk = False Then
                     If bolChk = True Then
