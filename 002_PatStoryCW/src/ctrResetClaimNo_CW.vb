@@ -19,6 +19,7 @@ Public Class ctrResetClaimNo_CW
     Private m_strChangeWarnMsg As String = ""
     Private m_blnDependChanged As Boolean = False
     Private m_kvpChangeNo As KeyValuePair(Of Integer, Integer)
+    Private m_doc As Microsoft.Office.Tools.Word.Document = Nothing
 #End Region
 
 #Region "コンストラクタ"
@@ -56,6 +57,7 @@ Public Class ctrResetClaimNo_CW
         doc = Globals.Factory.GetVstoObject(m_oWin.Document)
         ' Closing the document removes this pane as well.
         AddHandler doc.Shutdown, AddressOf doc_Shutdown
+        m_doc = doc
 
         COL_NO.HeaderText = "当前序号"
         COL_NEW_NO.HeaderText = "改后序号"
@@ -122,7 +124,7 @@ Public Class ctrResetClaimNo_CW
 
     End Sub
 
-    Private Sub doc_Shutdown()
+    Private Sub doc_Shutdown(ByVal sender As Object, ByVal e As System.EventArgs)
 
         Try
             '作業ウィンドウを消す
@@ -142,6 +144,10 @@ Public Class ctrResetClaimNo_CW
 
     Private Sub CloseCtrl()
 
+        If m_doc IsNot Nothing Then
+            RemoveHandler m_doc.Shutdown, AddressOf doc_Shutdown
+            m_doc = Nothing
+        End If
         '作業ウィンドウを消す
         Call Globals.ThisAddIn_CW.CustomTaskPanes.Remove(m_cp)
     End Sub
@@ -253,8 +259,10 @@ Public Class ctrResetClaimNo_CW
                     lstCngNo.Add(kvpo.Value)
                 Next
                 '最少番号
-                Me.m_intMini = lstCngNo.Min()
-                If m_intMini < 1 Then Return
+                If lstCngNo.Count > 0 Then
+                    Me.m_intMini = lstCngNo.Min()
+                    If m_intMini < 1 Then Return
+                End If
 
                 '内容設定
                 Dim objCWInfo As clsPatStory_Common_CW_BL.ClaimWordsInfo = Nothing
@@ -622,13 +630,13 @@ Public Class ctrResetClaimNo_CW
 
         Next
 
-        ' Any answer but Cancel selects the first gap's cell and stops. Cancel lets the run
+        ' Cancel selects the first gap's cell and stops. Any other answer lets the run
         ' continue.
         If intErrSeq > 0 Then
             If clsPatStory_Msg_CW.ShowMsg(clsPatStory_Msg_CW.MSG_TYPE.QES_OC, "确认", _
                         "权利要求序号不连续。" & vbCrLf & _
                         "（权利要求{0}）" & vbCrLf & _
-                        "可以吗？", intErrSeq.ToString) <> DialogResult.Cancel Then
+                        "可以吗？", intErrSeq.ToString) = DialogResult.Cancel Then
                 dgvClaimNo(colIndexNewNo, intErrRow).Selected = True
                 Return False
             End If
