@@ -641,6 +641,8 @@ Partial Public Class ctrSearchTerm_CW
                     ' rows.
                     result = clsPatStoryCW_DB.GetDBResult(perInfo, m_oWin)
                     If result Is Nothing Then
+                        Dim objWin As New clsPatStoryCW_BL.WordWindow(WordHanleUtility.GetHandleByWordWindow(m_oWin))
+                        clsPatStory_Msg_CW.ShowMsg(objWin, clsPatStory_Msg_CW.MSG_TYPE.ERR, "错误", "数据登录时出现错误。")
                         ' Returning an IN list instead of an empty string keeps the outer WHERE
                         ' well formed; unless a term with exactly this word exists, it matches
                         ' nothing.
