@@ -178,6 +178,9 @@ Partial Public Class dlgCheckClaim_CW
             ' The wait form closes and the labels are updated even when the setup above throws.
             frm.Close()
 
+            If Not m_doc Is Nothing Then
+                RemoveHandler m_doc.Shutdown, AddressOf doc_Shutdown
+            End If
             Dim doc As Word.Document = m_oWin.Document
             m_doc = Globals.Factory.GetVstoObject(doc)
             AddHandler m_doc.Shutdown, AddressOf doc_Shutdown
@@ -497,9 +500,11 @@ Partial Public Class dlgCheckClaim_CW
                 strText = ""
                 lstRng = m_drg.ALLDocRng
                 For Each iri As ItemRangeInfo In lstRng
-                    ' All item texts are joined with CRLF and passed to the settings dialog as one
+                    ' Item texts are joined with CRLF and passed to the settings dialog as one
                     ' block.
-                    strText = strText & iri.TextRange.Text & vbCrLf
+                    If Not iri.TextRange Is Nothing Then
+                        strText = strText & iri.TextRange.Text & vbCrLf
+                    End If
                 Next
                 strText = clsUtil_CW.TrimMultiLine(strText)
                 Using dlg As New dlgSearchWordsInfoCW(strText)
@@ -627,7 +632,7 @@ Partial Public Class dlgCheckClaim_CW
                     For i = 0 To dgvErr.SelectedRows.Count - 1
                         lstRow.Add(dgvErr.SelectedRows(i).Cells(0).RowIndex)
                     Next
-                ElseIf e.RowIndex > 0 Then
+                ElseIf e.RowIndex >= 0 Then
                     lstRow.Add(e.RowIndex)
                 End If
                 ShowWarnClaimForm(lstRow)

@@ -347,7 +347,7 @@ Partial Public Class dlgCheckClaim_CW
     ''' <summary>
     ''' Shutting down the document closes the dialog through the same cleanup as the close button.
     ''' </summary>
-    Private Sub doc_Shutdown()
+    Private Sub doc_Shutdown(sender As Object, e As EventArgs)
         CloseForm()
     End Sub
 
