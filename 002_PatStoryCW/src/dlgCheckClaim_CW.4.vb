@@ -23,7 +23,7 @@ Partial Public Class dlgCheckClaim_CW
                     lstRowIndex.Add(dgvWords.SelectedRows(intRow).Cells(0).RowIndex)
                 Next
 
-            ElseIf e.RowIndex > 0 Then
+            ElseIf e.RowIndex >= 0 Then
                 lstRowIndex.Add(e.RowIndex)
             End If
             ' The dialog is repainted before the queued highlighting starts.
@@ -403,6 +403,7 @@ Partial Public Class dlgCheckClaim_CW
                     ' scaled width. Size 6 is the last one tried and is kept even if it does not
                     ' fit.
                     Do
+                        If fntPrint IsNot Nothing Then fntPrint.Dispose()
                         fntPrint = New Font("Microsoft YaHei", intFontSize)
                         Dim szText As SizeF = grp.MeasureString(strText, fntPrint, New SizeF(1000, 1000))
                         If szText.Width <= intNodeWidth * dblRatio Then Exit Do
