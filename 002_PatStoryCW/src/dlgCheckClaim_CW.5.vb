@@ -206,9 +206,9 @@ Partial Public Class dlgCheckClaim_CW
                 strName2 = CStr(dgvRepeat.Rows(e.RowIndex2).Cells(Me.COL_NAME_REP.Name).Value)
 
                 If strName1 > strName2 Then
-                    intRes = -1
-                ElseIf strName1 < strName2 Then
                     intRes = 1
+                ElseIf strName1 < strName2 Then
+                    intRes = -1
                 End If
             End If
 
@@ -369,7 +369,7 @@ Partial Public Class dlgCheckClaim_CW
                     ' Cells(0).RowIndex gives the row index of each selected row.
                     c.Add(dgvFluctuation.SelectedRows(i).Cells(0).RowIndex)
                 Next
-            ElseIf e.RowIndex > 0 Then
+            ElseIf e.RowIndex >= 0 Then
                 c.Add(e.RowIndex)
             End If
 
