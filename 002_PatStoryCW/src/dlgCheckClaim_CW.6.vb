@@ -192,7 +192,7 @@ Partial Public Class dlgCheckClaim_CW
         Dim lstWordCalD As New List(Of String)
         For Each strW As String In lstClaimWordChk
             Dim lst As List(Of String) =
-                (From wuCur As String In lstWordCur Where wuCur = strW).Distinct.ToList
+                (From wuCur As String In lstWordCur Where strW.Contains(wuCur)).Distinct.ToList
             For Each wd As String In lst
                 If wd <> strW Then
                     lstWordCalD.Add(strW)
