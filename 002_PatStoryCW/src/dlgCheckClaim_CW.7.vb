@@ -187,7 +187,8 @@ Partial Public Class dlgCheckClaim_CW
                 ElseIf bFind = True AndAlso nStartPos < rangeOneWord.Start Then
                     ' Terms are searched longest first, so a hit lying inside a range already kept
                     ' for a longer term is dropped and that text keeps the longer term's colour.
-                    If lstWordRange.Exists(AddressOf rangeOneWord.Equals) = True OrElse lstWordRange.Exists(AddressOf rangeOneWord.InRange) = False Then
+                    If (lstWordRange.Exists(AddressOf rangeOneWord.Equals) = True OrElse lstWordRange.Exists(AddressOf rangeOneWord.InRange) = False) AndAlso
+                        lstExceptRange.Exists(AddressOf rangeOneWord.InRange) = False Then
                         lstWordRange.Add(rangeOneWord.Duplicate)
 
                     End If
