@@ -199,7 +199,7 @@ Partial Public Class dlgCheckClaim_CW
                         If strLine <> "" Then
                             strLine = strLine & ","
                         End If
-                        strLine = strLine & """" & clsUtil_CW.ConvEscDoubleQuot(row.Cells(cell.Index).Value.ToString) & """"
+                        strLine = strLine & """" & clsUtil_CW.ConvEscDoubleQuot(Convert.ToString(row.Cells(cell.Index).Value)) & """"
                     Next
                     wtr.WriteLine(strLine)
                 Next
