@@ -47,9 +47,11 @@ Public Class dlgDBExecute_CW
                     Dim psi As New ProcessStartInfo(fDB)
                     ' The path is quoted so a path with spaces stays one argument.
                     psi.Arguments = """" & fpi & """"
-                    Dim proc As Process = Process.Start(psi)
-                    Call proc.WaitForExit()
-                    Dim n As Integer = proc.ExitCode
+                    Dim n As Integer
+                    Using proc As Process = Process.Start(psi)
+                        Call proc.WaitForExit()
+                        n = proc.ExitCode
+                    End Using
                     ' Only exit code 0 sets Result, and it is read from fn while fn is still in
                     ' scope. Any other code leaves Result Nothing.
                     If n = 0 Then
