@@ -102,10 +102,10 @@ Public Class dlgEditThemeSetUp_CW
             tpgSummary.Visible = True
             '各値を設定
             Call SetData()
-            m_intPrevSelectedID = intId
+            m_intPrevSelectedID = Me.lbxTheme.SelectedValue
             ' m_thmOrg and m_intOrgId are what FormClosing hands back; they change only here,
             ' after a file is loaded, and after a save.
-            m_thmOrg = m_thmSet
+            m_thmOrg = m_thmSet.Copy()
             m_intOrgId = intId
         Finally
             '初期表示済に設定
@@ -394,7 +394,7 @@ Public Class dlgEditThemeSetUp_CW
         Return True
     End Function
     Private Sub SetCurrentTheme()
-        m_thmOrg = m_thmSet
+        m_thmOrg = m_thmSet.Copy()
         m_intOrgId = Me.lbxTheme.SelectedValue
     End Sub
     Private Sub SetTitle()
