@@ -179,8 +179,8 @@ Public Class dlgExMsgBox_CW
         ' This relies on the block above having already moved cmdButton2 to the right edge, so the
         ' single button takes the last slot.
         If Me.cmdButton2.Enabled = False Then
-            Me.cmdButton1.Location = New System.Drawing.Point(Me.cmdButton2.Location.X, Me.cmdButton2.Location.Y)
             Me.Width = Me.Width - (Me.cmdButton2.Location.X - Me.cmdButton1.Location.X)
+            Me.cmdButton1.Location = New System.Drawing.Point(Me.cmdButton2.Location.X, Me.cmdButton2.Location.Y)
         End If
 
         ' サイズを調整する

@@ -116,8 +116,8 @@ Public Class dlgExMsgBox_CW
         ' This must run after the block above, because cmdButton2 already sits in the rightmost
         ' slot by then.
         If cmdButton2.Enabled = False Then
-            cmdButton1.Location = New Point(cmdButton2.Location.X, cmdButton2.Location.Y)
             Me.Width = Me.Width - (cmdButton2.Location.X - cmdButton1.Location.X)
+            cmdButton1.Location = New Point(cmdButton2.Location.X, cmdButton2.Location.Y)
         End If
 
         '根据文字内容获得窗口适当高度
