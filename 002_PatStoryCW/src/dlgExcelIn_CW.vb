@@ -2,7 +2,11 @@ Public Class dlgExcelIn_CW
     Public ReadOnly Property excel_strat As Integer
         Get
             ' Items are "1" to "5", so index plus one is the row number; text typed that matches
-            ' no item leaves SelectedIndex at -1, giving 0.
+            ' no item leaves SelectedIndex at -1, so the typed number is read as the row itself.
+            Dim nRow As Integer
+            If CB_strat.SelectedIndex < 0 AndAlso Integer.TryParse(CB_strat.Text, nRow) Then
+                Return nRow
+            End If
             Return CB_strat.SelectedIndex + 1
         End Get
     End Property
