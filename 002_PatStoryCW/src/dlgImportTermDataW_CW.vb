@@ -875,7 +875,7 @@ NEXT_ITEM:
 
             If dsResult Is Nothing Then
                 '错误
-                Call clsPatStory_Msg_CW.ShowMsg(m_ctrParent, clsPatStory_Msg_CW.MSG_TYPE.ERR, "错误", "数据检测时出现错误。")
+                m_blnThErr = True
                 Exit Sub
             End If
 
