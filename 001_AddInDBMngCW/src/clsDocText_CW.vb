@@ -2119,11 +2119,12 @@ Public Class clsDocText_CW
                 psi.CreateNoWindow = True
                 ' アプリケーションの起動
                 p = Process.Start(psi)
-                ' 終了待ち
-                p.WaitForExit()
                 sReader = p.StandardOutput
                 strOutput = sReader.ReadToEnd()
+                ' 終了待ち
+                p.WaitForExit()
                 int = p.ExitCode
+                p.Dispose()
                 If int = 0 Then
                     bmp = New Bitmap(strSavePdfImgFile)
                     dicPageBmp.Add(intPage, bmp)

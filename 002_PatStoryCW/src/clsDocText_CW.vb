@@ -3430,12 +3430,13 @@ Public Class clsDocText_CW
                 ' Ghostscript renders only the requested page. A non-zero exit code is logged with
                 ' its output and raised as an error.
                 ps = Process.Start(sti)
-                ps.WaitForExit()
 
                 srStdOut = ps.StandardOutput
                 strStdOut = srStdOut.ReadToEnd()
+                ps.WaitForExit()
 
                 intExitCode = ps.ExitCode
+                ps.Dispose()
 
                 If intExitCode = 0 Then
                     bmpImg = New Bitmap(strImgPage)

@@ -396,6 +396,7 @@ Public Class dlgInsertImage_CW
         Try
             Dim r As New PdfReader(strPDF)
             Dim intPageCnt As Integer = r.NumberOfPages
+            r.Close()
             Using tmp As New clsUtil_CW.TempFolder
                 Dim strOutDir As String = tmp.CurrentPath
                 Dim strOutFileFmt As String = Path.Combine(strOutDir, "P%03d.png")
@@ -420,10 +421,11 @@ Public Class dlgInsertImage_CW
                         psi.RedirectStandardOutput = True
                         psi.CreateNoWindow = True
                         Dim p As Process = Process.Start(psi)
-                        p.WaitForExit()
                         Dim sr As StreamReader = p.StandardOutput
                         Dim strStodErr As String = sr.ReadToEnd()
+                        p.WaitForExit()
                         Dim intCode As Integer = p.ExitCode
+                        p.Dispose()
                         ' A non-zero exit code logs the captured output and returns Nothing. The
                         ' caller reports that as a Ghostscript error.
                         If intCode <> 0 Then
@@ -742,10 +744,10 @@ Public Class dlgInsertImage_CW
                                 ' 今回のレンジの方が後方にある場合は何もせず、次の候補探し
                             Else
                                 sdicRng.Remove(0)
-                                sdicRng.Add(0, rngFind)
+                                sdicRng.Add(0, rngFind.Duplicate)
                             End If
                         Else
-                            sdicRng.Add(0, rngFind)
+                            sdicRng.Add(0, rngFind.Duplicate)
                         End If
                     Else
                         ' Otherwise candidates are paragraphs that begin, after whitespace, with
