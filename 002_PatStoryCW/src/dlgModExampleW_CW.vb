@@ -18,6 +18,8 @@ Public Class dlgModExampleW_CW
 
     Private m_oWin As Word.Window
     Private m_intID As Integer = -1
+    Private m_blnSaved As Boolean = False
+    Private m_blnLoadErr As Boolean = False
 
     '------------------------------------------------------------------------------------------
     '   Description : コンストラクタ
@@ -38,6 +40,12 @@ Public Class dlgModExampleW_CW
 
     End Sub
 
+    Private Sub dlgModExampleW_CW_LoadErrClose(sender As Object, e As System.EventArgs) Handles Me.Load
+        If m_blnLoadErr Then
+            Me.Close()
+        End If
+    End Sub
+
     '------------------------------------------------------------------------------------------
     '   Description : OKボタンクリック
     '      Argument : sender     , ByVal , Object  , オブジェクト
@@ -55,8 +63,10 @@ Public Class dlgModExampleW_CW
             ' and closes after saving.
             If m_intID < 0 Then
                 Call AddData()
-                txtMethod.Text = ""
-                txtExample.Text = ""
+                If m_blnSaved Then
+                    txtMethod.Text = ""
+                    txtExample.Text = ""
+                End If
             Else
                 If clsPatStory_Msg_CW.ShowMsg(Me, clsPatStory_Msg_CW.MSG_TYPE.Q, "确认" _
                                                         , "{0}しますか？", _
@@ -64,7 +74,9 @@ Public Class dlgModExampleW_CW
                     Exit Sub
                 End If
                 Call UpdateData()
-                Me.Close()
+                If m_blnSaved Then
+                    Me.Close()
+                End If
             End If
 
         Catch ex As Exception
@@ -121,7 +133,7 @@ Public Class dlgModExampleW_CW
                 oInfo.Type = AddInDB_BL_CW.REQ_TYPE.SelectSQL
                 oInfo.AddPara("SQL", sql.ToString)
                 objDBRes = clsPatStoryCW_DB.GetDBResult(oInfo, m_oWin)
-                ' A Nothing result sets blnErr so the Finally closes the form, and the title is
+                ' A Nothing result sets blnErr so the form closes once it loads, and the title is
                 ' then left unformatted.
                 If objDBRes Is Nothing Then
                     blnErr = True
@@ -144,7 +156,7 @@ Public Class dlgModExampleW_CW
 
         Finally
             If blnErr Then
-                Me.Close()
+                m_blnLoadErr = True
             End If
         End Try
     End Sub
@@ -208,8 +220,8 @@ Public Class dlgModExampleW_CW
         oInfo.AddExecuteSQL(sql.ToString, AddInDB_BL_CW.TransactSQLInfo.TRANSACT_SQL_TYPE.Execute)
 
         objDBRes = clsPatStoryCW_DB.GetDBResult(oInfo, m_oWin)
-        ' On a Nothing result the completion message is skipped, but the caller still clears the
-        ' fields.
+        m_blnSaved = objDBRes IsNot Nothing
+        ' On a Nothing result the completion message is skipped and the caller keeps the fields.
         If objDBRes Is Nothing Then
             Exit Sub
         End If
@@ -273,7 +285,8 @@ Public Class dlgModExampleW_CW
         oInfo.AddExecuteSQL(sql.ToString, AddInDB_BL_CW.TransactSQLInfo.TRANSACT_SQL_TYPE.Execute)
 
         objDBRes = clsPatStoryCW_DB.GetDBResult(oInfo, m_oWin)
-        ' On a Nothing result no message is shown, but cmdOK_Click still closes the dialog.
+        m_blnSaved = objDBRes IsNot Nothing
+        ' On a Nothing result no message is shown and cmdOK_Click keeps the dialog open.
         If objDBRes Is Nothing Then
             Exit Sub
         End If
