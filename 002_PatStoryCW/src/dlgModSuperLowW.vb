@@ -24,6 +24,8 @@ Public Class dlgModSuperLowW
     ''' "3,7". It stays empty in add mode or when no rows were found.
     ''' </summary>
     Dim m_strModID_IN As String = ""
+    Dim m_blnDBOK As Boolean = False
+    Dim m_blnLoadErr As Boolean = False
 
     '―――――――――――――――――――――――――――――――――――――――――――
     ' * 機能　：　コンストラクタ
@@ -45,6 +47,12 @@ Public Class dlgModSuperLowW
 
     End Sub
 
+    Private Sub dlgModSuperLowW_LoadErrClose(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        If m_blnLoadErr Then
+            Me.Close()
+        End If
+    End Sub
+
     '―――――――――――――――――――――――――――――――――――――――――――
     ' * 機能　：　更新ボタン押下時処理
     ' * 引数　：　[in]  sender   イベントの発生源
@@ -63,6 +71,9 @@ Public Class dlgModSuperLowW
             ' term can be entered straight away.
             If m_strSuper = "" Then
                 Call AddData()    'データを登録
+                If Not m_blnDBOK Then
+                    Exit Sub
+                End If
 
                 'コントロールを初期化
                 Me.txtSuper.Text = ""
@@ -76,6 +87,9 @@ Public Class dlgModSuperLowW
                 End If
 
                 Call UpdateData()
+                If Not m_blnDBOK Then
+                    Exit Sub
+                End If
 
                 '画面を閉じる
                 Me.Close()
@@ -144,7 +158,7 @@ Public Class dlgModSuperLowW
                 Dim ret As AddInDB_BL_CW.DBResult
                 ret = clsPatStoryCW_DB.GetDBResult(pi, m_oWin)
                 If ret Is Nothing Then
-                    ' The Finally block closes the form when this flag is set.
+                    ' When this flag is set, the form closes once it loads.
                     blnErrEnd = True
                     Exit Sub
                 End If
@@ -177,7 +191,7 @@ Public Class dlgModSuperLowW
 
         Finally
             If blnErrEnd Then
-                Me.Close()
+                m_blnLoadErr = True
             End If
         End Try
 
@@ -247,10 +261,12 @@ Public Class dlgModSuperLowW
         pi.Type = AddInDB_BL_CW.REQ_TYPE.ExecuteSQL
 
         ' Statements are only queued here and then run together by the call below.
+        m_blnDBOK = False
         Call AdddgvData(pi)
 
         Dim ret As AddInDB_BL_CW.DBResult
         ret = clsPatStoryCW_DB.GetDBResult(pi, m_oWin)
+        m_blnDBOK = ret IsNot Nothing
         If ret Is Nothing Then
             Exit Sub
         End If
@@ -290,10 +306,12 @@ Public Class dlgModSuperLowW
             pi.AddExecuteSQL(strSql.ToString, AddInDB_BL_CW.TransactSQLInfo.TRANSACT_SQL_TYPE.Execute)
         End If
 
+        m_blnDBOK = False
         Call AdddgvData(pi)
 
         Dim ret As AddInDB_BL_CW.DBResult
         ret = clsPatStoryCW_DB.GetDBResult(pi, m_oWin)
+        m_blnDBOK = ret IsNot Nothing
         If ret Is Nothing Then
             Exit Sub
         End If
