@@ -21,6 +21,9 @@ Public Class dlgModTermW
     'CW追加 20110826
     Private m_strSuper As String                                    '用語の値
     Private m_strModID_IN As String = ""                            '処理対象の条件の値
+    Private m_blnAdded As Boolean = False                           '追加処理が完了したか
+    Private m_blnUpdated As Boolean = False                         '更新処理が完了したか
+    Private m_blnLoadErr As Boolean = False                         '読込に失敗したか（表示時に閉じる）
 
     ''' <summary>
     ''' コンストラクタ
@@ -43,6 +46,10 @@ Public Class dlgModTermW
 
     End Sub
 
+    Private Sub dlgModTermW_LoadErrClose(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        If m_blnLoadErr Then Me.Close()
+    End Sub
+
     ''' <summary>
     ''' OKボタン押下時動作
     ''' </summary>
@@ -58,17 +65,19 @@ Public Class dlgModTermW
             If m_intID < 0 Then
                 AddData()
 
-                txtTerm.Text = ""
-                txtKana.Text = ""
-                txtMean.Text = ""
-                txtExample.Text = ""
-                dgvLow.Rows.Clear()
+                If m_blnAdded Then
+                    txtTerm.Text = ""
+                    txtKana.Text = ""
+                    txtMean.Text = ""
+                    txtExample.Text = ""
+                    dgvLow.Rows.Clear()
+                End If
             Else
-                ' Only a Cancel result stops the update; any other answer goes on to save and
-                ' close.
+                ' Only a Cancel result stops the update; any other answer goes on to save, and
+                ' the dialog closes once the save completed.
                 If clsPatStory_Msg_CW.ShowMsg(Me, clsPatStory_Msg_CW.MSG_TYPE.Q_YESNO, "确认", "{0}しますか？", cmdOK.Text) = Windows.Forms.DialogResult.Cancel Then Return
                 UpdateData()
-                Me.Close()
+                If m_blnUpdated Then Me.Close()
             End If
         Catch ex As Exception
             clsPatStory_Msg_CW.ShowErr(Me, "dlgModTerm.cmdOK_Click", ex)
@@ -81,7 +90,7 @@ Public Class dlgModTermW
     ''' <remarks>引数がある事を前提に作成</remarks>
     Private Sub SetForm()
         ' Set when a query returns Nothing. Exit Sub still runs the Finally block, which then
-        ' closes the form.
+        ' marks the form to close once it loads.
         Dim blnClose As Boolean = False
         Dim strMode As String
         Try
@@ -171,7 +180,7 @@ Public Class dlgModTermW
             ' example "专利技术用语编辑". An early exit leaves it unformatted.
             Me.Text = clsUtil_CW.GetStringFormat(Me.Text, strMode)
         Finally
-            If blnClose Then Me.Close()
+            If blnClose Then m_blnLoadErr = True
         End Try
     End Sub
 
@@ -265,6 +274,7 @@ Public Class dlgModTermW
 
         Dim dbRes As AddInDB_BL_CW.DBResult = clsPatStoryCW_DB.GetDBResult(pi, m_oWin)
         ' A Nothing result means the save did not complete, so no completion message is shown.
+        m_blnAdded = (dbRes IsNot Nothing)
         If dbRes Is Nothing Then Exit Sub
 
         clsPatStory_Msg_CW.ShowMsg(Me, clsPatStory_Msg_CW.MSG_TYPE.I_INFO, "完成", "已处理为{0}。", cmdOK.Text)
@@ -346,6 +356,7 @@ Public Class dlgModTermW
         AdddgvData(pi)      'CW追加
 
         Dim dbRes As AddInDB_BL_CW.DBResult = clsPatStoryCW_DB.GetDBResult(pi, m_oWin)
+        m_blnUpdated = (dbRes IsNot Nothing)
         If dbRes Is Nothing Then Exit Sub
 
         clsPatStory_Msg_CW.ShowMsg(Me, clsPatStory_Msg_CW.MSG_TYPE.I_INFO, "完成", "已处理为{0}。", cmdOK.Text)
