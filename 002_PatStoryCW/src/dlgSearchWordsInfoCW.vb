@@ -624,6 +624,9 @@ Public Class dlgSearchWordsInfoCW
     Private Sub DeletedgvWords(dgv As DataGridView)
 
         ' MultiSelect is off and selection is by full row, so at most one row is removed.
+        If dgv.SelectedRows.Count = 0 Then
+            Exit Sub
+        End If
         Dim rowindex As Integer = dgv.SelectedRows(0).Index
         If rowindex < 0 Then
             Exit Sub
