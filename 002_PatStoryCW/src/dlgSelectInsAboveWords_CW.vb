@@ -96,6 +96,7 @@ Public Class dlgSelectInsAboveWords_CW
     Private m_blnReady As Boolean = False
     Private m_blnShutdown As Boolean = False
     Private m_rbn As rbnCW = Nothing
+    Private m_hdlShutdown As EventHandler = Nothing
     Public Sub New(oWin As Word.Window,
                   drg As clsPatStoryCW_BL.DocRange,
                   clm As clsPatStory_DocCommon_CW.ClaimData,
@@ -183,6 +184,9 @@ Public Class dlgSelectInsAboveWords_CW
         frm.Update()
 
         Try
+            If m_doc IsNot Nothing AndAlso m_hdlShutdown IsNot Nothing Then
+                RemoveHandler m_doc.Shutdown, m_hdlShutdown
+            End If
             ' While the document is shutting down, its ranges are not touched.
             If Not m_blnShutdown Then
                 If m_dicOldHighlight.Count > 0 Then
@@ -415,7 +419,8 @@ Public Class dlgSelectInsAboveWords_CW
         m_doc = Globals.Factory.GetVstoObject(doc)
         ' Closing the document closes this dialog. doc_Shutdown sets m_blnShutdown first, so
         ' FormClosed leaves the document's ranges alone.
-        AddHandler m_doc.Shutdown, AddressOf doc_Shutdown
+        m_hdlShutdown = AddressOf doc_Shutdown
+        AddHandler m_doc.Shutdown, m_hdlShutdown
 
         m_chk = New clsPatStory2BL_CW.ClaimCheck(m_spe, m_clm, False, Nothing, True, Nothing, True, m_oWin, m_rbn, Nothing)
 
@@ -865,6 +870,7 @@ Public Class dlgSelectInsAboveWords_CW
             For Each intIndex As Integer In m_dicWordInsAlternative.Keys
                 Dim rangList As List(Of Word.Range) = m_dicWordInsAlternative(intIndex)
                 For Each e As Word.Range In rangList
+                    If Not dicWordColor.ContainsKey(e.Text) Then Continue For
                     Dim rng As Word.Range = e.Duplicate
                     If Not m_dicOldHighlight2.ContainsKey(rng) Then
                         m_dicOldHighlight2.Add(rng, rng.HighlightColorIndex)
@@ -993,16 +999,15 @@ Public Class dlgSelectInsAboveWords_CW
                                             wordInsSuffixInfo.HasAboveSuffix = Not blnSuffix
 
                                             ' A hit collects every normalised word whose original
-                                            ' texts include it. The first pass for the first hit
-                                            ' of a text in this claim marks IsFirstOfSameWord.
-                                            ' Every other pass sets NeedAboveSuffix from
-                                            ' blnSuffix, and this includes further passes for that
-                                            ' same hit.
+                                            ' texts include it. The first hit of a text in this
+                                            ' claim is marked IsFirstOfSameWord, by each of its
+                                            ' passes. Every pass for a later hit sets
+                                            ' NeedAboveSuffix from blnSuffix.
                                             For Each c In myDs
                                                 If Not wordInsSuffixInfo.WordList.Contains(c.Word) Then
                                                     wordInsSuffixInfo.WordList.Add(c.Word)
                                                 End If
-                                                If lstWordsTarget.Contains(strText) Then
+                                                If lstWordsTarget.Contains(strText) AndAlso Not wordInsSuffixInfo.IsFirstOfSameWord Then
                                                     wordInsSuffixInfo.NeedAboveSuffix = blnSuffix
                                                 Else
                                                     lstWordsTarget.Add(strText)
@@ -1310,6 +1315,7 @@ Public Class dlgSelectInsAboveWords_CW
                 Dim rangList As List(Of Word.Range) = m_dicWordInsAlternative(intIndex)
 
                 For Each e As Word.Range In rangList
+                    If Not lstWord.Contains(e.Text) Then Continue For
                     Dim rng As Word.Range = e.Duplicate
                     Dim rngLast As Word.Range = e.Duplicate
 
