@@ -201,11 +201,11 @@ Public Class dlgSelectInsImageFile_CW
             Dim szDoc As Drawing.Size = ifImage.ImageSize
             Dim wd As Integer
             Dim ht As Integer
-            ' Angle0 and Angle270 keep the stored width and height; every other angle swaps them.
+            ' Angle0 and Angle180 keep the stored width and height; every other angle swaps them.
             ' For example, a stored 3000×2000 image at another angle is checked as 2000 wide by
             ' 3000 high.
             Select Case ifImage.DisplayAngle
-                Case clsPatStory_Common_CW_BL.IMAGE_ANGLE.Angle0, clsPatStory_Common_CW_BL.IMAGE_ANGLE.Angle270
+                Case clsPatStory_Common_CW_BL.IMAGE_ANGLE.Angle0, clsPatStory_Common_CW_BL.IMAGE_ANGLE.Angle180
                     wd = szDoc.Width
                     ht = szDoc.Height
                 Case Else
