@@ -33,6 +33,8 @@ Public Class dlgSelectInsImageType_CW
     Private m_posImgSelEnd As Point = Point.Empty
     Private m_recTrimArea As Rectangle = Rectangle.Empty
     Private m_sncTrim As IAsyncResult
+    Private m_icoClip As Icon = Nothing
+    Private m_curClip As Cursor = Nothing
 
 
 
@@ -218,6 +220,15 @@ Public Class dlgSelectInsImageType_CW
         If Me.m_bmpBaseEdit IsNot Nothing Then
             Me.m_bmpBaseEdit.Dispose()
         End If
+        If Me.picImage.Image IsNot Nothing Then
+            Me.picImage.Image.Dispose()
+        End If
+        If Me.m_curClip IsNot Nothing Then
+            Me.m_curClip.Dispose()
+        End If
+        If Me.m_icoClip IsNot Nothing Then
+            Me.m_icoClip.Dispose()
+        End If
 
     End Sub
 
@@ -320,7 +331,7 @@ Public Class dlgSelectInsImageType_CW
                 Exit Sub
             End If
 
-            Dim imgOrg As clsPatStory_DocCommon_CW.ImageInfo = Me.m_liiOrg.Image
+            Dim imgOrg As clsPatStory_DocCommon_CW.ImageInfo = Me.m_imgEdit
 
             ' Keyboard and click changes render at once, because no drag is in progress.
             imgOrg.CutOff = Me.trbLevel.Value
@@ -514,7 +525,11 @@ Public Class dlgSelectInsImageType_CW
         Try
             'カーソルを設定
             If Me.AllowClipImage Then
-                Me.Cursor = New Cursor(My.Resources.clip_image.Handle)
+                If Me.m_curClip Is Nothing Then
+                    Me.m_icoClip = My.Resources.clip_image
+                    Me.m_curClip = New Cursor(Me.m_icoClip.Handle)
+                End If
+                Me.Cursor = Me.m_curClip
             Else
                 Me.Cursor = Cursors.Default
             End If
@@ -805,7 +820,9 @@ SKIP_SCROLLY:
         If blnShowWait Then
             ' The picture is cleared and the form painted now, because the work that follows runs
             ' on the UI thread and would otherwise leave the wait label unpainted.
+            Dim imgOld As Image = Me.picImage.Image
             Me.picImage.Image = Nothing
+            If imgOld IsNot Nothing Then imgOld.Dispose()
             Me.picImage.Update()
         End If
 
