@@ -647,6 +647,9 @@ Public Class dlgSelectInsNameBySign_CW
             ' APP終了時にはクローズ
             Dim objDoc As Word.Document = m_oWin.Document
             ' Closes the dialog when the document shuts down. CloseForm removes this handler.
+            If m_doc IsNot Nothing Then
+                RemoveHandler m_doc.Shutdown, AddressOf doc_Shutdown
+            End If
             m_doc = Globals.Factory.GetVstoObject(objDoc)
             AddHandler m_doc.Shutdown, AddressOf doc_Shutdown
 
