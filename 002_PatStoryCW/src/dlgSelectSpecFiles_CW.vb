@@ -223,7 +223,7 @@ Public Class dlgSelectSpecFiles_CW
                 End If
                 m_lstFiles.AddRange(clsUtil_CW.GetFilesInDir(strDir, "*.pdf", option1))
                 m_lstFiles.AddRange(clsUtil_CW.GetFilesInDir(strDir, "*.psf", option1))
-                m_lstFiles.AddRange(clsUtil_CW.GetFilesInDir(strDir, "*.xml", IO.SearchOption.AllDirectories))
+                m_lstFiles.AddRange(clsUtil_CW.GetFilesInDir(strDir, "*.xml", option1))
                 ' File的存在检测
                 If m_lstFiles.Count = 0 Then
                     clsPatStory_Msg_CW.ShowMsg(Me, clsPatStory_Msg_CW.MSG_TYPE.WAR, "文件不存在", "目标文件不存在。")
@@ -267,9 +267,10 @@ Public Class dlgSelectSpecFiles_CW
             Return True
 
         Catch ex As Exception
-            ' Errors here are only logged. The caller sees False and the dialog stays open without
-            ' a message.
+            ' Errors here are logged and shown to the user. The caller sees False and the dialog
+            ' stays open.
             Call clsLog_CW.WriteLog("dlgSelectSpecFiles.DataCheck_Set", clsLog_CW.ERR_LEVEL.ERR, ex.ToString)
+            clsPatStory_Msg_CW.ShowErr(Me, "dlgSelectSpecFiles.DataCheck_Set", ex)
             Return False
         End Try
 
