@@ -23,7 +23,9 @@ Partial Class frmContext_CW
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.txtDmy = New System.Windows.Forms.TextBox()
+        Me.components = New System.ComponentModel.Container()
         Me.cmn = New PatStoryCW.DocContextMenuStrip()
+        Me.components.Add(Me.cmn)
         Me.SuspendLayout()
         '
         'txtDmy
