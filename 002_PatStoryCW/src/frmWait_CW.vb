@@ -20,6 +20,8 @@ Public Class frmWait_CW
         End If
 
         Dim intW1, intW2 As Integer
+        lblMsg.AutoSize = True
+        lblSubMsg.AutoSize = True
         intW1 = lblMsg.Width
         intW2 = lblSubMsg.Width
         If intW1 < intW2 Then intW1 = intW2
