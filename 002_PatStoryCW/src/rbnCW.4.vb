@@ -212,8 +212,8 @@ Partial Public Class rbnCW
                     End If
 
                     ' A title paragraph is only inserted when the current title text differs from
-                    ' the joined categories.
-                    If TitleText <> strFieldDef Then
+                    ' the joined categories, with or without the inserted prefix.
+                    If TitleText <> strFieldDef AndAlso TitleText <> "一种" + strFieldDef Then
                         ' The paragraph is created through the selection after the title heading,
                         ' and the selection's formatting is cleared before the text is written.
                         rngTitleName.Select()
@@ -269,8 +269,10 @@ Partial Public Class rbnCW
             Dim lng2nd As Integer = 0
             ' Captured before the insertion, so lng1st to rngTarget.End covers the heading plus
             ' the inserted text. That whole span then receives the claim font, the period and the
-            ' paste colour.
+            ' paste colour. When nothing is inserted the heading's end stays where it was, and the
+            ' heading is left alone.
             Dim lng1st As Integer = rngTarget.Start
+            Dim lngNameEnd As Integer = rngTarget.End
             Dim strMsg As String = ""
             Dim rngClaimText As Word.Range = RefClaimText(oWin, rngTarget, strItemID, strMsg)
             If rngClaimText IsNot Nothing Then
@@ -304,7 +306,7 @@ Partial Public Class rbnCW
             End If
 
             lng2nd = rngTarget.End
-            If lng1st >= 0 AndAlso lng2nd > lng1st Then
+            If lng1st >= 0 AndAlso lng2nd > lngNameEnd Then
                 rngTarget.SetRange(lng1st, lng2nd)
                 rngTarget.Font.Name = rngClaim.Font.Name
                 rngTarget.Font.Size = rngClaim.Font.Size
