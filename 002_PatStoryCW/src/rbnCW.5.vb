@@ -231,7 +231,7 @@ Partial Public Class rbnCW
                 Dim objSelection As Selection = wnd.Selection
                 objSelection.FormattedText = rng
                 Dim intEnd As Integer
-                intEnd = intStart + rng.End - rng.Start + 1
+                intEnd = intStart + rng.End - rng.Start + 1 + Len("本发明的目的在于提供")
                 rngOutline.SetRange(intStart, intEnd)
             End If
             clsPatStoryCW_BL.SetPasteRangeCond(rngOutline, GetPasteColorIndex(wnd, "RefOutlineToForm"))
