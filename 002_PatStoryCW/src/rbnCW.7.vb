@@ -496,7 +496,8 @@ Partial Public Class rbnCW
                 End If
             End With
 
-            With oRng3.Find
+            Dim oRng5 As Word.Range = oRng3.Duplicate
+            With oRng5.Find
                 .Forward = True
                 ' "^g" finds any graphic. Existing inline pictures in the region are deleted so
                 ' the new one replaces them; otherwise a paragraph is added after the name to hold
@@ -506,9 +507,9 @@ Partial Public Class rbnCW
                     '****************************
                     '　図が含まれている場合は削除
                     '****************************
-                    For Each InlineShapeX As Word.InlineShape In oRng3.InlineShapes
-                        InlineShapeX.Delete()
-                    Next InlineShapeX
+                    For intShp As Integer = oRng3.InlineShapes.Count To 1 Step -1
+                        oRng3.InlineShapes(intShp).Delete()
+                    Next intShp
                 Else
                     '5.　文末の場合、段落を追加する。
                     oRng1_End.InsertParagraphAfter()
