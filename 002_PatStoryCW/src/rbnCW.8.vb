@@ -121,10 +121,10 @@ Partial Public Class rbnCW
                     'マッチ文字列が存在する場合
                     'マッチ文字列を消す
                     For Each kvp2 As KeyValuePair(Of String, String) In m_lstReplaceWord
-                        ' Keys are used as regular expression patterns without escaping. Prefixing
+                        ' Keys are escaped so they match literally. Prefixing
                         ' "" turns a Nothing strText into an empty string, which Regex.IsMatch
                         ' accepts.
-                        If Regex.IsMatch("" & strText, kvp2.Key) Then
+                        If Regex.IsMatch("" & strText, Regex.Escape(kvp2.Key)) Then
                             ' Only the first lstName entry whose name equals this key is handled.
                             Dim kvp As KeyValuePair(Of String, String) = lstName.Find(Function(x) x.Value = kvp2.Key)
                             If kvp.Value IsNot Nothing Then
@@ -132,12 +132,12 @@ Partial Public Class rbnCW
                                     ' The replacement directly followed by the sign string is in
                                     ' the text. The sign is recorded under the replacement name
                                     ' unless that name is already listed.
-                                    If Regex.IsMatch("" & strText, kvp2.Value & kvp.Key) Then
+                                    If Regex.IsMatch("" & strText, Regex.Escape(kvp2.Value & kvp.Key)) Then
                                         Dim kvpPro As KeyValuePair(Of String, String) = lstName.Find(Function(x) x.Value = kvp2.Value)
                                         If lstName.FindIndex(Function(x) x.Value = kvp2.Value) < 0 Then
                                             lstName.Add(New KeyValuePair(Of String, String)(kvp.Key, kvp2.Value))
                                         End If
-                                    ElseIf kvp.Key.Length > 0 AndAlso Regex.IsMatch("" & strText, kvp2.Value) Then
+                                    ElseIf kvp.Key.Length > 0 AndAlso Regex.IsMatch("" & strText, Regex.Escape(kvp2.Value)) Then
                                         ' Only the replacement is in the text, so its entry gets
                                         ' an empty sign string.
                                         If lstName.FindIndex(Function(x) x.Value = kvp2.Value) < 0 Then
@@ -173,10 +173,9 @@ Partial Public Class rbnCW
                                 Dim lng As Integer = kvp.Value.Length - (mt.Index + strDmy.Length)
                                 strBfWord = Right(kvp.Value, lng)
                             End If
-                            ' The text before the dummy is taken only when something follows the
-                            ' dummy. A Value ending in strDmy is therefore skipped at the next
-                            ' check.
-                            If mt.Index + strDmy.Length < kvp.Value.Length Then
+                            ' The text before the dummy is taken when the dummy is not at the
+                            ' start of the value.
+                            If mt.Index > 0 Then
                                 strAfWord = Left(kvp.Value, mt.Index)
                             End If
                             'dummyの直前の文字が存在しない場合は次へ
@@ -193,11 +192,11 @@ Partial Public Class rbnCW
                                 ' With replacement "EF" and the example above, text holding "EFCD"
                                 ' adds ("EFCD","EF##CD"). Otherwise, text holding "EF" adds
                                 ' ("EF","EF##"). Duplicates are checked by Value.
-                                If Regex.IsMatch("" & strText, kvp2.Value & strBfWord) Then
+                                If Regex.IsMatch("" & strText, Regex.Escape(kvp2.Value & strBfWord)) Then
                                     If lstName.FindIndex(Function(x) x.Value = kvp2.Value & strDmy & strBfWord) < 0 Then
                                         lstName.Add(New KeyValuePair(Of String, String)(kvp2.Value & strBfWord, kvp2.Value & strDmy & strBfWord))
                                     End If
-                                ElseIf strBfWord.Length > 0 AndAlso Regex.IsMatch("" & strText, kvp2.Value) Then
+                                ElseIf strBfWord.Length > 0 AndAlso Regex.IsMatch("" & strText, Regex.Escape(kvp2.Value)) Then
                                     '名前が入って無くてdummyだけ変換されている場合
                                     If lstName.FindIndex(Function(x) x.Value = kvp2.Value & strDmy) < 0 Then
                                         lstName.Add(New KeyValuePair(Of String, String)(kvp2.Value, kvp2.Value & strDmy))
@@ -215,13 +214,13 @@ Partial Public Class rbnCW
         Public Sub subNameDel(lstName As List(Of String), strText As String)
             Try
                 ' For each name matched in strText, the name leaves lstName, and its replacement
-                ' joins it if the text holds that too. An empty Key or Value is an empty pattern
-                ' that matches any text, so an empty replacement adds "" to lstName.
+                ' joins it if the text holds that too. An empty Key is an empty pattern
+                ' that matches any text. An empty replacement is not added to lstName.
                 For Each kvp As KeyValuePair(Of String, String) In m_lstReplaceWord
-                    If Regex.IsMatch("" & strText, kvp.Key) Then
+                    If Regex.IsMatch("" & strText, Regex.Escape(kvp.Key)) Then
                         ' List.Remove deletes only the first copy of the name.
                         If lstName.Contains(kvp.Key) Then lstName.Remove(kvp.Key)
-                        If Regex.IsMatch("" & strText, kvp.Value) Then
+                        If kvp.Value <> "" AndAlso Regex.IsMatch("" & strText, Regex.Escape(kvp.Value)) Then
                             If lstName.Contains(kvp.Value) = False Then
                                 lstName.Add(kvp.Value)
                             End If
@@ -239,7 +238,7 @@ Partial Public Class rbnCW
                     ' Skips only when both sign and name are empty. The name followed by the sign
                     ' string is what is searched for.
                     If kvp.Value & kvp.Key = "" Then Continue For
-                    If Regex.IsMatch("" & strText, kvp.Value & kvp.Key) Then
+                    If Regex.IsMatch("" & strText, Regex.Escape(kvp.Value & kvp.Key)) Then
                         ' A sign entry with an empty name can match but is never added.
                         If kvp.Value.Length > 0 AndAlso lstName.Contains(kvp.Value) = False Then
                             lstName.Add(kvp.Value)
