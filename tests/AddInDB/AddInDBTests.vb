@@ -242,6 +242,16 @@ Public Class AddInDBTests
         Assert.Equal("対象項目データなし", res.Message)
     End Sub
 
+    ' A sentence stored over two rows (the first without "。") is scored whole, also as the first sentence of its header.
+    <Fact>
+    Public Sub D9_NexDisplay_SentenceOverTwoRows()
+        Exec("INSERT INTO T_SPEC_HEADER (HEADER_ID,SRC_FILE,DOC_NO,PATENT_NAME) VALUES (1,'a.docx','CN1','泵')",
+             "INSERT INTO T_SPEC (HEADER_ID,ITEM_ID,PARAGRAPH_NO,SENTENCE_NO,EX_SENTENCE) VALUES (1,'EMBODIMENT',1,1,'叶轮安装在')",
+             "INSERT INTO T_SPEC (HEADER_ID,ITEM_ID,PARAGRAPH_NO,SENTENCE_NO,EX_SENTENCE) VALUES (1,'EMBODIMENT',1,2,'壳体内。')")
+        Dim res = Run(NewPara(REQ.SelectSQL_NexD, "TARGET_ITEM_ID", "EMBODIMENT", "NEX_KEYWORDS1", "泵,叶轮 壳体 转子", "NEX_KEYWORDS2", "", "NEX_ACCEPTLIST", ""))
+        Assert.Equal("類似 1 件検索中 該当なし", res.Message)
+    End Sub
+
     ' D10 copies the database into the user folder (its path ends in "\NEXCloneDB.dbf"); NexC then searches the clone
     ' and answers as over the database.
     <Fact>
