@@ -26,15 +26,16 @@ Public Module TestUtil
         Return True
     End Function
 
-    ''' <summary>Writes a minimal .xlsx with one sheet strSheet whose sheetData is strRowsXml; returns strFile.</summary>
-    Public Function WriteWorkbook(strFile As String, strSheet As String, strRowsXml As String) As String
+    ''' <summary>Writes a minimal .xlsx with one sheet strSheet whose sheetData is strRowsXml (and strMergeRefs, e.g. "A2:A4", as merged cells); returns strFile.</summary>
+    Public Function WriteWorkbook(strFile As String, strSheet As String, strRowsXml As String, ParamArray strMergeRefs As String()) As String
         Dim strRel = "<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/{0}"" Target=""{1}""/></Relationships>"
         Dim parts As New Dictionary(Of String, String) From {
             {"[Content_Types].xml", "<Types xmlns=""http://schemas.openxmlformats.org/package/2006/content-types""><Default Extension=""rels"" ContentType=""application/vnd.openxmlformats-package.relationships+xml""/><Default Extension=""xml"" ContentType=""application/xml""/><Override PartName=""/xl/workbook.xml"" ContentType=""application/vnd.openxmlformats-officedocument.spreadsheetml.sheet.main+xml""/><Override PartName=""/xl/worksheets/sheet1.xml"" ContentType=""application/vnd.openxmlformats-officedocument.spreadsheetml.worksheet+xml""/></Types>"},
             {"_rels/.rels", String.Format(strRel, "officeDocument", "xl/workbook.xml")},
             {"xl/workbook.xml", "<workbook xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main"" xmlns:r=""http://schemas.openxmlformats.org/officeDocument/2006/relationships""><sheets><sheet name=""" & strSheet & """ sheetId=""1"" r:id=""rId1""/></sheets></workbook>"},
             {"xl/_rels/workbook.xml.rels", String.Format(strRel, "worksheet", "worksheets/sheet1.xml")},
-            {"xl/worksheets/sheet1.xml", "<worksheet xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main""><sheetData>" & strRowsXml & "</sheetData></worksheet>"}}
+            {"xl/worksheets/sheet1.xml", "<worksheet xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main""><sheetData>" & strRowsXml & "</sheetData>" &
+                If(strMergeRefs.Length = 0, "", "<mergeCells>" & String.Concat(strMergeRefs.Select(Function(r) "<mergeCell ref=""" & r & """/>")) & "</mergeCells>") & "</worksheet>"}}
         Using zip = IO.Compression.ZipFile.Open(strFile, IO.Compression.ZipArchiveMode.Create)
             For Each kv In parts
                 Using w As New StreamWriter(zip.CreateEntry(kv.Key).Open())

@@ -159,6 +159,36 @@ Public Class KeywordTableTests
     End Sub
 
     ''' <summary>
+    ''' W18: Excel import reads a merged area as one name, also when it spans three rows or another merged area follows
+    ''' it directly; the words after them are still read.
+    ''' </summary>
+    <Fact>
+    Public Sub W18_ExcelImportReadsMergedAreas()
+        Dim strXls = WriteWorkbook(Path.Combine(NewTempDir(), "merged.xlsx"), "S", String.Concat(
+            {"名称", "把手", "", "", "底座", "", "杯垫"}.Select(Function(w, i) "<row r=""" & (i + 1) & """>" &
+                If(w = "", "", "<c r=""A" & (i + 1) & """ t=""inlineStr""><is><t>" & w & "</t></is></c>") & "</row>")), "A2:A4", "A5:A6")
+        Using s As New AddInSession(DOC)
+            s.Click("cmdStartR")
+            Dim ctr = ChecksTests.Pane(s)
+            StartExcelImport(s, ctr)
+            Dim dlg = s.WaitForm(Of dlgExcelIn_CW)()
+            s.OnUI(Sub()
+                       dlg.CB_strat.SelectedIndex = 1
+                       dlg.cmdOK.PerformClick()
+                   End Sub)
+            ChooseFile(s, strXls)
+            Dim lst As List(Of String) = Nothing
+            WaitUntil(Function()
+                          lst = ChecksTests.Rows(s, ctr.dgvWord, ctr.COL_SIGN.Index, ctr.COL_NAME.Index, ctr.COL_GROUP.Index)
+                          Return lst.Exists(Function(r) r.Contains("把手"))
+                      End Function)
+            Assert.Contains("|把手|3", lst)
+            Assert.Contains("|底座|3", lst)
+            Assert.Contains("|杯垫|3", lst)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' W18 rule (dgvWord_CellValidating): emptying a name in the grid undoes the edit; a changed name marks the row
     ''' edited.
     ''' </summary>
