@@ -53,6 +53,21 @@ Public Class ClaimTests
         End Using
     End Sub
 
+    ''' <summary>W13: new numbers with a gap (1, 2, 4) ask 权利要求序号不连续…可以吗？; OK goes on and renumbers claim 3 to 4.</summary>
+    <Fact>
+    Public Sub ResetClaimNoWithGapConfirmedRenumbers()
+        Using s As New AddInSession(Doc(CLAIM1, CLAIM2, "3. 根据权利要求1所述的杯子，其特征在于，所述杯盖（2）为圆形。"))
+            s.Click("cmdResetClaimNo")
+            Dim ctl = Pane(Of ctrResetClaimNo_CW)(s)
+            s.OnUI(Sub() ctl.dgvClaimNo(ctl.COL_NEW_NO.Index, 2).Value = 4)
+            KeywordTableTests.ClickLater(s, ctl.cmdExec)
+            Assert.Contains("不连续", KeywordTableTests.Answer(s, "确认", DialogResult.OK))
+            Dim astrWant = {CLAIM1, CLAIM2, "4. 根据权利要求1所述的杯子，其特征在于，所述杯盖（2）为圆形。"}
+            WaitUntil(Function() Claims(s).SequenceEqual(astrWant), 10)
+            Assert.Equal(astrWant, Claims(s))
+        End Using
+    End Sub
+
     ''' <summary>W14: text selected in the embodiment becomes the text of a new last claim.</summary>
     <Fact>
     Public Sub ClaimUpMakesSelectionTheNewLastClaim()
