@@ -207,6 +207,18 @@ Public Class AddInDBTests
         Assert.All(rows, Sub(r) Assert.True(File.Exists(Path.Combine(m_strHome, "ExampleDB.images", CStr(r(0)), CStr(r(2))))))
     End Sub
 
+    ' An XML specification with a bookmark anchor (an <a> without href) is read like any other: the
+    ' anchor is no image link and is left alone.
+    <Fact>
+    Public Sub D5_ImportDocData_XmlWithBookmarkAnchor()
+        File.WriteAllText(Path.Combine(m_strHome, "spec5.xml"), "<html><head><meta charset=""utf-8""></head><body>" &
+            String.Concat({"权利要求书", "1. 一种阀，包括阀芯。", "说明书", "阀门", "具体实施方式", "<a name=""p1""></a>阀芯设置在阀体内。"}.
+                          Select(Function(s) "<div>" & s & "</div>")) & "</body></html>")
+        Assert.True(Import("0", "spec5.xml").Available)
+        Dim lst = SelectRows("SELECT H.SRC_FILE, S.ITEM_ID, S.EX_SENTENCE FROM T_SPEC_HEADER H INNER JOIN T_SPEC S ON H.HEADER_ID = S.HEADER_ID").Rows.Cast(Of DataRow).Select(Function(r) r(0) & "|" & r(1) & "|" & r(2)).ToList()
+        Assert.Contains("spec5.xml|FORM|阀芯设置在阀体内。", lst)
+    End Sub
+
     ' A workbook with one sheet "词" (header row + two rows), written as a minimal .xlsx.
     Private Function MakeWorkbook() As String
         Return WriteWorkbook(Path.Combine(m_strHome, "terms.xlsx"), "词",
