@@ -71,6 +71,15 @@ Public Class DraftingTests
         End Using
     End Sub
 
+    ''' <summary>W5 on a title that already reads 一种 and the categories: no second title paragraph.</summary>
+    <Fact>
+    Public Sub TitleAlreadyFromClaimsNotAddedAgain()
+        Using s As New AddInSession(DOC.Replace("说明书" & vbLf & "水杯", "说明书" & vbLf & "发明名称" & vbLf & "一种杯子"))
+            s.Click("cmdRefClaimToTitleEtc")
+            Assert.Contains("说明书" & vbCr & "发明名称" & vbCr & "一种杯子" & vbCr & "技术领域" & vbCr, s.Text)
+        End Using
+    End Sub
+
     ''' <summary>W6: the independent and the dependent claim rewritten at the end of 发明内容.</summary>
     <Fact>
     Public Sub OutlineFromClaims()
@@ -170,6 +179,14 @@ Public Class DraftingTests
             Assert.Contains(cc.ErrorList, Function(e) e.ClaimNo = 6 AndAlso e.ErrType = clsPatStory2BL_CW.ClaimDependErr.CLAIM_DEPEND_ERR_TYPE.IllegalDepend)
             Assert.DoesNotContain(cc.ErrorList, Function(e) e.ClaimNo = 3 AndAlso e.ErrType = clsPatStory2BL_CW.ClaimDependErr.CLAIM_DEPEND_ERR_TYPE.IllegalDepend)
         End Using
+    End Sub
+
+    ''' <summary>Claim dependency: "权利要求10或11" cites one of two parents, like "权利要求1或2".</summary>
+    <Fact>
+    Public Sub TwoDigitAlternativeParentsAreSelective()
+        Dim cdi As New clsPatStory2BL_CW.ClaimDependInfo(12, "根据权利要求10或11所述的杯子，其特征在于，所述把手（3）为弧形。", Nothing)
+        Assert.Equal({10, 11}, cdi.ParentList.Select(Function(p) p.ClaimNo))
+        Assert.DoesNotContain(cdi.ErrorList, Function(e) e.ErrType = clsPatStory2BL_CW.ClaimDependErr.CLAIM_DEPEND_ERR_TYPE.UnUniqueExpression)
     End Sub
 
 End Class
