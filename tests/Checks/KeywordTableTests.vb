@@ -235,4 +235,17 @@ Public Class KeywordTableTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' W18's re-extraction: a renamed name written with ASCII brackets, 杯体(A) → 杯身, is found literally in the
+    ''' text, so the sign is listed under the new name.
+    ''' </summary>
+    <Fact>
+    Public Sub RenamedNameWithBracketsFollowsItsReplacement()
+        Dim info As New rbnCW.SignNameInfo2
+        info.m_lstReplaceWord.Add(New KeyValuePair(Of String, String)("杯体(A)", "杯身"))
+        Dim lst As New List(Of KeyValuePair(Of String, String)) From {New KeyValuePair(Of String, String)("1", "杯体(A)")}
+        info.subSignNameDel(lst, "杯身1和杯体(A)", "")
+        Assert.Equal({New KeyValuePair(Of String, String)("1", "杯身")}, lst)
+    End Sub
+
 End Class
