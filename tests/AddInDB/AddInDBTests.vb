@@ -219,6 +219,20 @@ Public Class AddInDBTests
         Assert.Contains("spec5.xml|FORM|阀芯设置在阀体内。", lst)
     End Sub
 
+    ' A paragraph wrapped at a fixed width (lines of 30 full-width characters, as in text copied from a PDF) is joined
+    ' again and stored as the one sentence it is.
+    <Fact>
+    Public Sub D5_ImportDocData_FixedWidthLinesJoined()
+        Dim strSentence = String.Concat(Enumerable.Repeat("叶轮安装在壳体内并由电机驱动旋转", 12)).Substring(0, 179) & "。"
+        Dim lines = Enumerable.Range(0, 6).Select(Function(i) strSentence.Substring(i * 30, 30))
+        File.WriteAllText(Path.Combine(m_strHome, "spec4.html"), "<html><head><meta charset=""utf-8""></head><body>" &
+            String.Concat({"权利要求书", "1. 一种泵，包括叶轮。", "说明书", "水泵", "具体实施方式"}.Select(Function(s) "<p>" & s & "</p>")) &
+            "<p>" & String.Join("<br>", lines) & "</p></body></html>")
+        Assert.True(Import("0", "spec4.html").Available)
+        Dim lst = SelectRows("SELECT ITEM_ID, EX_SENTENCE FROM T_SPEC").Rows.Cast(Of DataRow).Select(Function(r) r(0) & "|" & r(1)).ToList()
+        Assert.Contains("FORM|" & strSentence, lst)
+    End Sub
+
     ' A workbook with one sheet "词" (header row + two rows), written as a minimal .xlsx.
     Private Function MakeWorkbook() As String
         Return WriteWorkbook(Path.Combine(m_strHome, "terms.xlsx"), "词",
