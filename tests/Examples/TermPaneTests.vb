@@ -54,6 +54,33 @@ Public Class TermPaneTests
         End Using
     End Sub
 
+    ' 定型例文 rule: when the database refuses the new phrase (its table is gone), nothing is saved and the typed category
+    ' and phrase stay in the dialog (they were cleared as if saved).
+    <Fact>
+    Public Sub W23_SetPhrases_FailedAddKeepsTypedText()
+        E.NewExampleDB()
+        Using s As New AddInSession(E.SAMPLE)
+            s.Click("cmdSearchTermEtc")
+            Dim pane = E.Find(Of ctrSearchTerm_CW)(s)
+            s.OnUI(Sub() pane.tabSearch.SelectedTab = pane.tpgExample)
+            E.Press(s, pane.cmdAdd_Example)
+            Dim dlg = s.WaitForm(Of dlgModExampleW_CW)()
+            Dim pi As New AddInDB_BL_CW.ParaInfo With {.Type = AddInDB_BL_CW.REQ_TYPE.ExecuteSQL}
+            pi.AddExecuteSQL("DROP TABLE T_EXAMPLE", AddInDB_BL_CW.TransactSQLInfo.TRANSACT_SQL_TYPE.Execute)
+            Assert.NotNull(s.OnUI(Function() clsPatStoryCW_DB.GetDBResult(pi, s.Host)))
+            Dim blnDone = False
+            s.OnUI(Sub()
+                       dlg.txtMethod.Text = "连接"
+                       dlg.txtExample.Text = "所述阀芯与阀杆固定连接。"
+                       AddHandler dlg.cmdOK.Click, Sub() blnDone = True
+                   End Sub)
+            E.Press(s, dlg.cmdOK)
+            E.WaitUntil(s, Function() blnDone)
+            Assert.Equal("连接|所述阀芯与阀杆固定连接。", s.OnUI(Function() dlg.txtMethod.Text & "|" & dlg.txtExample.Text))
+            s.OnUI(Sub() dlg.cmdCancel.PerformClick())
+        End Using
+    End Sub
+
     ' 上位／下位: pairs are added per upper term (dlgModSuperLowW); the search lists each lower term also under the
     ' upper term of its upper term; editing rewrites the upper term's pairs; deleting a listed row removes its own link.
     <Fact>
