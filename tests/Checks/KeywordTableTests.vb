@@ -158,6 +158,34 @@ Public Class KeywordTableTests
         End Using
     End Sub
 
+    ''' <summary>W18: a start row typed into the Excel dialog (6, beyond its listed 1–5) is the row the import starts at.</summary>
+    <Fact>
+    Public Sub W18_ExcelImportFromTypedStartRow()
+        Dim strBook = WriteWorkbook(Path.Combine(NewTempDir(), "words.xlsx"), "S", String.Concat(
+            {"名称", "盖板", "底盘", "支架", "提手", "把手", "底座"}.Select(Function(w, i) "<row r=""" & (i + 1) & """><c r=""A" & (i + 1) & """ t=""inlineStr""><is><t>" & w & "</t></is></c></row>")))
+        Using s As New AddInSession(DOC)
+            s.Click("cmdStartR")
+            Dim ctr = ChecksTests.Pane(s)
+            StartExcelImport(s, ctr)
+            Dim dlg = s.WaitForm(Of dlgExcelIn_CW)()
+            s.OnUI(Sub()
+                       ' Text typed into the box selects no item (SelectedIndex -1, as typing does on Windows).
+                       dlg.CB_strat.SelectedIndex = -1
+                       dlg.CB_strat.Text = "6"
+                       dlg.cmdOK.PerformClick()
+                   End Sub)
+            ChooseFile(s, strBook)
+            Dim lst As List(Of String) = Nothing
+            WaitUntil(Function()
+                          lst = ChecksTests.Rows(s, ctr.dgvWord, ctr.COL_NAME.Index)
+                          Return lst.Contains("把手")
+                      End Function)
+            Assert.Contains("把手", lst)
+            Assert.Contains("底座", lst)
+            Assert.DoesNotContain("提手", lst)
+        End Using
+    End Sub
+
     ''' <summary>
     ''' W18: Excel import reads a merged area as one name, also when it spans three rows or another merged area follows
     ''' it directly; the words after them are still read.
