@@ -114,6 +114,23 @@ Public Class ClaimTests
         End Using
     End Sub
 
+    ''' <summary>W16: 任一项 goes only after a range of references whose row is ticked; an unticked one stays.</summary>
+    <Fact>
+    Public Sub InsertAboveWordsLeavesUntickedReference()
+        Dim strClaim3 = "3. 根据权利要求1至2所述的杯子，其特征在于，所述把手（3）为弧形。"
+        Dim strClaim4 = "4. 根据权利要求2至3所述的杯子，其特征在于，所述杯盖（2）为圆形。"
+        Using s As New AddInSession(Doc(CLAIM1, CLAIM2, strClaim3, strClaim4))
+            s.Click("cmdInsertAboveWord")
+            Dim dlg = s.WaitForm(Of dlgSelectInsAboveWords_CW)()
+            s.OnUI(Sub()
+                       Assert.Equal({"权利要求1至2", "权利要求2至3"}, dlg.dgvWords_choice.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(1).Value)).ToArray())
+                       dlg.dgvWords_choice.Rows(0).Cells(0).Value = True
+                       dlg.cmdOK.PerformClick()
+                   End Sub)
+            Assert.Equal({CLAIM1, CLAIM2, "3. 根据权利要求1至2任一项所述的杯子，其特征在于，所述把手（3）为弧形。", strClaim4}, Claims(s))
+        End Using
+    End Sub
+
     ''' <summary>
     ''' W12 (光标位置的下一个权利要求): with the caret in claim 1's text the new claim is "2." after it; the later claims
     ''' then need new numbers, so the renumbering pane opens, and its run moves old claim 2 to 3.

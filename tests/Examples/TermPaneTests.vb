@@ -139,4 +139,51 @@ Public Class TermPaneTests
         End Using
     End Sub
 
+    ' 上位／下位: 更新 in dlgModSuperLowW while the database is in use by another user (a fresh lock file of another
+    ' name): the exe reports it, and the dialog stays open with the edit; once the database is free, 更新 saves it.
+    <Fact>
+    Public Sub W23_UpperLowerTerms_EditWhileDBInUseKeepsDialog()
+        Dim strDB = E.NewExampleDB()
+        Dim strLive = "SELECT WORD_SUPER, WORD_LOW FROM T_SUPER_LOW WHERE DELETE_FLG = '0' ORDER BY WORD_LOW"
+        Using s As New AddInSession(E.SAMPLE)
+            s.Click("cmdSearchTermEtc")
+            Dim pane = E.Find(Of ctrSearchTerm_CW)(s)
+            s.OnUI(Sub() pane.tabSearch.SelectedTab = pane.tpgSuperLow)
+            E.Press(s, pane.cmdAdd_SuperLow)
+            Dim dlg = s.WaitForm(Of dlgModSuperLowW)()
+            s.OnUI(Sub()
+                       dlg.txtSuper.Text = "泵"
+                       dlg.dgvLow.Rows.Add("轴流泵", "")
+                   End Sub)
+            E.Press(s, dlg.cmdOK)
+            E.Answer(s, "完成")
+            E.WaitUntil(s, Function() dlg.txtSuper.Text = "")
+            s.OnUI(Sub() dlg.cmdCancel.PerformClick())
+
+            s.OnUI(Sub()
+                       pane.txtSearchKey1_SuperLow.Text = "泵"
+                       pane.cmdSearch_SuperLow.PerformClick()
+                       pane.dgvSuperLow.ClearSelection()
+                       pane.dgvSuperLow.Rows(0).Cells(pane.COL_SUPER_DISP.Index).Selected = True
+                   End Sub)
+            E.Press(s, pane.cmdEdit_SuperLow)
+            dlg = s.WaitForm(Of dlgModSuperLowW)(Function(f) f.txtSuper.Text = "泵")
+            s.OnUI(Sub() dlg.dgvLow.Rows(0).Cells(dlg.COL_LOW.Index).Value = "混流泵")
+            File.WriteAllText(strDB & ".loc", "other@OTHER-PC")
+            E.Press(s, dlg.cmdOK)
+            E.Answer(s, "确认")
+            E.XAnswer("使用中的文件")
+            E.WaitUntil(s, Function() Not Application.OpenForms.OfType(Of dlgDBExecute_CW)().Any())
+            Assert.False(s.OnUI(Function() dlg.IsDisposed))
+            Assert.Equal("混流泵", s.OnUI(Function() CStr(dlg.dgvLow.Rows(0).Cells(dlg.COL_LOW.Index).Value)))
+
+            File.Delete(strDB & ".loc")
+            E.Press(s, dlg.cmdOK)
+            E.Answer(s, "确认")
+            E.Answer(s, "完成")
+            E.WaitUntil(s, Function() dlg.IsDisposed)
+            Assert.Equal({"泵|混流泵"}, E.SelectRows(s, strLive))
+        End Using
+    End Sub
+
 End Class
