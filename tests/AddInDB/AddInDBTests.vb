@@ -177,6 +177,18 @@ Public Class AddInDBTests
         Assert.True(File.Exists(Path.Combine(m_strHome, "ExampleDB.images", CStr(drImg(0)), CStr(drImg(1)))))
     End Sub
 
+    ' A heading met a second time in the middle of the text: the item before it keeps its last character.
+    <Fact>
+    Public Sub D5_ImportDocData_RepeatedHeadingKeepsTheTextBeforeIt()
+        File.WriteAllText(Path.Combine(m_strHome, "spec4.txt"), String.Join(vbLf, {"权利要求书", "1. 一种泵，包括叶轮。", "说明书", "水泵",
+            "技术领域", "本发明涉及一种水泵。", "具体实施方式", "叶轮安装在壳体内。", "具体实施方式", "壳体由铸铁制成。"}))
+        Assert.True(Import("0", "spec4.txt").Available)
+        Dim lst = SelectRows("SELECT ITEM_ID, EX_SENTENCE FROM T_SPEC").Rows.Cast(Of DataRow).Select(Function(r) r(0) & "|" & r(1)).ToList()
+        Assert.Contains("FIELD|本发明涉及一种水泵。", lst)
+        Assert.Contains("FORM|叶轮安装在壳体内。", lst)
+        Assert.Contains("FORM|壳体由铸铁制成。", lst)
+    End Sub
+
     ' A Word document whose drawing figures are two inline pictures: Word saves them beside its HTML,
     ' and both are stored in the database's image folder.
     <Fact>
