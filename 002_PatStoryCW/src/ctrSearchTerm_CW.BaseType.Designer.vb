@@ -1,4 +1,0 @@
-Partial Class ctrSearchTerm_CW
-    Inherits System.Windows.Forms.UserControl
-
-End Class

@@ -1,4 +1,0 @@
-Partial Class dlgCheckClaim_CW
-    Inherits System.Windows.Forms.Form
-
-End Class
