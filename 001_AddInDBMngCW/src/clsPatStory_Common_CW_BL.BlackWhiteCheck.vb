@@ -15,7 +15,7 @@ Partial Public Class clsPatStory_Common_CW_BL
     End Class
 
     ''' <summary>
-    ''' Returns True when more than 85% of the locked bytes satisfy cz. The count includes every
+    ''' Returns True when more than 85% of the locked bytes are near black or white. The count includes every
     ''' colour channel and the row padding. The work is done on a clone so that the caller's bitmap
     ''' is never locked.
     ''' </summary>
@@ -36,7 +36,7 @@ Partial Public Class clsPatStory_Common_CW_BL
             Marshal.Copy(ptr, bytData, 0, intStride * intHeight)
             bmpWork.UnlockBits(bmpData)
             intTotal = bytData.Length
-            intCount = bytData.Where(New Func(Of Byte, Boolean)(AddressOf cz)).Count()
+            intCount = bytData.Where(New Func(Of Byte, Boolean)(AddressOf IsNearBlackOrWhite)).Count()
             blnResult = intCount / intTotal > 0.85
         End Using
         Return blnResult
@@ -45,7 +45,7 @@ Partial Public Class clsPatStory_Common_CW_BL
     ''' <summary>
     ''' 黒または白に近い値か
     ''' </summary>
-    Private Shared Function cz(ByVal bytValue As Byte) As Boolean
+    Private Shared Function IsNearBlackOrWhite(ByVal bytValue As Byte) As Boolean
         Return bytValue < &H20 OrElse bytValue > &HDF
     End Function
 
