@@ -59,7 +59,7 @@ Public Class AddInDBDialogTests
     End Function
 
     <Fact>
-    Public Sub D1_SetUpDB_ChoosesADatabase()
+    Public Sub SetUpDB_ChoosesADatabase()
         Dim strDB = NewDB("Chosen.dbf")
         Dim res = Serve(Of dlgTermDBInfo_CW)(REQ.SetUpDB, Sub(f)
                                                              f.txtFileName.Text = strDB
@@ -72,7 +72,7 @@ Public Class AddInDBDialogTests
 
     ' _Edit links a word of the document to the edited word; _Copy takes the thesaurus of another database.
     <Fact>
-    Public Sub D11_ThesaurusEditAndCopy()
+    Public Sub ThesaurusEditAndCopy()
         RegisteredDB = NewDB("Old.dbf")
         Dim res = Serve(Of dlgSetThesaurus_CWn)(REQ.ThesaurusAction,
             Sub(f)
@@ -99,7 +99,7 @@ Public Class AddInDBDialogTests
     ' D5 with no database registered: the notice (owned by the add-in's window, another program's) comes first, then the
     ' database dialog; the chosen database takes the import.
     <Fact>
-    Public Sub D5_NoDatabaseRegistered_NoticeThenChosenDatabaseImports()
+    Public Sub ImportDocData_NoDatabaseRegistered_NoticeThenChosenDatabaseImports()
         RegisteredDB = ""
         Dim strDB = NewDB("First.dbf")
         File.WriteAllLines(Path.Combine(m_strDir, "a.txt"), {"权利要求书", "1. 一种泵，包括叶轮。", "说明书", "水泵", "具体实施方式", "叶轮安装在壳体内。"})

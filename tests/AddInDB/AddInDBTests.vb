@@ -55,7 +55,7 @@ Public Class AddInDBTests
     End Function
 
     <Fact>
-    Public Sub D0_AvailableDB_OpensTheRegisteredDatabase()
+    Public Sub AvailableDB_OpensTheRegisteredDatabase()
         Dim res = Run(NewPara(REQ.AvailableDB))
         Assert.True(res.Available)
         Assert.Equal(m_strDB, res.DBPath)
@@ -68,7 +68,7 @@ Public Class AddInDBTests
     End Sub
 
     <Fact>
-    Public Sub D2_SelectSQL_JetLikeEscapeAndTextCompare()
+    Public Sub SelectSQL_JetLikeEscapeAndTextCompare()
         Exec("INSERT INTO T_TERM (USER_DIV,TERM_WORD,DELETE_FLG) VALUES ('1','A_1%','0')",
              "INSERT INTO T_TERM (USER_DIV,TERM_WORD,DELETE_FLG) VALUES ('1','AB1x','0')")
         Dim dt = SelectRows("SELECT TERM_WORD FROM T_TERM WHERE TERM_WORD LIKE '%" & clsUtil_CW.ConvSQLAddEscape_MDB("_1%") & "%' OR TERM_WORD = ""ab1x"" ORDER BY ID")
@@ -76,7 +76,7 @@ Public Class AddInDBTests
     End Sub
 
     <Fact>
-    Public Sub D2_SelectSQL_OverLimit_ReturnsMessageWithoutData()
+    Public Sub SelectSQL_OverLimit_ReturnsMessageWithoutData()
         Dim pi = NewPara(REQ.ExecuteSQL)
         pi.AddExecuteSQL("INSERT INTO T_THESAURUS (TH_GROUP, TH_WORD) VALUES (1, 'w')", SQLT.Execute)
         For i = 1 To 10
@@ -92,7 +92,7 @@ Public Class AddInDBTests
 
     ' The upsert sequence the add-in sends: update, count, update if found, insert if not.
     <Fact>
-    Public Sub D3_ExecuteSQL_ConditionalUpsert()
+    Public Sub ExecuteSQL_ConditionalUpsert()
         For Each strMean In {"first", "second"}
             Dim pi = NewPara(REQ.ExecuteSQL)
             pi.AddExecuteSQL("UPDATE T_TERM SET DELETE_FLG = '0' WHERE 1=0", SQLT.Execute)
@@ -106,7 +106,7 @@ Public Class AddInDBTests
     End Sub
 
     <Fact>
-    Public Sub D3_ExecuteSQL_BadStatement_RollsBackAll()
+    Public Sub ExecuteSQL_BadStatement_RollsBackAll()
         Dim pi = NewPara(REQ.ExecuteSQL)
         pi.AddExecuteSQL("INSERT INTO T_TERM (USER_DIV,TERM_WORD,DELETE_FLG) VALUES ('1','kept?','0')", SQLT.Execute)
         pi.AddExecuteSQL("INSERT INTO NO_SUCH_TABLE VALUES (1)", SQLT.Execute)
@@ -115,7 +115,7 @@ Public Class AddInDBTests
     End Sub
 
     <Fact>
-    Public Sub D4_GetSpecData_KeywordAndApplicantFilters()
+    Public Sub GetSpecData_KeywordAndApplicantFilters()
         Exec("INSERT INTO T_SPEC_HEADER (HEADER_ID,SRC_FILE,DOC_NO,PATENT_NAME) VALUES (1,'a.docx','CN1','泵')",
              "INSERT INTO T_SPEC_HEADER (HEADER_ID,SRC_FILE,DOC_NO,PATENT_NAME) VALUES (2,'b.docx','CN2','阀')",
              "INSERT INTO T_SPEC (HEADER_ID,ITEM_ID,PARAGRAPH_NO,SENTENCE_NO,EX_SENTENCE) VALUES (1,'CLAIM',1,1,'一种泵，包括叶轮。')",
@@ -151,7 +151,7 @@ Public Class AddInDBTests
     ' Two specification files, a Word document (read through Word) and an HTML file with a figure
     ' image, are split into their items and stored; the figure goes into the database's image folder.
     <Fact>
-    Public Sub D5_ImportDocData_DocxAndHtmlWithFigure()
+    Public Sub ImportDocData_DocxAndHtmlWithFigure()
         Using zip = ZipFile.Open(Path.Combine(m_strHome, "spec1.docx"), ZipArchiveMode.Create)
             Using w As New StreamWriter(zip.CreateEntry("word/document.xml").Open())
                 w.Write("<w:document xmlns:w=""http://schemas.openxmlformats.org/wordprocessingml/2006/main""><w:body>" &
@@ -192,7 +192,7 @@ Public Class AddInDBTests
     ' A Word document whose drawing figures are two inline pictures: Word saves them beside its HTML,
     ' and both are stored in the database's image folder.
     <Fact>
-    Public Sub D5_ImportDocData_DocxWithTwoPictures()
+    Public Sub ImportDocData_DocxWithTwoPictures()
         Dim strPic = "<w:r><w:drawing><wp:inline><a:graphic><a:graphicData><pic:pic><pic:blipFill><a:blip r:embed=""rId{0}""/></pic:blipFill></pic:pic></a:graphicData></a:graphic></wp:inline></w:drawing></w:r>"
         Dim strDoc = Path.Combine(m_strHome, "spec3.docx")
         Using zip = ZipFile.Open(strDoc, ZipArchiveMode.Create)
@@ -222,7 +222,7 @@ Public Class AddInDBTests
     ' An XML specification with a bookmark anchor (an <a> without href) is read like any other: the
     ' anchor is no image link and is left alone.
     <Fact>
-    Public Sub D5_ImportDocData_XmlWithBookmarkAnchor()
+    Public Sub ImportDocData_XmlWithBookmarkAnchor()
         File.WriteAllText(Path.Combine(m_strHome, "spec5.xml"), "<html><head><meta charset=""utf-8""></head><body>" &
             String.Concat({"权利要求书", "1. 一种阀，包括阀芯。", "说明书", "阀门", "具体实施方式", "<a name=""p1""></a>阀芯设置在阀体内。"}.
                           Select(Function(s) "<div>" & s & "</div>")) & "</body></html>")
@@ -254,7 +254,7 @@ Public Class AddInDBTests
     End Function
 
     <Fact>
-    Public Sub D6_D7_ExcelSchemaAndSelect()
+    Public Sub ExcelSchemaAndSelect()
         Dim strXls = MakeWorkbook()
         Dim dtSchema = Run(NewPara(REQ.ExcelSchema, "EXCEL_FILE", strXls)).GetTable("DATA")
         Assert.Equal("词$", CStr(dtSchema.Select("TABLE_TYPE = 'TABLE'").Single()("TABLE_NAME")))
@@ -266,7 +266,7 @@ Public Class AddInDBTests
 
     ' NexC ranks the claim-1 sentences by the words they share; NexD scans the chosen item.
     <Fact>
-    Public Sub D8_D9_NexClaimAndDisplay()
+    Public Sub NexClaimAndDisplay()
         Exec("INSERT INTO T_SPEC_HEADER (HEADER_ID,SRC_FILE,DOC_NO,PATENT_NAME) VALUES (1,'a.docx','CN1','泵')",
              "INSERT INTO T_SPEC (HEADER_ID,ITEM_ID,PARAGRAPH_NO,SENTENCE_NO,EX_SENTENCE) VALUES (1,'CLAIM',1,1,'一种泵，包括叶轮和壳体。')",
              "INSERT INTO T_SPEC (HEADER_ID,ITEM_ID,PARAGRAPH_NO,SENTENCE_NO,EX_SENTENCE) VALUES (1,'EMBODIMENT',1,1,'叶轮安装在壳体内。')")
@@ -282,7 +282,7 @@ Public Class AddInDBTests
 
     ' A sentence stored over two rows (the first without "。") is scored whole, also as the first sentence of its header.
     <Fact>
-    Public Sub D9_NexDisplay_SentenceOverTwoRows()
+    Public Sub NexDisplay_SentenceOverTwoRows()
         Exec("INSERT INTO T_SPEC_HEADER (HEADER_ID,SRC_FILE,DOC_NO,PATENT_NAME) VALUES (1,'a.docx','CN1','泵')",
              "INSERT INTO T_SPEC (HEADER_ID,ITEM_ID,PARAGRAPH_NO,SENTENCE_NO,EX_SENTENCE) VALUES (1,'EMBODIMENT',1,1,'叶轮安装在')",
              "INSERT INTO T_SPEC (HEADER_ID,ITEM_ID,PARAGRAPH_NO,SENTENCE_NO,EX_SENTENCE) VALUES (1,'EMBODIMENT',1,2,'壳体内。')")
@@ -293,7 +293,7 @@ Public Class AddInDBTests
     ' D10 copies the database into the user folder (its path ends in "\NEXCloneDB.dbf"); NexC then searches the clone
     ' and answers as over the database.
     <Fact>
-    Public Sub D10_D8_NexClaimOverTheClone()
+    Public Sub NexClaimOverTheClone()
         File.WriteAllText(Path.Combine(m_strHome, "spec.txt"), String.Join(vbLf, {"权利要求书", "1. 一种泵，包括叶轮和壳体。", "说明书", "水泵", "具体实施方式", "叶轮安装在壳体内。"}))
         Assert.True(Import("0", "spec.txt").Available)
         Dim fnNexC = Function()
@@ -312,7 +312,7 @@ Public Class AddInDBTests
 
     ' _Set links words into groups, _Get writes the thesaurus file, _Del unlinks two words.
     <Fact>
-    Public Sub D11_Thesaurus_SetGetDel()
+    Public Sub Thesaurus_SetGetDel()
         Dim res = Run(NewPara(REQ.ThesaurusAction, "NEX_THS_MODE", "2", "NEX_KEYWORDS1", "叶轮 转子,壳体 外壳", "NEX_KEYWORDS2", ""))
         Assert.Equal("OK", res.Message)
         Run(NewPara(REQ.ThesaurusAction, "NEX_THS_MODE", "4", "NEX_KEYWORDS1", "壳体 外壳", "NEX_KEYWORDS2", ""))

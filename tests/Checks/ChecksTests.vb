@@ -40,7 +40,7 @@ Public Class ChecksTests
 
     ''' <summary>W18: 提取输入 lists each sign with the name the text gives it.</summary>
     <Fact>
-    Public Sub W18_KeywordTableListsSignsAndNames()
+    Public Sub KeywordTableListsSignsAndNames()
         Using s As New AddInSession(Doc("所述杯体（1）的侧面设有杯盖（2）。"))
             s.Click("cmdStartR")
             Dim ctr = Pane(s)
@@ -55,7 +55,7 @@ Public Class ChecksTests
     ''' corrects a wrong one, and leaves a right one alone.
     ''' </summary>
     <Fact>
-    Public Sub W17a_SignsAfterNamesAddedAndCorrected()
+    Public Sub SignsAfterNamesAddedAndCorrected()
         Using s As New AddInSession(Doc("所述杯体的侧面设有杯盖（3）和杯盖以及杯体（1）。"))
             SelectClaim2(s)
             s.ClickAsync("cmdInsertSignByName_SelectedRange")
@@ -74,7 +74,7 @@ Public Class ChecksTests
     ''' names is marked red; the corrected name goes into the text.
     ''' </summary>
     <Fact>
-    Public Sub W17b_NamesBeforeSignsCorrected()
+    Public Sub NamesBeforeSignsCorrected()
         Using s As New AddInSession(Doc("所述杯体（1）的侧面设有盖子（2）。"))
             s.OnUI(Sub() m_htParaUser("REJECT_ABBREVIATED") = "1")
             SelectClaim2(s)
@@ -95,7 +95,7 @@ Public Class ChecksTests
     ''' printer), and the signs with their names in the text.
     ''' </summary>
     <Fact>
-    Public Sub W32_OneShotCheckTreeRepeatAndPrint()
+    Public Sub OneShotCheckTreeRepeatAndPrint()
         Using s As New AddInSession(Doc("所述杯体（1）的侧面设有杯盖（2）。"))
             s.ClickAsync("cmdALLChk")
             Dim dlg = s.WaitForm(Of dlgCheckClaim_CW)()
@@ -120,7 +120,7 @@ Public Class ChecksTests
 
     ''' <summary>W32 rule: a sign written with two names in the text is shown red in the duplicate check.</summary>
     <Fact>
-    Public Sub W32_SignWithTwoNamesMarkedRed()
+    Public Sub SignWithTwoNamesMarkedRed()
         Using s As New AddInSession(Doc("所述杯体（1）的侧面设有盖子（2）。"))
             s.ClickAsync("cmdALLChk")
             Dim dlg = s.WaitForm(Of dlgCheckClaim_CW)()
@@ -136,7 +136,7 @@ Public Class ChecksTests
     ''' warnings go to a CSV file under the document's name.
     ''' </summary>
     <Fact>
-    Public Sub W32_NgWordWarnedAndExportedToCsv()
+    Public Sub NgWordWarnedAndExportedToCsv()
         Dim strCsv = Path.Combine(NewTempDir(), "warn.csv")
         Using s As New AddInSession(Doc("所述杯体（1）的侧面设有杯盖（2）。").Replace("提供一种带", "提供一种国际领先的带"))
             s.ClickAsync("cmdALLChk")
@@ -160,7 +160,7 @@ Public Class ChecksTests
     ''' none for a complete one (the title under its heading 发明名称).
     ''' </summary>
     <Fact>
-    Public Sub W32_BasicInfoWarnsOnlyMissingItems()
+    Public Sub BasicInfoWarnsOnlyMissingItems()
         Dim strDoc = Doc("所述杯体（1）的侧面设有杯盖（2）。").Replace(vbLf & "杯子" & vbLf, vbLf & "发明名称" & vbLf & "杯子" & vbLf)
         For Each strCut In {"", "背景技术" & vbLf & "现有的杯子没有杯盖，灰尘容易落入杯中。" & vbLf}
             Using s As New AddInSession(If(strCut = "", strDoc, strDoc.Replace(strCut, "")))
@@ -177,7 +177,7 @@ Public Class ChecksTests
     ''' the subject of a claim referred to (杯子, written without 所述).
     ''' </summary>
     <Fact>
-    Public Sub W32_AboveTermsFillKeywordTable()
+    Public Sub AboveTermsFillKeywordTable()
         Using s As New AddInSession(Doc("所述杯体（1）的侧面设有杯盖（2）。").Replace("所述的杯子", "的杯子"))
             s.ClickAsync("cmdALLChk")
             s.WaitForm(Of dlgCheckClaim_CW)()

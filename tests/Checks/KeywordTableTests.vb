@@ -68,7 +68,7 @@ Public Class KeywordTableTests
     ''' name and sign stand; the list saved as XML comes back after clearing (as names, signs taken from the text).
     ''' </summary>
     <Fact>
-    Public Sub W18_RenameIntoTextHighlightAndXmlRoundTrip()
+    Public Sub RenameIntoTextHighlightAndXmlRoundTrip()
         Dim strXml = Path.Combine(NewTempDir(), "words.xml")
         Using s As New AddInSession(DOC)
             s.Click("cmdStartR")
@@ -124,7 +124,7 @@ Public Class KeywordTableTests
     ''' Excel.Application stand-in) adds column A's names from the chosen row on, up to two empty rows.
     ''' </summary>
     <Fact>
-    Public Sub W18_ExcludedWordAndExcelImport()
+    Public Sub ExcludedWordAndExcelImport()
         Using s As New AddInSession(DOC)
             s.Click("cmdStartR")
             Dim ctr = ChecksTests.Pane(s)
@@ -191,7 +191,7 @@ Public Class KeywordTableTests
     ''' it directly; the words after them are still read.
     ''' </summary>
     <Fact>
-    Public Sub W18_ExcelImportReadsMergedAreas()
+    Public Sub ExcelImportReadsMergedAreas()
         Dim strXls = WriteWorkbook(Path.Combine(NewTempDir(), "merged.xlsx"), "S", String.Concat(
             {"名称", "把手", "", "", "底座", "", "杯垫"}.Select(Function(w, i) "<row r=""" & (i + 1) & """>" &
                 If(w = "", "", "<c r=""A" & (i + 1) & """ t=""inlineStr""><is><t>" & w & "</t></is></c>") & "</row>")), "A2:A4", "A5:A6")
@@ -221,7 +221,7 @@ Public Class KeywordTableTests
     ''' edited.
     ''' </summary>
     <Fact>
-    Public Sub W18_GridEditEmptyNameUndoneChangedNameMarked()
+    Public Sub GridEditEmptyNameUndoneChangedNameMarked()
         Using s As New AddInSession(DOC)
             s.Click("cmdStartR")
             Dim ctr = ChecksTests.Pane(s)
@@ -236,7 +236,7 @@ Public Class KeywordTableTests
     ''' pane working: the cell check undoes an emptied name, a renamed one is marked and 体现到正文中 writes it into the text.
     ''' </summary>
     <Fact>
-    Public Sub W18_PaneWorksAfterCancelledOrRefusedExcelImport()
+    Public Sub PaneWorksAfterCancelledOrRefusedExcelImport()
         Dim strTxt = Path.Combine(NewTempDir(), "words.txt")
         File.WriteAllText(strTxt, "把手")
         Using s As New AddInSession(DOC)

@@ -9,7 +9,7 @@ Public Class WordCheckTests
     ''' description); one it writes (杯体) has its count there and stays black.
     ''' </summary>
     <Fact>
-    Public Sub W32_ClaimTermMissingFromDescriptionMarkedRed()
+    Public Sub ClaimTermMissingFromDescriptionMarkedRed()
         Using s As New AddInSession(ChecksTests.Doc("所述杯体（1）的底部设有底座（4），所述底座（4）为圆形。"))
             s.ClickAsync("cmdALLChk")
             Dim dlg = s.WaitForm(Of dlgCheckClaim_CW)()

@@ -9,7 +9,7 @@ Public Class FigureViewerTests
     ' figure, turned right; its 显示明细 selects the citing sentence in dlgSpecDataCW, whose 图1 link opens the figure again; 用画图打开
     ' saves it and starts MsPaint.exe with the saved file.
     <Fact>
-    Public Sub W22_Figures_ShowAndOpenInPaint()
+    Public Sub Figures_ShowAndOpenInPaint()
         ExampleTests.NewExampleDB()
         Dim strDir = NewTempDir()
         Using bmp As New Bitmap(6, 4)

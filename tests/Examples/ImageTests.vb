@@ -16,7 +16,7 @@ Public Class ImageTests
 
     ' 插入图像 → a PNG (made gray in dlgSelectInsImageType_CW) goes under 图1, the PDF's second page under 图2 (its first is left out).
     <Fact>
-    Public Sub W25_InsertImage_PngAndPdfPageUnderTheirFigures()
+    Public Sub InsertImage_PngAndPdfPageUnderTheirFigures()
         Dim strDir = NewTempDir()
         Using bmp As New Bitmap(300, 200)
             Using g = Graphics.FromImage(bmp)
@@ -61,7 +61,7 @@ Public Class ImageTests
     ' 插入图像 → a BMP (libgdiplus reads no dpi from one) under 图1, the two pages of a TIFF (1:2, 2:1) under 图2 and 图3;
     ' a second 插入图像, on the document that now holds pictures, puts the BMP under 图4.
     <Fact>
-    Public Sub W25_InsertImage_BmpAndTiffPagesThenAgain()
+    Public Sub InsertImage_BmpAndTiffPagesThenAgain()
         Dim strDir = NewTempDir()
         Using bmp As New Bitmap(300, 200)
             bmp.Save(Path.Combine(strDir, "fig.bmp"), Imaging.ImageFormat.Bmp)

@@ -8,7 +8,7 @@ Public Class TermPaneTests
     ' 定型例文: a phrase is added (dlgModExampleW_CW), found, set as a paragraph at the end of the first target item
     ' (技术领域; its lines indented), edited in place (a user's row keeps no history) and deleted.
     <Fact>
-    Public Sub W23_SetPhrases_AddFindSetEditDelete()
+    Public Sub SetPhrases_AddFindSetEditDelete()
         E.NewExampleDB()
         Dim strLive = "SELECT EX_TITLE, EX_SENTENCE FROM T_EXAMPLE WHERE DELETE_FLG = '0'"
         Using s As New AddInSession(E.SAMPLE)
@@ -84,7 +84,7 @@ Public Class TermPaneTests
     ' 上位／下位: pairs are added per upper term (dlgModSuperLowW); the search lists each lower term also under the
     ' upper term of its upper term; editing rewrites the upper term's pairs; deleting a listed row removes its own link.
     <Fact>
-    Public Sub W23_UpperLowerTerms_AddFindEditDelete()
+    Public Sub UpperLowerTerms_AddFindEditDelete()
         E.NewExampleDB()
         Dim strLive = "SELECT WORD_SUPER, WORD_LOW, WORD_NOTE FROM T_SUPER_LOW WHERE DELETE_FLG = '0' ORDER BY WORD_SUPER, WORD_LOW"
         Using s As New AddInSession(E.SAMPLE)
