@@ -742,7 +742,7 @@ Public Class clsPatStory_Msg_CW
         Else '親がWindows.Form以外のIntPtrの場合
             ' もしくは親がない場合
             ' Mono's message box takes only this program's windows as owner and throws on any other handle (the
-            ' desktop's 0, the add-in's window that D5 passes): such a box is shown unowned.
+            ' desktop's 0, the add-in's window that the document import (ImportDocData) passes): such a box is shown unowned.
             If wOwner IsNot Nothing AndAlso Control.FromHandle(wOwner.Handle) Is Nothing Then wOwner = Nothing
             msgResult = MessageBox.Show(wOwner, strMsg, strTitle, msgButtons, msgIcon, msgDefBtn)
         End If

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports AddInDBMng_CW
 Imports REQ = AddInDBMng_CW.AddInDB_BL_CW.REQ_TYPE
 
-''' <summary>D1 and D11's dialogs: Main serves the request in this process on a UI thread, and the test answers the dialog.</summary>
+''' <summary>SetUpDB's and ThesaurusAction's dialogs: Main serves the request in this process on a UI thread, and the test answers the dialog.</summary>
 Public Class AddInDBDialogTests
 
     Private ReadOnly m_strDir As String = NewTempDir()
@@ -96,7 +96,7 @@ Public Class AddInDBDialogTests
         Assert.DoesNotContain("外壳", strXml)
     End Sub
 
-    ' D5 with no database registered: the notice (owned by the add-in's window, another program's) comes first, then the
+    ' ImportDocData with no database registered: the notice (owned by the add-in's window, another program's) comes first, then the
     ' database dialog; the chosen database takes the import.
     <Fact>
     Public Sub ImportDocData_NoDatabaseRegistered_NoticeThenChosenDatabaseImports()

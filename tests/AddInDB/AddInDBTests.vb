@@ -4,7 +4,7 @@ Imports AddInDBMng_CW
 Imports REQ = AddInDBMng_CW.AddInDB_BL_CW.REQ_TYPE
 Imports SQLT = AddInDBMng_CW.AddInDB_BL_CW.TransactSQLInfo.TRANSACT_SQL_TYPE
 
-''' <summary>D0–D11: AddInDBMng_CW.exe serves one request file through Main and writes its result file.</summary>
+''' <summary>The database requests: AddInDBMng_CW.exe serves one request file through Main and writes its result file.</summary>
 Public Class AddInDBTests
 
     Private ReadOnly m_strHome As String = NewTempDir()
@@ -290,7 +290,7 @@ Public Class AddInDBTests
         Assert.Equal("類似 1 件検索中 該当なし", res.Message)
     End Sub
 
-    ' D10 copies the database into the user folder (its path ends in "\NEXCloneDB.dbf"); NexC then searches the clone
+    ' MakeDBClone copies the database into the user folder (its path ends in "\NEXCloneDB.dbf"); NexC then searches the clone
     ' and answers as over the database.
     <Fact>
     Public Sub NexClaimOverTheClone()

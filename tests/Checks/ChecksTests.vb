@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports PatStoryCW
 
 ''' <summary>
-''' W17a/W17b (signs after names, names before signs), W18 (the keyword table) and W32 (the one-shot check) in the
+''' Signs after names, names before signs, the keyword table and the one-shot check in the
 ''' host, behind the licence gate, on a Chinese specification whose parts carry signs like 杯体（1）. The names come from
 ''' the phrase engine (server.exe) the session registers.
 ''' </summary>
@@ -38,7 +38,7 @@ Public Class ChecksTests
                           Function(p) p.Control).OfType(Of ctrRefWords_CW)().FirstOrDefault())
     End Function
 
-    ''' <summary>W18: 提取输入 lists each sign with the name the text gives it.</summary>
+    ''' <summary>The keyword table: 提取输入 lists each sign with the name the text gives it.</summary>
     <Fact>
     Public Sub KeywordTableListsSignsAndNames()
         Using s As New AddInSession(Doc("所述杯体（1）的侧面设有杯盖（2）。"))
@@ -51,7 +51,7 @@ Public Class ChecksTests
     End Sub
 
     ''' <summary>
-    ''' W17a: 编辑标记 on a selection adds the table's sign (written as the text writes it, 杯体（1）) after a bare name,
+    ''' Signs after names: 编辑标记 on a selection adds the table's sign (written as the text writes it, 杯体（1）) after a bare name,
     ''' corrects a wrong one, and leaves a right one alone.
     ''' </summary>
     <Fact>
@@ -70,7 +70,7 @@ Public Class ChecksTests
     End Sub
 
     ''' <summary>
-    ''' W17b: 编辑名称 lists the signs of the selection with the names written before them; a sign written with two
+    ''' Names before signs: 编辑名称 lists the signs of the selection with the names written before them; a sign written with two
     ''' names is marked red; the corrected name goes into the text.
     ''' </summary>
     <Fact>
@@ -91,7 +91,7 @@ Public Class ChecksTests
     End Sub
 
     ''' <summary>
-    ''' W32: 一次性检查 shows the claim tree (claim 2 under claim 1), which prints (rendered to preview pages, no
+    ''' The one-shot check: 一次性检查 shows the claim tree (claim 2 under claim 1), which prints (rendered to preview pages, no
     ''' printer), and the signs with their names in the text.
     ''' </summary>
     <Fact>
@@ -118,7 +118,7 @@ Public Class ChecksTests
         End Using
     End Sub
 
-    ''' <summary>W32 rule: a sign written with two names in the text is shown red in the duplicate check.</summary>
+    ''' <summary>The one-shot check: a sign written with two names in the text is shown red in the duplicate check.</summary>
     <Fact>
     Public Sub SignWithTwoNamesMarkedRed()
         Using s As New AddInSession(Doc("所述杯体（1）的侧面设有盖子（2）。"))
@@ -132,7 +132,7 @@ Public Class ChecksTests
     End Sub
 
     ''' <summary>
-    ''' W32: a word of the NG list checked in the specification (国际领先) is warned in 基本信息检查; the ticked
+    ''' The one-shot check: a word of the NG list checked in the specification (国际领先) is warned in 基本信息检查; the ticked
     ''' warnings go to a CSV file under the document's name.
     ''' </summary>
     <Fact>
@@ -156,7 +156,7 @@ Public Class ChecksTests
     End Sub
 
     ''' <summary>
-    ''' W32 rule: 基本信息检查 warns "尚未描述" only for a required item the specification lacks (背景技术 left out),
+    ''' The one-shot check: 基本信息检查 warns "尚未描述" only for a required item the specification lacks (背景技术 left out),
     ''' none for a complete one (the title under its heading 发明名称).
     ''' </summary>
     <Fact>
@@ -173,7 +173,7 @@ Public Class ChecksTests
     End Sub
 
     ''' <summary>
-    ''' W32 with 所述 in the claims: the keyword table is filled from dlgCheckAbove_CW's terms, those after 所述 and
+    ''' The one-shot check with 所述 in the claims: the keyword table is filled from dlgCheckAbove_CW's terms, those after 所述 and
     ''' the subject of a claim referred to (杯子, written without 所述).
     ''' </summary>
     <Fact>

@@ -3,8 +3,8 @@ Imports PatStoryCW
 Imports Word = Microsoft.Office.Interop.Word
 
 ''' <summary>
-''' W18's keyword table (pane ctrRefWords_CW) past its extraction (ChecksTests): renaming back into the text,
-''' highlighting, the XML list, excluded words, Excel import and the grid's cell checks. W32's one-shot check: CSV
+''' The keyword table (pane ctrRefWords_CW) past its extraction (ChecksTests): renaming back into the text,
+''' highlighting, the XML list, excluded words, Excel import and the grid's cell checks. The one-shot check: CSV
 ''' export, NG words, inconsistent wording and the 所述 check. Signs are written bare (杯盖2), as the rename finds them.
 ''' </summary>
 Public Class KeywordTableTests
@@ -64,7 +64,7 @@ Public Class KeywordTableTests
     End Sub
 
     ''' <summary>
-    ''' W18: a name renamed in the grid goes into the text with 体现到正文中; a ticked row is highlighted where its
+    ''' A name renamed in the grid goes into the text with 体现到正文中; a ticked row is highlighted where its
     ''' name and sign stand; the list saved as XML comes back after clearing (as names, signs taken from the text).
     ''' </summary>
     <Fact>
@@ -120,7 +120,7 @@ Public Class KeywordTableTests
     End Function
 
     ''' <summary>
-    ''' W18: 除外登録 takes a name off the table and keeps it out of the next extraction; Excel import (through the
+    ''' 除外登録 takes a name off the table and keeps it out of the next extraction; Excel import (through the
     ''' Excel.Application stand-in) adds column A's names from the chosen row on, up to two empty rows.
     ''' </summary>
     <Fact>
@@ -187,7 +187,7 @@ Public Class KeywordTableTests
     End Sub
 
     ''' <summary>
-    ''' W18: Excel import reads a merged area as one name, also when it spans three rows or another merged area follows
+    ''' Excel import reads a merged area as one name, also when it spans three rows or another merged area follows
     ''' it directly; the words after them are still read.
     ''' </summary>
     <Fact>
@@ -217,7 +217,7 @@ Public Class KeywordTableTests
     End Sub
 
     ''' <summary>
-    ''' W18 rule (dgvWord_CellValidating): emptying a name in the grid undoes the edit; a changed name marks the row
+    ''' The grid's cell check (dgvWord_CellValidating): emptying a name in the grid undoes the edit; a changed name marks the row
     ''' edited.
     ''' </summary>
     <Fact>
@@ -232,7 +232,7 @@ Public Class KeywordTableTests
     End Sub
 
     ''' <summary>
-    ''' W18: an Excel import cancelled at its dialog, or refused for a file that is no workbook (文件格式不正确), leaves the
+    ''' An Excel import cancelled at its dialog, or refused for a file that is no workbook (文件格式不正确), leaves the
     ''' pane working: the cell check undoes an emptied name, a renamed one is marked and 体现到正文中 writes it into the text.
     ''' </summary>
     <Fact>
@@ -264,7 +264,7 @@ Public Class KeywordTableTests
     End Sub
 
     ''' <summary>
-    ''' W18's re-extraction: a renamed name written with ASCII brackets, 杯体(A) → 杯身, is found literally in the
+    ''' The keyword table's re-extraction: a renamed name written with ASCII brackets, 杯体(A) → 杯身, is found literally in the
     ''' text, so the sign is listed under the new name.
     ''' </summary>
     <Fact>

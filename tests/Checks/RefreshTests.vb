@@ -1,6 +1,6 @@
 Imports PatStoryCW
 
-''' <summary>W18 rule: the keyword table refreshed in add mode adds only the rows it lacks.</summary>
+''' <summary>The keyword table refreshed in add mode adds only the rows it lacks.</summary>
 Public Class RefreshTests
 
     ''' <summary>

@@ -1,11 +1,11 @@
 Imports System.Windows.Forms
 Imports PatStoryCW
 
-''' <summary>W32's 语句检查 tab: the claims' terms counted in the description.</summary>
+''' <summary>The one-shot check's 语句检查 tab: the claims' terms counted in the description.</summary>
 Public Class WordCheckTests
 
     ''' <summary>
-    ''' W32 rule: a claim term the description never writes (底座) is listed red with count 0 under 全项目 (the
+    ''' The one-shot check: a claim term the description never writes (底座) is listed red with count 0 under 全项目 (the
     ''' description); one it writes (杯体) has its count there and stays black.
     ''' </summary>
     <Fact>

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports PatStoryCW
 
 ''' <summary>
-''' W12–W16: the jobs of the ribbon's 权利要求书 group on a Chinese specification in the host, behind the licence gate;
+''' The jobs of the ribbon's 权利要求书 group on a Chinese specification in the host, behind the licence gate;
 ''' then the rules they rest on: the next claim number at the caret, renumbering with its references.
 ''' </summary>
 Public Class ClaimTests
@@ -26,7 +26,7 @@ Public Class ClaimTests
         Return s.OnUI(Function() Globals.ThisAddIn_CW.CustomTaskPanes.Cast(Of Microsoft.Office.Tools.CustomTaskPane)().Select(Function(p) p.Control).OfType(Of T)().SingleOrDefault())
     End Function
 
-    ''' <summary>W12 (最后一个权利要求): a paragraph "3." follows the last claim.</summary>
+    ''' <summary>The next claim number (最后一个权利要求): a paragraph "3." follows the last claim.</summary>
     <Fact>
     Public Sub InsertClaimNoAfterLastClaim()
         Using s As New AddInSession(Doc(CLAIM1, CLAIM2))
@@ -36,7 +36,7 @@ Public Class ClaimTests
     End Sub
 
     ''' <summary>
-    ''' W13: claims 1, 2, 4, 5 become 1 to 4 in the pane; a reference to a moved claim follows it (also inside a
+    ''' Renumbering: claims 1, 2, 4, 5 become 1 to 4 in the pane; a reference to a moved claim follows it (also inside a
     ''' 任一项 range), a reference to a claim that keeps its number stays.
     ''' </summary>
     <Fact>
@@ -53,7 +53,7 @@ Public Class ClaimTests
         End Using
     End Sub
 
-    ''' <summary>W13: new numbers with a gap (1, 2, 4) ask 权利要求序号不连续…可以吗？; OK goes on and renumbers claim 3 to 4.</summary>
+    ''' <summary>Renumbering: new numbers with a gap (1, 2, 4) ask 权利要求序号不连续…可以吗？; OK goes on and renumbers claim 3 to 4.</summary>
     <Fact>
     Public Sub ResetClaimNoWithGapConfirmedRenumbers()
         Using s As New AddInSession(Doc(CLAIM1, CLAIM2, "3. 根据权利要求1所述的杯子，其特征在于，所述杯盖（2）为圆形。"))
@@ -68,7 +68,7 @@ Public Class ClaimTests
         End Using
     End Sub
 
-    ''' <summary>W14: text selected in the embodiment becomes the text of a new last claim.</summary>
+    ''' <summary>CLAIM UP: text selected in the embodiment becomes the text of a new last claim.</summary>
     <Fact>
     Public Sub ClaimUpMakesSelectionTheNewLastClaim()
         Using s As New AddInSession(Doc(CLAIM1, CLAIM2))
@@ -83,7 +83,7 @@ Public Class ClaimTests
         End Using
     End Sub
 
-    ''' <summary>W15: the pane offers the independent claim 3; 插入 puts claim 1's text at its start.</summary>
+    ''' <summary>Copying claim 1: the pane offers the independent claim 3; 插入 puts claim 1's text at its start.</summary>
     <Fact>
     Public Sub ClaimPasteCopiesClaim1IntoIndependentClaim()
         Using s As New AddInSession(Doc(CLAIM1, CLAIM2, "3. 一种杯盖，其特征在于，所述杯盖（2）为圆形。"))
@@ -95,7 +95,7 @@ Public Class ClaimTests
         End Using
     End Sub
 
-    ''' <summary>W16: 所述 goes before a term its parent claim names, 任一项 after a range of references.</summary>
+    ''' <summary>Inserting 所述/任一项: 所述 goes before a term its parent claim names, 任一项 after a range of references.</summary>
     <Fact>
     Public Sub InsertAboveWordsAddsSuoshuAndRenyixiang()
         Using s As New AddInSession(Doc(CLAIM1,
@@ -132,7 +132,7 @@ Public Class ClaimTests
     End Sub
 
     ''' <summary>
-    ''' W12 (光标位置的下一个权利要求): with the caret in claim 1's text the new claim is "2." after it; the later claims
+    ''' The next claim number (光标位置的下一个权利要求): with the caret in claim 1's text the new claim is "2." after it; the later claims
     ''' then need new numbers, so the renumbering pane opens, and its run moves old claim 2 to 3.
     ''' </summary>
     <Fact>

@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports PatStoryCW
 
-''' <summary>W3–W9: the drafting jobs of the "说明书・说明书摘要" group write into the sections of a Chinese specification.</summary>
+''' <summary>The drafting jobs of the "说明书・说明书摘要" group write into the sections of a Chinese specification.</summary>
 Public Class DraftingTests
 
     Private Const DOC As String = "说明书摘要" & vbLf & "本发明提供一种杯子。" & vbLf &
@@ -23,7 +23,7 @@ Public Class DraftingTests
     Private Const OUTLINE_TEXT As String = "　本发明的目的在于提供" & CLAIM1 & ",可以解决显示不均的问题。" & vbCr &
         "　在一些实施例中，杯体（1）的侧面设有把手（3）。" & vbCr
 
-    ''' <summary>W3: the ticked steps run in their order; the abstract's picker closed with Cancel still writes claim 1.</summary>
+    ''' <summary>Several steps at once: the ticked steps run in their order; the abstract's picker closed with Cancel still writes claim 1.</summary>
     <Fact>
     Public Sub AllExecRunsTickedSteps()
         Using s As New AddInSession(DOC)
@@ -39,7 +39,7 @@ Public Class DraftingTests
         End Using
     End Sub
 
-    ''' <summary>W4: the modeless picker; OK appends claim 1 and the text selected in the document to the abstract.</summary>
+    ''' <summary>The abstract: the modeless picker; OK appends claim 1 and the text selected in the document to the abstract.</summary>
     <Fact>
     Public Sub SummaryFromClaim1AndSelection()
         Using s As New AddInSession(DOC)
@@ -59,7 +59,7 @@ Public Class DraftingTests
         End Using
     End Sub
 
-    ''' <summary>W5: the title from the claim categories under a new 发明名称 heading, and the FIELD and BACKGROUND templates.</summary>
+    ''' <summary>Title, technical field and background: the title from the claim categories under a new 发明名称 heading, and the FIELD and BACKGROUND templates.</summary>
     <Fact>
     Public Sub TitleFieldBackgroundFromClaims()
         Using s As New AddInSession(DOC)
@@ -71,7 +71,7 @@ Public Class DraftingTests
         End Using
     End Sub
 
-    ''' <summary>W5 on a title that already reads 一种 and the categories: no second title paragraph.</summary>
+    ''' <summary>The title step on a title that already reads 一种 and the categories: no second title paragraph.</summary>
     <Fact>
     Public Sub TitleAlreadyFromClaimsNotAddedAgain()
         Using s As New AddInSession(DOC.Replace("说明书" & vbLf & "水杯", "说明书" & vbLf & "发明名称" & vbLf & "一种杯子"))
@@ -80,7 +80,7 @@ Public Class DraftingTests
         End Using
     End Sub
 
-    ''' <summary>W6: the independent and the dependent claim rewritten at the end of 发明内容.</summary>
+    ''' <summary>The invention content: the independent and the dependent claim rewritten at the end of 发明内容.</summary>
     <Fact>
     Public Sub OutlineFromClaims()
         Using s As New AddInSession(DOC)
@@ -90,7 +90,7 @@ Public Class DraftingTests
     End Sub
 
     ''' <summary>
-    ''' W7 and the figure-number scan: "图N…示意图" in the embodiment gives "图N为…。" under 附图说明, in number order
+    ''' The figure descriptions and the figure-number scan: "图N…示意图" in the embodiment gives "图N为…。" under 附图说明, in number order
     ''' (9 before 10); a range 图2至图4 is one line and takes 3 and 4 with it (图3 later gets no line); a figure only
     ''' named in a sentence takes the rest of the sentence.
     ''' </summary>
@@ -105,12 +105,12 @@ Public Class DraftingTests
         End Using
     End Sub
 
-    ''' <summary>W8: the signs of the keyword table whose names the claims use, in sign order, under a new 附图标记说明.</summary>
+    ''' <summary>The reference-sign list: the signs of the keyword table whose names the claims use, in sign order, under a new 附图标记说明.</summary>
     <Fact>
     Public Sub SignListFromKeywordTable()
         Using s As New AddInSession(DOC)
             s.OnUI(Sub()
-                       ' What the keyword pane (W18) leaves for the window: sign/name pairs.
+                       ' What the keyword pane leaves for the window: sign/name pairs.
                        Dim info As New rbnCW.SignNameInfo2
                        For Each kv In {"3=把手", "1=杯体", "4=底座", "2=杯盖"}
                            info.subSignNameAdd2(kv.Split("="c)(0), kv.Split("="c)(1))
@@ -122,7 +122,7 @@ Public Class DraftingTests
         End Using
     End Sub
 
-    ''' <summary>W7 after W8: the figure descriptions go under 附图说明, above the 附图标记说明 that W8 added.</summary>
+    ''' <summary>The figure descriptions after the reference-sign list: they go under 附图说明, above the 附图标记说明 that the list added.</summary>
     <Fact>
     Public Sub FigureDescriptionsAboveSignList()
         Dim strDoc = DOC.Replace("杯子包括", "图1杯子的立体示意图。图2杯盖的剖视示意图。杯子包括")
@@ -139,7 +139,7 @@ Public Class DraftingTests
         End Using
     End Sub
 
-    ''' <summary>W9: the claims rewritten with the FORM template at the end of 具体实施方式.</summary>
+    ''' <summary>The embodiment text: the claims rewritten with the FORM template at the end of 具体实施方式.</summary>
     <Fact>
     Public Sub EmbodimentFromClaims()
         Using s As New AddInSession(DOC)

@@ -2,10 +2,10 @@ Imports System.Data
 Imports System.Drawing
 Imports System.Windows.Forms
 
-''' <summary>W22's figures: an imported example's figure shown from the search pane (dlgSpecImageDataCW), turned, and handed to Paint.</summary>
+''' <summary>The example search's figures: an imported example's figure shown from the search pane (dlgSpecImageDataCW), turned, and handed to Paint.</summary>
 Public Class FigureViewerTests
 
-    ' A specification whose 图1 (a red PNG) D5 stored in <DB>.images → found in the pane → right-click 图1显示 → the
+    ' A specification whose 图1 (a red PNG) the import stored in <DB>.images → found in the pane → right-click 图1显示 → the
     ' figure, turned right; its 显示明细 selects the citing sentence in dlgSpecDataCW, whose 图1 link opens the figure again; 用画图打开
     ' saves it and starts MsPaint.exe with the saved file.
     <Fact>

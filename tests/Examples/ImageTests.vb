@@ -1,7 +1,7 @@
 Imports System.Drawing
 Imports System.Windows.Forms
 
-''' <summary>W25: figure images (a PNG, a BMP, the pages of a PDF, through Ghostscript, and of a TIFF) inserted under their 图N in 说明书附图.</summary>
+''' <summary>Figure images (a PNG, a BMP, the pages of a PDF, through Ghostscript, and of a TIFF) inserted under their 图N in 说明书附图.</summary>
 Public Class ImageTests
 
     ' Ghostscript as the add-in finds it (once a process, so before any session): gswin32c.exe beside the GS_DLL of a key

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports PatStoryCW
 Imports E = Tests.ExampleTests
 
-''' <summary>W23's other two tabs of the pane 上位用语例句 (ctrSearchTerm_CW): set phrases and upper/lower terms.</summary>
+''' <summary>The other two tabs of the pane 上位用语例句 (ctrSearchTerm_CW): set phrases and upper/lower terms.</summary>
 Public Class TermPaneTests
 
     ' 定型例文: a phrase is added (dlgModExampleW_CW), found, set as a paragraph at the end of the first target item

@@ -1,4 +1,4 @@
-''' <summary>W0: the Word stand-in opens a document and loads the add-in the way VSTO does.</summary>
+''' <summary>The Word stand-in opens a document and loads the add-in the way VSTO does.</summary>
 Public Class HostTests
 
     ''' <summary>

@@ -1,6 +1,6 @@
 Imports System.IO.Compression
 
-''' <summary>S1: the installer unpacks PSCW.dat, registers the add-in and runs setup.exe.</summary>
+''' <summary>The installer unpacks PSCW.dat, registers the add-in and runs setup.exe.</summary>
 ' Under Mono the Documents folder (SpecialFolder.Personal) is HOME itself.
 Public Class InstallerTests
 

@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports Microsoft.Office.Tools.Ribbon
 
-''' <summary>W1, W2, W26, W28, W30, W31: the add-in's settings, version and help, behind the licence gate.</summary>
+''' <summary>The add-in's settings, version and help, behind the licence gate.</summary>
 Public Class SettingsTests
 
     Private Const DOC As String = "权利要求书" & vbLf & "1. 一种杯子，包括杯体（1）。" & vbLf
@@ -32,7 +32,7 @@ Public Class SettingsTests
         Return CStr(PatStoryCW.clsUtil_CW.GetAppUserPara("")(strKey))
     End Function
 
-    ''' <summary>W1: the theme chosen in the drop-down is saved to the user settings, and the next start selects it again.</summary>
+    ''' <summary>The theme chosen in the drop-down is saved to the user settings, and the next start selects it again.</summary>
     <Fact>
     Public Sub ThemeChosenIsSavedAndReadBack()
         Dim strTheme = Path.Combine(NewTempDir(), "themes.txml")
@@ -53,7 +53,7 @@ Public Class SettingsTests
             End Sub)
     End Sub
 
-    ''' <summary>W2: a theme added in the template editor is saved as a *.txml file, which becomes the drop-down's theme file.</summary>
+    ''' <summary>A theme added in the template editor is saved as a *.txml file, which becomes the drop-down's theme file.</summary>
     <Fact>
     Public Sub EditedThemeIsSavedToFile()
         Dim strTheme = Path.Combine(NewTempDir(), "mine.txml")
@@ -83,7 +83,7 @@ Public Class SettingsTests
             End Sub)
     End Sub
 
-    ''' <summary>W26: a key given to a function in the shortcut dialog is saved to the user's key file and read back.</summary>
+    ''' <summary>A key given to a function in the shortcut dialog is saved to the user's key file and read back.</summary>
     <Fact>
     Public Sub ShortcutKeyIsSavedAndReloaded()
         WithUserFiles(Nothing,
@@ -101,7 +101,7 @@ Public Class SettingsTests
             End Sub)
     End Sub
 
-    ''' <summary>W28: the reset clears the "don't show again" flags in the user settings.</summary>
+    ''' <summary>The reset clears the "don't show again" flags in the user settings.</summary>
     <Fact>
     Public Sub ResetClearsDontShowAgainFlags()
         WithUserFiles("<REJECT_SIGN_NAME_WARN>1</REJECT_SIGN_NAME_WARN><REJECT_IMPORT_DOC_TEXT_WARN>1</REJECT_IMPORT_DOC_TEXT_WARN><CHECK_SIGNNAME_MSG>1</CHECK_SIGNNAME_MSG>",
@@ -118,7 +118,7 @@ Public Class SettingsTests
             End Sub)
     End Sub
 
-    ''' <summary>W30: About shows the version; the key registration goes to the licence manager, which refuses, so the dialog stays open and nothing is unlocked.</summary>
+    ''' <summary>About shows the version; the key registration goes to the licence manager, which refuses, so the dialog stays open and nothing is unlocked.</summary>
     <Fact>
     Public Sub AboutShowsVersionAndRegistrationIsRefused()
         Using s As New AddInSession(DOC)
@@ -135,7 +135,7 @@ Public Class SettingsTests
     End Sub
 
     ''' <summary>
-    ''' W31: web help hands the help page's address to the shell. Mono 6.8 first runs the address as a program path
+    ''' Web help hands the help page's address to the shell. Mono 6.8 first runs the address as a program path
     ''' from the current folder (its hand-off to xdg-open never comes: a fault of that runtime), so a recording script
     ''' placed there sees the address: no browser, no network.
     ''' </summary>

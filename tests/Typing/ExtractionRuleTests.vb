@@ -3,7 +3,7 @@ Imports PatStoryCW
 Imports PatStoryCW.clsPatStory_Common_CW_BL
 
 ''' <summary>
-''' W24 term-extraction rules (dlgSearchWordsInfoCW) past the typed accept words (TypingTests): English abbreviations
+''' The term-extraction rules (dlgSearchWordsInfoCW) past the typed accept words (TypingTests): English abbreviations
 ''' picked from the text (dlgSelectE_WordsCW) with the excluded words kept, units picked from the text
 ''' (dlgSelectUnitsCW); each saved rule read back (ClaimWordsInfo) and seen in the next extraction.
 ''' </summary>

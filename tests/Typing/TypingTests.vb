@@ -3,8 +3,8 @@ Imports System.Windows.Forms
 Imports PatStoryCW
 
 ''' <summary>
-''' W19 typing assistance and shortcut keys (real X key events into the host's document window, through InterceptKeys'
-''' message filter), W24 term-extraction rules (the engine's user dictionary), W27 starting/stopping the phrase engine.
+''' Typing assistance and shortcut keys (real X key events into the host's document window, through InterceptKeys'
+''' message filter), term-extraction rules (the engine's user dictionary), starting/stopping the phrase engine.
 ''' </summary>
 Public Class TypingTests
 
@@ -63,7 +63,7 @@ Public Class TypingTests
                                       Return ctr IsNot Nothing
                                   End Function), OpenForms(s))
             s.Settle()
-            ' The keyword table's pairs (sign, name) as W18 lists them; insert names at the space.
+            ' The keyword table's pairs (sign, name) as it lists them; insert names at the space.
             s.OnUI(Sub()
                        Dim lst = DirectCast(GetType(ctrRefWords_CW).GetField("m_lstSignNamePair", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(ctr), List(Of KeyValuePair(Of String, String)))
                        lst.Clear()
