@@ -194,7 +194,7 @@ Partial Public Class clsPatStory_Common_CW_BL
             Case "SUMMARY"
                 Return "摘要"
             Case "FIGURE"
-                Return FIGURE_NAME    'add 2018/03/07 No.735
+                Return FIGURE_NAME
             Case Else
                 Return ""
         End Select
@@ -255,9 +255,9 @@ Partial Public Class clsPatStory_Common_CW_BL
                 Case 0 '表
                     Return "表"
                 Case 1 '化学式
-                    Return CHEM_NAME    'add 2018/03/07 No.735
+                    Return CHEM_NAME
                 Case 2 '数式
-                    Return MATH_NAME    'add 2018/03/07 No.735
+                    Return MATH_NAME
                 Case 3 '式
                     Return "公式"
                 Case Else
@@ -290,13 +290,13 @@ Partial Public Class clsPatStory_Common_CW_BL
 		If blnLongName = True Then
 			Select Case imgType
 				Case IMAGE_TYPE.Figure '図
-					Return FIGURE_NAME    'add 2018/03/07 No.735
+					Return FIGURE_NAME
 				Case IMAGE_TYPE.Table '表
 					Return "表"
 				Case IMAGE_TYPE.Chem '化学式
-					Return CHEM_NAME    'add 2018/03/07 No.735
+					Return CHEM_NAME
 				Case IMAGE_TYPE.Math '数式
-					Return MATH_NAME    'add 2018/03/07 No.735
+					Return MATH_NAME
 				Case IMAGE_TYPE.Math2 '数式
 					Return "公式"
 				Case Else
@@ -391,7 +391,6 @@ Partial Public Class clsPatStory_Common_CW_BL
 		Return tmpFile
 	End Function
 
-	'add 2014/02/07 BugNo.280 --- START
 	''' <summary>
 	''' 指定されたSizeが図像サイズに収まっているかを判定する
 	''' </summary>
@@ -424,6 +423,5 @@ Partial Public Class clsPatStory_Common_CW_BL
 		End If
 		Return True
 	End Function
-	'add 2014/02/07 BugNo.280 --- ENd
 
 End Class

@@ -44,7 +44,6 @@ Partial Public Class clsPatStory_DocCommon_CW
         Dim UntitleText As String
 
         If strDocID = "APPLICATION" AndAlso strParentID = "DOC_APPLICATION" Then
-            '2015/8/29 Bug_No.455 start
             drDoc = m_dtDocKeyword.Select("DOC_ID " & ConvSQLChar_WhereEqual("APPLICATION", False) & " AND ID " & ConvSQLChar_WhereEqual("PRIORITY", False))
             titlePattern = "(" & GetKeyWordPattern(drDoc, False) & ")"
             m = Regex.Match("" & strText, titlePattern)
@@ -69,7 +68,6 @@ Partial Public Class clsPatStory_DocCommon_CW
                     End If
                 Next m
             End If
-            '2015/8/29 Bug_No.455 end
         End If
 
 
@@ -217,7 +215,7 @@ Partial Public Class clsPatStory_DocCommon_CW
             drItem = m_dtDocItem.Select("DOC_ID " & ConvSQLChar_WhereEqual(strDocID, False) & " AND PARENT_ID = '" & ConvEscSingleQuot(strParentID) & "' AND ID " & ConvSQLChar_WhereEqual(strSepKeyWord, False))
             If drItem.Length > 0 Then
                 '必須項目だった場合、警告データを出力する
-                If ConvStrToBln(drItem(0).Item("REQUIRED")) AndAlso Not dtc Is Nothing Then    '2015/8/20 Bug_No.7
+                If ConvStrToBln(drItem(0).Item("REQUIRED")) AndAlso Not dtc Is Nothing Then
                     dtc.AddWarn(strDocID, strParentID, strParentItemName _
                               , DataCheckWarn.CHECK_TYPE.STORY _
                               , DataCheckWarn.MEDIUM_TYPE.VCHECK_WARN_MEDIUM5 _
@@ -227,7 +225,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                               , Nothing, Nothing, False)
                 End If
                 '継承項目でここにきた場合：継承中項目なので継承元へセパレートタグをセットするため再帰実行する
-                If ConvStrToBln(drItem(0).Item("INHERITABLE")) Then                 '2015/8/20 Bug_No.7
+                If ConvStrToBln(drItem(0).Item("INHERITABLE")) Then
                     ' strText is passed by reference, so tags added by the nested call stay in the
                     ' text.
                     SetItemDelimiter(strText, strDocID, strSepKeyWord, strParentItemName, dtc)

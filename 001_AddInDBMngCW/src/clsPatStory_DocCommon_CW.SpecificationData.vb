@@ -325,10 +325,9 @@ Partial Public Class clsPatStory_DocCommon_CW
                 m_dtc = New DataCheck(blnIsTokkyo)
                 hashItemName = ItemNameHash(blnIsTokkyo)
 
-                '20170127 add 図面(段落を含む)のある段落番号順序チェック誤作動　Task #8
+                '20170127 add 図面(段落を含む)のある段落番号順序チェック誤作動
                 'Add ↓↓↓
 
-                '0203 Modified　start <Bug #479>
                 'パラグラフ部分の本文から【】で囲まれているパラグラフ番号部分を取り出す
                 dr = modAddInDBMng_StartUpCW.m_dtDocItem.Select("DOC_ID " + clsUtil_CW.ConvSQLChar_WhereEqual("SPECIFICATION", False) _
                                                      & " AND DATA_ALIGN = " & 1 & " AND ID " _
@@ -362,10 +361,9 @@ Partial Public Class clsPatStory_DocCommon_CW
                                   , clsUtil_CW.GetStringFormat("段落{0}的内容为空。", strParagraph), Nothing, Nothing, False)
                 Next
 
-                '0203 Modified　end <Bug #479>
 
 
-                ' ↑↑↑ 20170130 add 図面(段落を含む)のある段落番号順序チェック誤作動　Task #8
+                ' ↑↑↑ 20170130 add 図面(段落を含む)のある段落番号順序チェック誤作動
                 '段落番号チェックの正規表現を作成
 
                 strPattern = "【(?<PARA_NO>\d{4,})】"
@@ -445,7 +443,6 @@ Partial Public Class clsPatStory_DocCommon_CW
                 ' which still counts as nothing extracted. The whole text (strText, not strTxtFix)
                 ' is then kept as a FORM item.
                 If blnExistFormName AndAlso lstItemDataExceptNo.Count <= 1 OrElse lstItemDataExceptNo.Count = 0 Then
-                    '20170112 addd Task #8
                     lstItemData.Add(New PSItemData("SPECIFICATION", "FORM", strTitle, strText, ""))
                 End If
             End If
@@ -479,7 +476,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                 ' For every item except FIGURE, text from the first figure heading match onward is
                 ' dropped.
                 If Not pd.ID = "FIGURE" Then
-                    '20170216 addedTask #39 clsPatStory_DocCommon_CW.SpecificationData.GetSpecificationItemData()に図面の符号の説明以外のすべての項目に関して図面の進化をチェック
+                    '20170216 added clsPatStory_DocCommon_CW.SpecificationData.GetSpecificationItemData()に図面の符号の説明以外のすべての項目に関して図面の進化をチェック
                     mc = Regex.Match("" & strText, "【图[\d一二三四五六七八九十]+[A-Za-zＡ-Ｚａ-ｚ\d\.\(（\)）\-‐－―ーｰ]*】")
                     If mc.Success Then
                         '図面文字列以降は削除する

@@ -100,7 +100,6 @@ Partial Public Class clsPatStory_DocCommon_CW
 		End Sub
 
 		'***********
-		'■  Begin Issue0123 2013/11/01 add
 		'■  プロパティ
 		'***********
 		'特許名
@@ -131,7 +130,6 @@ Partial Public Class clsPatStory_DocCommon_CW
 			End Get
 		End Property
 		'***********
-		'■  End Issue0123 2013/11/01 add
 		'***********
 
 		'特実区分
@@ -201,14 +199,12 @@ Partial Public Class clsPatStory_DocCommon_CW
 			strText = System.Web.HttpUtility.HtmlDecode(clsUtil_CW.TrimMultiLine(strText))
 
 			'***********
-			'■  Begin Issue0123 2013/11/01 add
 			'■  Beginプロパティセット
 			'***********
 			m_strText = strText
 			'***********
 			'■  Endプロパティセット
 			'***********
-			'■  End Issue0123 2013/11/01 add
 
 			m_blnExistParagraphNo = (blnRemoveParagraphNo = False _
 									 AndAlso Regex.IsMatch("" & strText, "【(?<PARA_NO>\d{4,})】"))
@@ -224,12 +220,10 @@ Partial Public Class clsPatStory_DocCommon_CW
 			If strDocTitle = "" Then
 				strDocTitle = clsPatStory_Common_CW_BL.GetSimpleDocName("SPECIFICATION")
 				'***********
-				'■  Begin Issue0123 2013/11/01 add
 				'■  仮タイトルプロパティセット
 				'***********
 				m_strDocTitleTMP = strDocTitle
 				'***********
-				'■  End Issue0123 2013/11/01 add
 				'■  仮タイトルプロパティセット
 				'***********
 			End If
@@ -312,7 +306,6 @@ Partial Public Class clsPatStory_DocCommon_CW
 			Dim strAddTitle As String = strText
 			Dim blnIsTitleAdded As Boolean = False
 
-			'2015/03/09  Issue 426
 			'-- Begin 2015/03/09
 			Dim dtr() As DataRow = (From r As DataRow In m_dtDocKeyword.Rows Where r("DOC_ID") = "SPECIFICATION" AndAlso r("ID") = "FORM" Order By CStr("" & r("KEYWORD")).Length Descending).ToArray()
 			strKeyWordPattern = GetKeyWordPattern(dtr, False)
@@ -451,7 +444,6 @@ Partial Public Class clsPatStory_DocCommon_CW
 				m_lstItemData.Add(item)
 			Next
 
-			'2015/03/09  Issue 426
 			'-- Begin 2015/03/09
 			If blnIsTitleAdded = True Then
 				'項目名に付けられた【】を外す

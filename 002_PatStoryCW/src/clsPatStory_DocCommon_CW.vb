@@ -311,7 +311,7 @@ Partial Public Class clsPatStory_DocCommon_CW
 
         End If
 
-        '2013/7/29 一文字単語は除外する No89_7-4対応
+        '2013/7/29 一文字単語は除外する
         lstJapanese = lstJapanese.FindAll(Function(x) x.Word.Length > 1).ToList
 
         '5月2日会議次第(2)：デバッグ機能

@@ -358,7 +358,6 @@ Public Class dlgImportTermDataW_CW
             Me.cboType.DisplayMember = CBO_TEXT_KEY
             Me.cboType.ValueMember = CBO_ID_KEY
 
-            'QC#4466 初始表示问题修正
             '对应检查错误的面，显示必要的数据类型 20-06-26
             Dim stDefaultType As ctrSearchTerm_CW.SEARCH_TYPE = ctrSearchTerm_CW.SEARCH_TYPE.SuperLow
             ' The default type follows the parent's open tab, falling back to SuperLow.
