@@ -102,7 +102,7 @@ Partial Public Class clsPatStory_DocCommon_CW
         ' and joined longest first.
         lstW = (From r As DataRow In objCWInfo.Item(True).Rows Select CStr("" & r("WORD"))).ToList
         If lstAcceptWord IsNot Nothing Then lstW.AddRange(lstAcceptWord)
-        lstW = (From w In lstW Order By CInt(Len(w)) Descending).Distinct.ToList
+        lstW = (From w In lstW Order By Len(w) Descending).Distinct.ToList
         For Each str In lstW
             If str <> "" Then
                 If strTextDo <> "" Then strTextDo &= "|"
@@ -176,7 +176,7 @@ Partial Public Class clsPatStory_DocCommon_CW
             lstReplace.AddRange(lstW)
             ' Candidates are matched as literal text here and in the next check. Sorting
             ' longest first lets a long term claim its text before a shorter term contained in it.
-            lstReplace = (From w In lstReplace Where System.Text.RegularExpressions.Regex.IsMatch("" & strBufText, System.Text.RegularExpressions.Regex.Escape(w)) Order By CInt(Len(w)) Descending).Distinct.ToList
+            lstReplace = (From w In lstReplace Where System.Text.RegularExpressions.Regex.IsMatch("" & strBufText, System.Text.RegularExpressions.Regex.Escape(w)) Order By Len(w) Descending).Distinct.ToList
 
             For Each strWord In lstReplace
                 If System.Text.RegularExpressions.Regex.IsMatch("" & strReplace, System.Text.RegularExpressions.Regex.Escape(strWord)) Then
@@ -321,7 +321,7 @@ Partial Public Class clsPatStory_DocCommon_CW
             str = m.Value
             If Not lstWord.Contains(str) Then lstWord.Add(str)
         Next
-        lstWord = (From w In lstWord Order By CInt(Len(w)) Descending).ToList
+        lstWord = (From w In lstWord Order By Len(w) Descending).ToList
 
         ' Each protected word is swapped for a numbered placeholder so the exception-word removal
         ' below cannot split it. lstResultDo keeps the pairs for restoring inside each found word.
@@ -352,7 +352,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                 str = m.Value
                 If str.Length > 0 AndAlso Not lstSql2.Contains(str) Then lstSql2.Add(str)
             Next
-            lstSql2 = (From w In lstSql2 Order By CInt(Len(w)) Descending).ToList
+            lstSql2 = (From w In lstSql2 Order By Len(w) Descending).ToList
 
             Dim strSub As String
             For Each strWord In lstSql2
@@ -375,7 +375,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                 str = m.Value
                 If Not lstSign.Contains(str) Then lstSign.Add(str)
             Next
-            lstSign = (From w In lstSign Order By CInt(Len(w)) Descending).ToList
+            lstSign = (From w In lstSign Order By Len(w) Descending).ToList
 
             For Each strWord In lstSign
 
@@ -397,7 +397,7 @@ Partial Public Class clsPatStory_DocCommon_CW
             strBufText = Replace(strBufText, prop.Key, prop.Value)
         Next
 
-        lstWord = (From w In lstWord Order By CInt(Len(w)) Descending).ToList
+        lstWord = (From w In lstWord Order By Len(w) Descending).ToList
         strWork = ""
         For Each str In lstWord
             If strWork <> "" Then strWork &= "|"
