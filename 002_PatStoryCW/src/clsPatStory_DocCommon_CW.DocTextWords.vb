@@ -21,7 +21,7 @@ Partial Public Class clsPatStory_DocCommon_CW
         Dim lstWord As List(Of String)
         Dim rowC As DataRow
         Dim lstSampledWord As New List(Of SampledWord)
-        Dim strDO0x0DT_WORD As String
+        Dim strExceptWordPattern As String
 
         Dim strResult As String
 
@@ -72,18 +72,18 @@ Partial Public Class clsPatStory_DocCommon_CW
         End If
 
 
-        strDO0x0DT_WORD = ""
+        strExceptWordPattern = ""
         ' Exception words are joined longest first so that, at any position, a longer word is
         ' preferred to a shorter one it starts with. Empty rows are skipped; with no rows the
         ' pattern stays "", and later uses check for that.
         For Each rowC In (From row As DataRow In objCWInfo.dtExcept.Rows Order By CInt(row("WORD").length) Descending)
             str = "" & rowC("WORD")
             If str <> "" Then
-                If strDO0x0DT_WORD <> "" Then strDO0x0DT_WORD &= "|"
-                strDO0x0DT_WORD &= System.Text.RegularExpressions.Regex.Escape(str)
+                If strExceptWordPattern <> "" Then strExceptWordPattern &= "|"
+                strExceptWordPattern &= System.Text.RegularExpressions.Regex.Escape(str)
             End If
         Next
-        If strDO0x0DT_WORD <> "" Then strDO0x0DT_WORD = "(" & strDO0x0DT_WORD & ")"
+        If strExceptWordPattern <> "" Then strExceptWordPattern = "(" & strExceptWordPattern & ")"
 
 
         strExCluWORD = ""
@@ -201,7 +201,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                         strWord = System.Text.RegularExpressions.Regex.Replace("" & strWord, "所述", "")
                     End If
 
-                    If System.Text.RegularExpressions.Regex.IsMatch("" & strWord, "^" & strDO0x0DT_WORD & "$") Then
+                    If System.Text.RegularExpressions.Regex.IsMatch("" & strWord, "^" & strExceptWordPattern & "$") Then
                         Continue For
                     End If
 
@@ -347,7 +347,7 @@ Partial Public Class clsPatStory_DocCommon_CW
         ' and protected as placeholders. They are restored before matching, so the net effect is a
         ' break before each qualifier that the exception removal cannot eat into.
         If typ = WORD_TYPE.WithAboveWordOnly Then
-            strTextDo = "(所述的|所述|前記|上記|前述|上述|当該|该|該)" & strDO0x0DT_WORD & "*"
+            strTextDo = "(所述的|所述|前記|上記|前述|上述|当該|该|該)" & strExceptWordPattern & "*"
             For Each m In System.Text.RegularExpressions.Regex.Matches(("" & strBufText), strTextDo)
                 str = m.Value
                 If str.Length > 0 AndAlso Not lstSql2.Contains(str) Then lstSql2.Add(str)
@@ -391,7 +391,7 @@ Partial Public Class clsPatStory_DocCommon_CW
         End If
 
         ' Exception words become breaks, so no term found below can span one.
-        If strDO0x0DT_WORD <> "" Then strBufText = System.Text.RegularExpressions.Regex.Replace("" & strBufText, strDO0x0DT_WORD, vbLf)
+        If strExceptWordPattern <> "" Then strBufText = System.Text.RegularExpressions.Regex.Replace("" & strBufText, strExceptWordPattern, vbLf)
 
         For Each prop In lstResult
             strBufText = Replace(strBufText, prop.Key, prop.Value)
@@ -452,7 +452,7 @@ Partial Public Class clsPatStory_DocCommon_CW
                 str = Replace(str, strWordOrg, strWord)
             End If
 
-            If strDO0x0DT_WORD <> "" AndAlso System.Text.RegularExpressions.Regex.IsMatch("" & strWord, "^" & strDO0x0DT_WORD & "+$") Then
+            If strExceptWordPattern <> "" AndAlso System.Text.RegularExpressions.Regex.IsMatch("" & strWord, "^" & strExceptWordPattern & "+$") Then
                 Continue For
             End If
 
@@ -468,14 +468,14 @@ Partial Public Class clsPatStory_DocCommon_CW
                     ' exception words exist, are dropped when they consist only of exception
                     ' words; the rest go on to PASS1.
                     If System.Text.RegularExpressions.Regex.IsMatch("" & strWord, "第\d*$") OrElse
-                        (strDO0x0DT_WORD <> "" AndAlso (strWork = "" OrElse Not System.Text.RegularExpressions.Regex.IsMatch("" & strWord, strWork))) Then
+                        (strExceptWordPattern <> "" AndAlso (strWork = "" OrElse Not System.Text.RegularExpressions.Regex.IsMatch("" & strWord, strWork))) Then
                         If strExCluWORD = "" Then
-                            If System.Text.RegularExpressions.Regex.IsMatch("" & strWord, "^" & strDO0x0DT_WORD & "+$") Then
+                            If System.Text.RegularExpressions.Regex.IsMatch("" & strWord, "^" & strExceptWordPattern & "+$") Then
                                 Continue For
                             End If
                         Else
-                            If Not System.Text.RegularExpressions.Regex.IsMatch("" & strWord, "^" & strDO0x0DT_WORD & "+" & strExCluWORD & "*$") AndAlso
-                                Not System.Text.RegularExpressions.Regex.IsMatch("" & strWord, "^" & strDO0x0DT_WORD & "*" & strExCluWORD & "+$") Then
+                            If Not System.Text.RegularExpressions.Regex.IsMatch("" & strWord, "^" & strExceptWordPattern & "+" & strExCluWORD & "*$") AndAlso
+                                Not System.Text.RegularExpressions.Regex.IsMatch("" & strWord, "^" & strExceptWordPattern & "*" & strExCluWORD & "+$") Then
                                 GoTo PASS1
                             End If
                             Continue For
