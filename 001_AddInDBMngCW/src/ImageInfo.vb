@@ -239,7 +239,7 @@ Partial Public Class clsPatStory_DocCommon_CW
         Private Function GetImageStream(bmp As Bitmap) As MemoryStream
             Dim msImg As MemoryStream = Nothing
             If m_fmtType = IMAGE_FORMAT_TYPE.GrayScale Then
-                msImg = clsPatStory_Common_CW_BL.ConvImageToGrayScale(bmp, 95, CInt(bmp.HorizontalResolution), CInt(bmp.VerticalResolution))
+                msImg = clsPatStory_Common_CW_BL.ConvImageToGrayScale(bmp, clsPatStory_Common_CW_BL.IMAGE_DEFAULT_LEVEL_GRAYSCALE, CInt(bmp.HorizontalResolution), CInt(bmp.VerticalResolution))
             Else
                 ' / is floating division here, so 70 gives 0.7; \ would truncate it to 0. Every
                 ' type other than GrayScale takes this 1-bit path.

@@ -411,7 +411,7 @@ Partial Public Class clsPatStory_Common_CW_BL
     ''' Returns a JPEG in Gray8 format. The quality is clamped to 1..100. The stream is not rewound
     ''' after saving.
     ''' </summary>
-    Public Shared Function ConvImageToGrayScale(bmp As Bitmap, Optional intQualityLevel As Integer = 95, Optional intDpiX As Integer = 96, Optional intDpiY As Integer = 96) As MemoryStream
+    Public Shared Function ConvImageToGrayScale(bmp As Bitmap, Optional intQualityLevel As Integer = IMAGE_DEFAULT_LEVEL_GRAYSCALE, Optional intDpiX As Integer = 96, Optional intDpiY As Integer = 96) As MemoryStream
         Dim bmpData As BitmapData
         Dim palette As BitmapPalette
         Dim bmpSource As BitmapSource

@@ -216,7 +216,7 @@ Partial Public Class clsPatStoryCW_BL
                 m_tmpBase = New clsUtil_CW.TempFile("", False)
                 bmpNew.Save(m_tmpBase.FileName, Imaging.ImageFormat.Png)
                 ' bmpNew has bmpOrg's resolution, with Mono's 0 dpi read as 96 (ConvTransparentToWhite).
-                Dim tmpFile As clsUtil_CW.TempFile = SaveTempImage(ConvImageToGrayScale(bmpNew, 95, bmpNew.HorizontalResolution, bmpNew.VerticalResolution))
+                Dim tmpFile As clsUtil_CW.TempFile = SaveTempImage(ConvImageToGrayScale(bmpNew, IMAGE_DEFAULT_LEVEL_GRAYSCALE, bmpNew.HorizontalResolution, bmpNew.VerticalResolution))
                 m_img = New clsPatStory_DocCommon_CW.ImageInfo(IMAGE_TYPE.Unknown, tmpFile, clsPatStory_DocCommon_CW.ImageInfo.IMAGE_FORMAT_TYPE.Auto, 70, True)
             End Using
         End Sub

@@ -438,7 +438,7 @@ Partial Public Class clsPatStory_Common_CW_BL
         End If
     End Function
     Public Shared Function ConvImageToGrayScale(ByVal bmp As Bitmap, _
-                                                Optional ByVal intQualityLevel As Integer = 95, _
+                                                Optional ByVal intQualityLevel As Integer = IMAGE_DEFAULT_LEVEL_GRAYSCALE, _
                                                 Optional ByVal intDpiX As Integer = 96, _
                                                 Optional ByVal intDpiY As Integer = 96) As System.IO.MemoryStream
         Dim bmd As System.Drawing.Imaging.BitmapData

@@ -969,7 +969,7 @@ Partial Public Class clsPatStory_DocCommon_CW
         Private Function GetImageStream(bmp As Bitmap) As MemoryStream
             Dim ms As MemoryStream = Nothing
             If Me.m_fmtType = IMAGE_FORMAT_TYPE.GrayScale Then
-                ms = clsPatStory_Common_CW_BL.ConvImageToGrayScale(bmp, 95, bmp.HorizontalResolution, bmp.VerticalResolution)
+                ms = clsPatStory_Common_CW_BL.ConvImageToGrayScale(bmp, clsPatStory_Common_CW_BL.IMAGE_DEFAULT_LEVEL_GRAYSCALE, bmp.HorizontalResolution, bmp.VerticalResolution)
             Else
                 ' CutOff is a percentage. The default 70 is passed as 0.7.
                 ms = clsPatStory_Common_CW_BL.ConvImageTo1bbpIndexed(bmp, Me.m_intCutOff / 100)

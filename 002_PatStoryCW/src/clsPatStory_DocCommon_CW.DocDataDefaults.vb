@@ -446,7 +446,7 @@ Partial Public Class clsPatStory_DocCommon_CW
 
                 ' The source resolution is passed through, so the converted image keeps the
                 ' original DPI.
-                stmTmp = clsPatStory_Common_CW_BL.ConvImageToGrayScale(imgBuf, 95, imgTmp.HorizontalResolution, imgTmp.VerticalResolution)
+                stmTmp = clsPatStory_Common_CW_BL.ConvImageToGrayScale(imgBuf, clsPatStory_Common_CW_BL.IMAGE_DEFAULT_LEVEL_GRAYSCALE, imgTmp.HorizontalResolution, imgTmp.VerticalResolution)
 
                 ' Both bitmaps are released only after the grayscale stream has been produced from
                 ' imgBuf.

@@ -811,7 +811,7 @@ Public Class dlgInsertImage_CW
         Using img As Bitmap = imgInf.GetDocumentImage()
             If imgInf.FormatType = clsPatStory_DocCommon_CW.ImageInfo.IMAGE_FORMAT_TYPE.GrayScale Then
                 ' 灰度不使用1位深度，不然图片带上颜色跟黑色色块（四个顶角）
-                Using s = clsPatStory_Common_CW_BL.ConvImageToGrayScale(img, 95, CInt(img.HorizontalResolution), CInt(img.VerticalResolution))
+                Using s = clsPatStory_Common_CW_BL.ConvImageToGrayScale(img, clsPatStory_Common_CW_BL.IMAGE_DEFAULT_LEVEL_GRAYSCALE, CInt(img.HorizontalResolution), CInt(img.VerticalResolution))
                     Using fs As New FileStream(strInsFilePath, FileMode.Create)
                         s.WriteTo(fs)
                     End Using
