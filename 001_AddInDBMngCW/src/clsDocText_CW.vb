@@ -1303,8 +1303,7 @@ Public Class clsDocText_CW
         End If
         Dim sngX, sngY, sngWidth, sngHeight As Single
         If Single.TryParse(strRects(0), sngX) AndAlso Single.TryParse(strRects(1), sngY) AndAlso Single.TryParse(strRects(2), sngWidth) AndAlso Single.TryParse(strRects(3), sngHeight) Then
-            Dim rc = New RectangleF(sngX, sngY, sngWidth, sngHeight)
-            Return rc
+            Return New RectangleF(sngX, sngY, sngWidth, sngHeight)
         End If
 
         Return RectangleF.Empty
