@@ -179,7 +179,7 @@ Public Class AddInDBTests
 
     ' A heading met a second time in the middle of the text: the item before it keeps its last character.
     <Fact>
-    Public Sub D5_ImportDocData_RepeatedHeadingKeepsTheTextBeforeIt()
+    Public Sub ImportDocData_RepeatedHeadingKeepsTheTextBeforeIt()
         File.WriteAllText(Path.Combine(m_strHome, "spec4.txt"), String.Join(vbLf, {"权利要求书", "1. 一种泵，包括叶轮。", "说明书", "水泵",
             "技术领域", "本发明涉及一种水泵。", "具体实施方式", "叶轮安装在壳体内。", "具体实施方式", "壳体由铸铁制成。"}))
         Assert.True(Import("0", "spec4.txt").Available)
@@ -234,7 +234,7 @@ Public Class AddInDBTests
     ' A paragraph wrapped at a fixed width (lines of 30 full-width characters, as in text copied from a PDF) is joined
     ' again and stored as the one sentence it is.
     <Fact>
-    Public Sub D5_ImportDocData_FixedWidthLinesJoined()
+    Public Sub ImportDocData_FixedWidthLinesJoined()
         Dim strSentence = String.Concat(Enumerable.Repeat("叶轮安装在壳体内并由电机驱动旋转", 12)).Substring(0, 179) & "。"
         Dim lines = Enumerable.Range(0, 6).Select(Function(i) strSentence.Substring(i * 30, 30))
         File.WriteAllText(Path.Combine(m_strHome, "spec4.html"), "<html><head><meta charset=""utf-8""></head><body>" &

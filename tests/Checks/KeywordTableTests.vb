@@ -158,9 +158,9 @@ Public Class KeywordTableTests
         End Using
     End Sub
 
-    ''' <summary>W18: a start row typed into the Excel dialog (6, beyond its listed 1–5) is the row the import starts at.</summary>
+    ''' <summary>The keyword table: a start row typed into the Excel dialog (6, beyond its listed 1–5) is the row the import starts at.</summary>
     <Fact>
-    Public Sub W18_ExcelImportFromTypedStartRow()
+    Public Sub ExcelImportFromTypedStartRow()
         Dim strBook = WriteWorkbook(Path.Combine(NewTempDir(), "words.xlsx"), "S", String.Concat(
             {"名称", "盖板", "底盘", "支架", "提手", "把手", "底座"}.Select(Function(w, i) "<row r=""" & (i + 1) & """><c r=""A" & (i + 1) & """ t=""inlineStr""><is><t>" & w & "</t></is></c></row>")))
         Using s As New AddInSession(DOC)

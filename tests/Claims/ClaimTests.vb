@@ -114,7 +114,7 @@ Public Class ClaimTests
         End Using
     End Sub
 
-    ''' <summary>W16: 任一项 goes only after a range of references whose row is ticked; an unticked one stays.</summary>
+    ''' <summary>Inserting the cited claims' terms: 任一项 goes only after a range of references whose row is ticked; an unticked one stays.</summary>
     <Fact>
     Public Sub InsertAboveWordsLeavesUntickedReference()
         Dim strClaim3 = "3. 根据权利要求1至2所述的杯子，其特征在于，所述把手（3）为弧形。"

@@ -57,7 +57,7 @@ Public Class TermPaneTests
     ' 定型例文 rule: when the database refuses the new phrase (its table is gone), nothing is saved and the typed category
     ' and phrase stay in the dialog (they were cleared as if saved).
     <Fact>
-    Public Sub W23_SetPhrases_FailedAddKeepsTypedText()
+    Public Sub SetPhrases_FailedAddKeepsTypedText()
         E.NewExampleDB()
         Using s As New AddInSession(E.SAMPLE)
             s.Click("cmdSearchTermEtc")
@@ -142,7 +142,7 @@ Public Class TermPaneTests
     ' 上位／下位: 更新 in dlgModSuperLowW while the database is in use by another user (a fresh lock file of another
     ' name): the exe reports it, and the dialog stays open with the edit; once the database is free, 更新 saves it.
     <Fact>
-    Public Sub W23_UpperLowerTerms_EditWhileDBInUseKeepsDialog()
+    Public Sub UpperLowerTerms_EditWhileDBInUseKeepsDialog()
         Dim strDB = E.NewExampleDB()
         Dim strLive = "SELECT WORD_SUPER, WORD_LOW FROM T_SUPER_LOW WHERE DELETE_FLG = '0' ORDER BY WORD_LOW"
         Using s As New AddInSession(E.SAMPLE)
