@@ -21,8 +21,7 @@ Public Class dlgModTermW
     'CW追加 20110826
     Private m_strSuper As String                                    '用語の値
     Private m_strModID_IN As String = ""                            '処理対象の条件の値
-    Private m_blnAdded As Boolean = False                           '追加処理が完了したか
-    Private m_blnUpdated As Boolean = False                         '更新処理が完了したか
+    Private m_blnSaved As Boolean = False                           '追加・更新処理が完了したか
     Private m_blnLoadErr As Boolean = False                         '読込に失敗したか（表示時に閉じる）
 
     ''' <summary>
@@ -65,7 +64,7 @@ Public Class dlgModTermW
             If m_intID < 0 Then
                 AddData()
 
-                If m_blnAdded Then
+                If m_blnSaved Then
                     txtTerm.Text = ""
                     txtKana.Text = ""
                     txtMean.Text = ""
@@ -77,7 +76,7 @@ Public Class dlgModTermW
                 ' the dialog closes once the save completed.
                 If clsPatStory_Msg_CW.ShowMsg(Me, clsPatStory_Msg_CW.MSG_TYPE.Q_YESNO, "确认", "{0}しますか？", cmdOK.Text) = Windows.Forms.DialogResult.Cancel Then Return
                 UpdateData()
-                If m_blnUpdated Then Me.Close()
+                If m_blnSaved Then Me.Close()
             End If
         Catch ex As Exception
             clsPatStory_Msg_CW.ShowErr(Me, "dlgModTerm.cmdOK_Click", ex)
@@ -274,7 +273,7 @@ Public Class dlgModTermW
 
         Dim dbRes As AddInDB_BL_CW.DBResult = clsPatStoryCW_DB.GetDBResult(pi, m_oWin)
         ' A Nothing result means the save did not complete, so no completion message is shown.
-        m_blnAdded = (dbRes IsNot Nothing)
+        m_blnSaved = (dbRes IsNot Nothing)
         If dbRes Is Nothing Then Exit Sub
 
         clsPatStory_Msg_CW.ShowMsg(Me, clsPatStory_Msg_CW.MSG_TYPE.I_INFO, "完成", "已处理为{0}。", cmdOK.Text)
@@ -356,7 +355,7 @@ Public Class dlgModTermW
         AdddgvData(pi)      'CW追加
 
         Dim dbRes As AddInDB_BL_CW.DBResult = clsPatStoryCW_DB.GetDBResult(pi, m_oWin)
-        m_blnUpdated = (dbRes IsNot Nothing)
+        m_blnSaved = (dbRes IsNot Nothing)
         If dbRes Is Nothing Then Exit Sub
 
         clsPatStory_Msg_CW.ShowMsg(Me, clsPatStory_Msg_CW.MSG_TYPE.I_INFO, "完成", "已处理为{0}。", cmdOK.Text)
