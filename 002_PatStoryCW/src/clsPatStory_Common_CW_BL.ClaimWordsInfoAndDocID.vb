@@ -658,7 +658,7 @@ Partial Public Class clsPatStory_Common_CW_BL
             If (blnExact = True) Then
                 ' In exact mode the whole input must be the digit run. Otherwise any run of six or
                 ' more digits in the text matches.
-                strPtn = "^\s*()()()()()()()()()()(\d{6,})\s*$"
+                strPtn = "^\s*(?<11>\d{6,})\s*$"
             Else
                 strPtn = DOC_NO_PATTERN
             End If
