@@ -248,7 +248,7 @@ Partial Public Class WBEditor_CW
         If e Is Nothing Then Return False
 
         'カーソル範囲
-        Dim sargType As String = ""
+        Dim sargType As String = strTarget
 
         Dim posAcsend As Integer
 
@@ -279,6 +279,9 @@ Partial Public Class WBEditor_CW
         Dim curText As String = "" & oSel.text
 
         '見出しの検索用テキストを作成
+        For Each m As Match In Regex.Matches("" & e.InnerText, "【[^】]+】")
+            sL.Add(m.Value)
+        Next
         sL = (From x In sL Order By x.Length Descending, x Distinct).ToList
 
         Dim FindText_H As String = ""
@@ -291,7 +294,10 @@ Partial Public Class WBEditor_CW
         Ret = Regex.IsMatch("" & curText, FindText_H) = False
 
         '見出しを順に検索してカーソル範囲内に見出しがないかを探す
-        FdTextE = ""
+        ' The first heading from the selection start on ends the section.
+        Dim rngAfter = oSel.duplicate
+        rngAfter.setEndPoint("EndToEnd", rngStartBody)
+        FdTextE = Regex.Match("" & rngAfter.text, FindText_H).Value
 
         Dim FoundRng As Object = Nothing
 
