@@ -81,8 +81,9 @@ Partial Public Class rbnCW
 
                 ' A range such as 图1至图3 is written as one line under its first number. The other
                 ' numbers GetFigNos returns are marked as seen, so later matches for them are
-                ' skipped. Having no entry in dicFigName, they get no line of their own.
-                Dim lstMidNos As List(Of String) = clsPatStory_DocCommon_CW.GetFigNos(strFigNo & "～" & strFigNo2)
+                ' skipped. Having no entry in dicFigName, they get no line of their own. A pair
+                ' joined by 和 or 及, such as 图6和图8, marks only its second number.
+                Dim lstMidNos As List(Of String) = If(strGrp2 = "和" OrElse strGrp2 = "及", New List(Of String) From {strFigNo2}, clsPatStory_DocCommon_CW.GetFigNos(strFigNo & "～" & strFigNo2))
                 ' The first number is already in lstFigNo.
                 lstMidNos.Remove(strFigNo)
                 For Each strMid1 As String In lstMidNos
@@ -110,7 +111,7 @@ Partial Public Class rbnCW
                     Dim strGrp2 As String = mch.Groups("GRP2").Value
                     dicFigNoRange.Add(strFigNo, New KeyValuePair(Of String, String)(strFigNo2, strGrp2))
 
-                    Dim lstMidNos As List(Of String) = clsPatStory_DocCommon_CW.GetFigNos(strFigNo & "～" & strFigNo2)
+                    Dim lstMidNos As List(Of String) = If(strGrp2 = "和" OrElse strGrp2 = "及", New List(Of String) From {strFigNo2}, clsPatStory_DocCommon_CW.GetFigNos(strFigNo & "～" & strFigNo2))
 
                     lstMidNos.Remove(strFigNo)
                     For Each strMid1 As String In lstMidNos

@@ -105,6 +105,16 @@ Public Class DraftingTests
         End Using
     End Sub
 
+    ''' <summary>Two figures joined by 和 are one line that takes only those two: 图7 between them keeps its own line.</summary>
+    <Fact>
+    Public Sub FigureDescriptionsJoinedByAnd()
+        Dim strDoc = DOC.Replace("杯子包括杯体（1）、杯盖（2）、把手（3）和底座（4）。", "图6和图8杯盖的剖视示意图。图7杯体的俯视示意图。")
+        Using s As New AddInSession(strDoc)
+            s.Click("cmdRefFormToFig")
+            Assert.Contains("附图说明" & vbCr & "图6和图8为杯盖的剖视示意图。" & vbCr & "图7为杯体的俯视示意图。" & vbCr & "具体实施方式", s.Text)
+        End Using
+    End Sub
+
     ''' <summary>The reference-sign list: the signs of the keyword table whose names the claims use, in sign order, under a new 附图标记说明.</summary>
     <Fact>
     Public Sub SignListFromKeywordTable()
