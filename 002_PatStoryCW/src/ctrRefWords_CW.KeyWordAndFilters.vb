@@ -361,15 +361,15 @@ Partial Public Class ctrRefWords_CW
             End If
 
             ' MsWord_Dic設定
+            If blnAdd = False Then
+                ' A full refresh clears the Word highlights, the stored colours and all rows
+                ' before the rows are rebuilt, also when it finds nothing. When adding, the new
+                ' rows are appended to the existing ones.
+                subDelHighlight(m_dicOldHighlight)
+                m_dicOldHighlight.Clear()
+                dgvWord.Rows.Clear()
+            End If
             If lstALLName_Filter.Count > 0 Then
-                If blnAdd = False Then
-                    ' A full refresh clears the Word highlights, the stored colours and all rows
-                    ' before the rows are rebuilt. When adding, the new rows are appended to the
-                    ' existing ones.
-                    subDelHighlight(m_dicOldHighlight)
-                    m_dicOldHighlight.Clear()
-                    dgvWord.Rows.Clear()
-                End If
                 For Each kvSignName In lstALLName_Filter
                     Dim blnEdited2 As Boolean = oSignNameDic.ContainsKey(kvSignName)
 
