@@ -178,7 +178,7 @@ Partial Public Class clsPatStory_Common_CW_BL
                     'Version
                     dt = ds.Tables("VERSION")
                     ' A file without a VERSION row fails here, and the catch below discards
-                    ' everything loaded.
+                    ' everything loaded and passes the error on.
                     dr = dt.Rows(0)
                     Dim verFileLoaded As Version
                     verFileLoaded = New Version(CInt(dr("MAJOR")), CInt(dr("MINOR")))
@@ -237,9 +237,10 @@ Partial Public Class clsPatStory_Common_CW_BL
                     AddSystemExceptWord()
                 End If
             Catch ex As Exception
-                ' Any failure while reading discards the partly loaded lists and leaves empty
-                ' tables. The file itself is not touched.
+                ' Any failure while reading discards the partly loaded lists, leaves empty tables
+                ' and is passed on to the caller, so no save overwrites the file with them.
                 CreateEmptyClaimWordsInfoTables()
+                Throw
             Finally
                 ' Always cleared, so the accept pattern is rebuilt from whatever ended up loaded.
                 m_strAcceptPtn = Nothing

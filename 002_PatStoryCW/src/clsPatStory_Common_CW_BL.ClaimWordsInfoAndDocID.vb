@@ -213,7 +213,7 @@ Partial Public Class clsPatStory_Common_CW_BL
 
                     ' The first row of VERSION gives the version of the stored format. If the
                     ' table or the row is missing, the exception goes to the Catch, which throws
-                    ' away everything loaded.
+                    ' away everything loaded and passes the exception on.
                     row = dt.Rows(0)
                     verTemp = New Version(row.Item("MAJOR"), row.Item("MINOR"))
 
@@ -267,9 +267,10 @@ Partial Public Class clsPatStory_Common_CW_BL
 
                 Exit Sub
             Catch ex As Exception
-                ' Any read error discards what was loaded so far and leaves empty tables in place
-                ' of partly read ones.
+                ' Any read error discards what was loaded so far, leaves empty tables in place of
+                ' partly read ones and is passed on, so no save overwrites the file with them.
                 Call CreateEmptyClaimWordsInfoTables()
+                Throw
             Finally
                 ' Running this in Finally makes AcceptPtn rebuild from the tables now held, on the
                 ' success path and on the error path alike.

@@ -112,4 +112,20 @@ Public Class ExtractionRuleTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A saved words file the program cannot read (no version table) is reported when the rules dialog is asked for,
+    ''' and the user's file is left as it was.
+    ''' </summary>
+    <Fact>
+    Public Sub UnreadableSavedWordsAreReportedAndKept()
+        Dim strFile = Path.Combine(clsUtil_CW.GetAppUserPath("PatStoryCW"), XML_CLAIM_WORDS_INFO)
+        Const XML As String = "<CLAIM_WORDS_INFO><EXCEPT_WORDS><USE>True</USE><WORD>LED</WORD></EXCEPT_WORDS></CLAIM_WORDS_INFO>"
+        File.WriteAllText(strFile, XML)
+        Using s As New AddInSession(DOC)
+            s.ClickAsync("cmdConfigSampleWord")
+            KeywordTableTests.Answer(s, clsPatStory_Msg_CW.TITLE_E9999, DialogResult.OK)
+        End Using
+        Assert.Equal(XML, File.ReadAllText(strFile))
+    End Sub
+
 End Class
