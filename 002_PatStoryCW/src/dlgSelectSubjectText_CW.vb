@@ -67,7 +67,7 @@ Public Class dlgSelectSubjectText_CW
     ''' 文書の選択テキストを表示
     ''' </summary>
     Private Sub ShowSelText()
-        Dim strSel As String = "" & m_oWin.Selection.Text
+        Dim strSel As String = "" & m_oWin.Selection.Range.Text
         If txtSelText.Text <> strSel Then txtSelText.Text = strSel
         cmdOK.Enabled = clsUtil_CW.TrimMultiLine(strSel) <> ""
     End Sub

@@ -646,7 +646,7 @@ Partial Public Class rbnCW
         ' claim 1.
         With objWin.Selection
             '選択内容取得
-            strSelText = .Text
+            strSelText = .Range.Text
             strSelFontName = .Font.Name
             sngSelFontSize = .Font.Size
         End With

@@ -585,7 +585,7 @@ Namespace Microsoft.Office.Interop.Word
             m_end = Clamp(Math.Max(Start, [End]))
         End Sub
 
-        Public Property Text As String
+        Public Overridable Property Text As String
             Get
                 Return m_story.Substring(m_start, m_end)
             End Get
@@ -885,6 +885,20 @@ Namespace Microsoft.Office.Interop.Word
 
         Public Overrides Sub [Select]()
         End Sub
+
+        ''' <summary>
+        ''' As in Word: with nothing selected, Selection.Text is the character after the insertion point ("" at the
+        ''' end of the story); Range.Text of a collapsed range stays "". Setting it is Range's.
+        ''' </summary>
+        Public Overrides Property Text As String
+            Get
+                If m_start = m_end Then Return m_story.Substring(m_start, Math.Min(m_start + 1, m_story.Length))
+                Return MyBase.Text
+            End Get
+            Set(value As String)
+                MyBase.Text = value
+            End Set
+        End Property
 
         ''' <summary>ホストまたはコードが選択を変えたとき</summary>
         Public Shadows Sub SetRange(Start As Integer, [End] As Integer)

@@ -83,6 +83,21 @@ Public Class ClaimTests
         End Using
     End Sub
 
+    ''' <summary>CLAIM UP with a bare caret before text: the picker shows nothing and OK does nothing; no character after the caret becomes a claim.</summary>
+    <Fact>
+    Public Sub ClaimUpWithBareCaretCopiesNothing()
+        Using s As New AddInSession(Doc(CLAIM1, CLAIM2))
+            s.OnUI(Sub()
+                       Dim i = s.Document.Content.Text.IndexOf("杯体（1）、")
+                       s.Document.Range(i, i).Select()
+                   End Sub)
+            s.Click("cmdClaimUp1")
+            Dim dlg = s.WaitForm(Of dlgSelectSubjectText_CW)()
+            s.OnUI(Sub() dlg.cmdOK.PerformClick())
+            Assert.Equal({CLAIM1, CLAIM2}, Claims(s))
+        End Using
+    End Sub
+
     ''' <summary>Copying claim 1: the pane offers the independent claim 3; 插入 puts claim 1's text at its start.</summary>
     <Fact>
     Public Sub ClaimPasteCopiesClaim1IntoIndependentClaim()
